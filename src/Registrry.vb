@@ -1,0 +1,119 @@
+Imports Microsoft.Win32
+
+
+
+Module Registrry
+
+
+#Region "Enumeration"
+
+    Public Enum HKey As Integer
+
+        HKEY_CLASSES_ROOT = 0
+
+        HKEY_CURRENT_USER = 1
+
+        HKEY_LOCAL_MACHINE = 2
+
+        HKEY_PERFORMANCE_DATA = 3
+
+        HKEY_USERS = 4
+
+    End Enum
+
+#End Region
+
+#Region "DECLARE STATEMENTS"
+
+    Private Declare Function RegLoadKey Lib "advapi32" Alias _
+        "RegLoadKey" (ByVal hKey As UInteger, ByVal _
+        lpSubKey As String, ByVal lpFile As String) As Integer
+
+    Private Declare Function RegUnLoadKey Lib "advapi32" Alias _
+        "RegUnLoadKey" (ByVal hKey As UInteger, ByVal _
+        lpSubKey As String) As Integer
+
+#End Region
+
+    Public Sub Remove_NativeProgramFromTargetDrive()
+
+        '//remove this from the native Driver
+        Dim bTemp As Long
+        bTemp = EzImage.RemoveNativeProgramFromTargetDrive
+
+    End Sub
+
+    Public Function GetInstalledPath() As String
+        Dim installDirectory As RegistryKey
+        installDirectory = Registry.LocalMachine
+        Dim key As RegistryKey
+
+        ' Opening an HKLM key for writing needs administrator rights; otherwise OpenSubKey throws.
+        ' If the key is absent, OpenSubKey returns Nothing and the next line throws.
+        key = installDirectory.OpenSubKey("Software\SOLROTIA\EzBackup\", True)
+
+        ' GetValue returns Nothing when InstallDir is not set.
+        GetInstalledPath = CStr(key.GetValue("InstallDir"))
+    End Function
+
+    ''' <summary>
+    ''' Writes under HKLM, so the caller needs write access to the machine hive.
+    ''' </summary>
+    Public Sub SaveUserDataInTheRegistry(ByVal SupportManager As LogSupportManager)
+
+        Dim installDirectory As RegistryKey
+        installDirectory = Registry.LocalMachine
+
+        Dim key As RegistryKey
+        key = Registry.LocalMachine
+        key = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+
+        Dim subKey As RegistryKey
+        subKey = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
+
+        If subKey Is Nothing Then
+            key.CreateSubKey("User.Information")
+        End If
+
+        installDirectory = installDirectory.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", True)
+
+        ' These value names must match the ones GetUserData reads back.
+        installDirectory.SetValue("First.Name", SupportManager.UserInformation.FirstName)
+        installDirectory.SetValue("Last.Name", SupportManager.UserInformation.LastName)
+        installDirectory.SetValue("Email.Address", SupportManager.UserInformation.EmailAddress)
+        installDirectory.SetValue("Phone.Number", SupportManager.UserInformation.PhoneNumber)
+
+        'close the registry keys
+        key.Close()
+        installDirectory.Close()
+
+    End Sub
+
+    Public Sub GetUserData(ByVal SupportForm As LogSupportForm)
+
+        Dim installDirectory As RegistryKey
+        installDirectory = Registry.LocalMachine
+
+        Dim key As RegistryKey
+        key = Registry.LocalMachine
+        Dim subKey As RegistryKey
+        subKey = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
+
+        ' With no saved contact, the form fields are left as they are.
+        If subKey Is Nothing Then
+            Exit Sub
+        Else
+            installDirectory = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", True)
+            ' A missing value gives Nothing, which the TextBox shows as empty text.
+            SupportForm.txtFirstName.Text = CStr(installDirectory.GetValue("First.Name"))
+            SupportForm.txtLastName.Text = CStr(installDirectory.GetValue("Last.Name"))
+            SupportForm.txtEmailAddress.Text = CStr(installDirectory.GetValue("Email.Address"))
+            SupportForm.txtPhoneNumber.Text = CStr(installDirectory.GetValue("Phone.Number"))
+        End If
+        'close the registry keys
+        key.Close()
+        installDirectory.Close()
+
+    End Sub
+
+End Module
