@@ -77,7 +77,7 @@ Module App
 
 
         SetStorageDevicesStuctures()
-        b = MainForm.AnyDupliDiskConnectedToSerialPort()
+        MainForm.AnyDupliDiskConnectedToSerialPort()
         MainForm.LoadEzRaidDevices()
 
         MainForm.GetDeviceEmailProperties()

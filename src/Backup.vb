@@ -121,7 +121,7 @@ Module Backup
         If diRemovableDrive.IsReady Then
 
             returncode = EzImage.Backup_Disk_To_File(mySysInfo.BackupRequest.SourceOsIndex, _
-           myParam, AddressOf GetProgressDelegate, _
+           myParam, AddressOf Restore.GetProgressDelegate, _
                 Letter, 1, 0)
             e.Result = returncode
         End If
@@ -344,7 +344,7 @@ Module Backup
         If diRemovableDrive.IsReady Then
 
             returncode = EzImage.Take_Snap_Data_To_File(mySysInfo.BackupRequest.SourceOsIndex, _
-            myParam, AddressOf GetProgressDelegate, _
+            myParam, AddressOf Restore.GetProgressDelegate, _
                 Letter, 1, 0)
 
             e.Result = returncode

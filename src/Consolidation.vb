@@ -71,7 +71,7 @@ Module Consolidation
         ' The worker reads the selections saved before RunWorkerAsync, not the combo boxes
         ' themselves.
         Dim path As String = RestorePoints.Devices(drv).UserID(usr).UserRestorePoints(nrp).Volume(vlm).VolumeTxtFilePath
-        i = EzImage.ConsolidateSnapFiles(sfi, AddressOf GetProgressDelegate, path, 1)
+        i = EzImage.ConsolidateSnapFiles(sfi, AddressOf Restore.GetProgressDelegate, path, 1)
         e.Result = i
     End Sub
     Private Sub ConsolidateSnap_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ConsolidateSnap.RunWorkerCompleted

@@ -110,7 +110,7 @@ Module DD4Functions
 
     Private Const EzBackup_DD4 As String = "ZBackup"
     Private Const EzRaid As String = "EzRaid"
-    Private Const FirmwareFtpSite As String = "ftp.firmware-vendor.example"
+    Private ReadOnly FirmwareFtpSite As String = My.MySettings.Default.FirmwareFtpSite
     Private Const FtpUser As String = "YOUR_FTP_USER"
     Private Const FtpPassword As String = "YOUR_FTP_PASSWORD"
     Private ReadOnly LocalFirmwareDownloadPath As String = APPDATAPATH & "Firmware\"
@@ -170,7 +170,7 @@ Module DD4Functions
         mySysInfo.Devices(ActiveDevice).DupliInfo.DupliDisk.DupliTimer.Enabled = False
         MainForm.uxplbarNavigationBar.Groups("Home").Enabled = False
 
-        If (mySysInfo.Devices(ActiveDevice).DD4TransferProtocol = TransferProtocol.TCPIP) Then
+        If (mySysInfo.Devices(ActiveDevice).DD4TransferProtocol = DD4ProtocolTransfer.Serial_Port) Then
             retValue = MainForm.ProcessFlashFileDD4(ActiveDevice, UpgradeFileName)
             MainForm.DisplayFinalUpgradeStatus(retValue)
             MainForm.LoadHomePanel()
@@ -390,9 +390,9 @@ Module DD4Functions
 
     ' Checks to see if an internet connection is available.
     Public Function IsInternetConnectionAvailable() As Boolean
-        ' Connects to the Google homepage to see if we get a response
+        ' Connects to the probe page named in the settings to see if we get a response
 
-        Dim TargetURI As New Uri("http://www.google.com")
+        Dim TargetURI As New Uri(My.MySettings.Default.InternetProbeURL)
         Dim webReq As System.Net.WebRequest = System.Net.WebRequest.Create(TargetURI)
         webReq.Timeout = 2000
 

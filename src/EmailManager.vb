@@ -320,3 +320,14 @@ Public Class EmailManager
     End Class
 
 End Class
+
+<Serializable()> _
+Public Structure EmailConfiguration
+    Public FromEmailAddress As String
+    Public ToEmailAddress As String
+    Public SmtpMailHost As String
+    Public SmtpPort As Integer
+    Public SmtpUsername As String
+    Public SmtpPassword As String
+    Public EnableSSL As Boolean
+End Structure

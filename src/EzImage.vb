@@ -631,13 +631,13 @@ Module EzImage
 
     Declare Function SetLoggingOptions Lib "EzImage.dll" (ByVal LogData As Byte, ByVal LogErrors As Byte) As Integer
 
-    Declare Function SetLogFilePath Lib "EzImage.dll" (ByRef Path As String) As Integer
+    Declare Function SetLogFilePath Lib "EzImage.dll" (ByVal Path As String) As Integer
 
     Declare Function RemoveNativeProgramFromTargetDrive Lib "EzImage.dll" () As Long
 
     Declare Function SetMountDriverLoging Lib "EzImage.dll" (ByVal Request As Byte) As Integer
 
-    Declare Function MountDriverLogingSupport Lib "EzImage.dll" (ByVal Request As Byte, ByRef Path As String) As Integer
+    Declare Function MountDriverLogingSupport Lib "EzImage.dll" (ByVal Request As Byte, ByVal Path As String) As Integer
 
     Declare Function EreaseDD4 Lib "EzImage.dll" (ByVal Device As Byte) As Integer
 

@@ -237,6 +237,128 @@ Public Enum UtilityMemberInfo
 
 End Enum
 
+''' <summary>
+''' Sub commands of command 11 (rebuild). Sub command 15 asks for the rebuild status.
+''' </summary>
+Public Enum RebuildSubCommand As Byte
+    REBUILD_CONFORMATON = 0
+    REBUILD_EXECUTION = 1
+    REBUILD_CANCEL = 2
+End Enum
+
+''' <summary>
+''' How the last rebuild or duplication ended (array buffer, rebuild sub status).
+''' </summary>
+Public Enum ReBuildSubStatus As Byte
+    Completed = 0
+    CompletedButSectorsBad = 2
+    AbortedWithErrors = 3
+    Aborted = 4
+    CompletedDueToRAM1Error = 8
+    CompletedDueToRAM2Error = 10
+    CompletedDueToRAM3Error = 11
+    CompletedDueTo2ndLogicalevel = 12
+End Enum
+
+''' <summary>
+''' Members of the serial utility block for GetUtiltyBufferMemberOffset. They follow the
+''' UtilityMemberInfo numbers, so the two never ask for the same member.
+''' </summary>
+Public Enum DD4_UTILTIY_BUFFER
+    UtltyBufferMemberFlags = 32
+    UtltyBufferMemberChecksum
+    UtltyBufferMemberHeader
+    UtlityBufferErrorCode
+    UtlityBufferActionStep
+    UtlityBufferTotalSteps
+    UtlityBufferPercent
+    UtlityBufferdataSize
+    UtlityBufferCommand
+    UtlityBufferHostCommand
+End Enum
+
+''' <summary>
+''' The commands a serial command block carries: the DD4_Commands they stand for.
+''' </summary>
+Public Enum HOST_COMMAND As Byte
+    UtilityGetStatus = DD4_Commands.DD4_Initilization
+    UtilityGetConfiguration = DD4_Commands.DD4_ReadBuffers
+    UtilityUpdateHexBuffer = DD4_Commands.DD4_WriteBuffers
+    UtilityRaidConfig = DD4_Commands.DD4_ArrayControl
+    UtilityFlashUpdate = DD4_Commands.DD4_FlashSupports
+    UtilityFlashStatus = DD4_Commands.DD4_RebuildChannel
+End Enum
+
+''' <summary>
+''' Commands beyond DD4_Commands. CLEAR_LOGS takes the channel as its sub command.
+''' </summary>
+Public Enum CommandSet As Byte
+    CLEAR_LOGS = 22
+End Enum
+
+''' <summary>
+''' Results of a serial command that never got a usable reply, kept apart from the unit's own
+''' error bytes (UtilityCommandErrorCodes).
+''' </summary>
+Public Enum DD4SerialPortErrorCodes
+    CommUnicationFailed = 128
+    InvalidStatusBufferReceived
+End Enum
+
+''' <summary>
+''' The unit's error byte for a utility command, numbered from 1 in this order.
+''' </summary>
+Public Enum UtilityCommandErrorCodes
+    ERR_UTIL_DEFECT_LOG_INVALID = 1
+    ERR_UTIL_DEFECT_LOG_INVALID_TRACK
+    ERR_UTIL_CMD_FAILED
+    ERR_UTIL_CMD_NOT_SUPPORTED
+    ERR_UTIL_SUBCMD_NOT_SUPPORTED
+    ERR_UTIL_SUBCMD_INVALID
+    ERR_UTIL_HOST_NO_FW
+    ERR_UTIL_INVALID_DRIVE_PATH
+    ERR_UTIL_INVALID_FW_HEADER
+    ERR_UTIL_INVALID_FW_REV
+    ERR_UTIL_HOT_UPGRADE_FAILURE
+    ERR_UTIL_MEMORY_UPGRADE_FAILURE
+    ERR_UTIL_MEMORY_READ_FAILURE
+    ERR_UTIL_COMM_FAILUE
+    ERR_UTIL_NO_COVERSION_PATH_AVAL
+    ERR_UTIL_CMD_ABORTED
+    ERR_UTIL_INVALD_START_SECTOR
+    ERR_UTIL_CHS_CONVERSION_FAILED
+    ERR_UTIL_INVALID_OPCODE
+    ERR_UTIL_INVALID_FEATURE
+    ERR_UTIL_BAD_CHECKSUM
+    ERR_UTIL_INVALID_SIG_BYTES
+    ERR_UTIL_PLOG_EMPTY
+    ERR_UTIL_LOG_MISSING_SIG
+    ERR_UTIL_INVALED_PART_MANAGER_ENTRY
+    ERR_UTIL_PART_MANAGER_INVAILD
+    ERR_UTIL_PART_MANAGER_LOG_SIG_BAD
+    ERR_UTIL_DUPLICATE_PART_DETECTED
+    ERR_UTIL_DRIVE_NOT_NTFS_FAT
+    ERR_UTIL_NO_ACTIVE_PARTITION
+    ERR_UTIL_SOURCE_DEVICE_CAP_TOOBIG
+    ERR_UTIL_TARGET_DEVICE_CAP_TOOSMALL
+    ERR_UTIL_MIRROR_HARDWARE_NOT_PRESENT
+    ERR_UTIL_CANNOT_DETERMINED_SMART_THRES
+    ERR_UTIL_PRIMARY_HDD_SMART_THRES_EXCEED
+    ERR_UTIL_MIRROR_HDD_SMART_THRES_EXCEED
+    ERR_UTIL_SMART_CANNOT_BE_DISABLE
+    ERR_UTIL_SMART_CANNOT_BE_ENABLE
+    ERR_UTIL_EZB_NO_ARRAY
+    ERR_UTIL_EZB_ARRAY_ALREADY
+    ERR_UTIL_UNKNOWN_SYSTEM_TYPE
+    ERR_UTIL_UNKNOWN_SECTOR_SIZE
+    ERR_UTIL_BAD_UPGRADE_IMAGE
+    ERR_UTIL_INVALID_FW_IMAGE_SIZE
+    ERR_UTIL_SMART_THDS_SMALLER_THAN_FACTORY_V
+    ERR_UTIL_REJECT_DELTA_MORE_THAN_10_RETRY
+    ERR_UTIL_START_UP_MODE
+    ERR_UTIL_MODE_NOT_SUPPORTED_WHEN_NOT_FP
+End Enum
+
 Public Enum HostConnection
     Parallel_
     SATA_

@@ -44,7 +44,7 @@ Partial Public Class LogSupportManager
     Private Const EZIMAGE_LOG As String = "EzImage.log"
 
     Private Const FTP_COMMAND As String = "ftp"
-    Private Const FTP_DOWNLOAD_SITE As String = "ftp.logsupport.example"
+    Private ReadOnly FTP_DOWNLOAD_SITE As String = My.MySettings.Default.LogSupportFtpSite
     Private Const FTP_UPDATE_USER As String = "webservices"
     Private Const FTP_PASSWORD As String = "<FTP_PASSWORD>"
     Private ReadOnly FTP_BEGIN As String = FTP_UPDATE_USER & Environment.NewLine & FTP_PASSWORD
@@ -375,6 +375,8 @@ Partial Public Class LogSupportManager
         If (Environment.OSVersion.Version.Major < 6) Then
             Return
         End If
+        ' Nothing to trim when MSINFO32 could not run (the error is logged above).
+        If Not File.Exists(MSINFO32_REPORT) Then Return
 
         Dim m_SystemInformationReport As New FileStream(MSINFO32_REPORT, FileMode.Open, FileAccess.ReadWrite)
         Dim m_SiRReader As New StreamReader(m_SystemInformationReport)

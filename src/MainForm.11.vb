@@ -188,7 +188,7 @@ Partial Public Class MainForm
                         ' device must already be registered.
                         mySysInfo.Devices(mySysInfo.TotalDevices - 1).DD4Device = "YES"
                         mySysInfo.Devices(mySysInfo.TotalDevices - 1).DupliInfo.MaxChennels = 2
-                        mySysInfo.Devices(mySysInfo.TotalDevices - 1).DD4TransferProtocol = DD4CommunicationProtocol.RS232
+                        mySysInfo.Devices(mySysInfo.TotalDevices - 1).DD4TransferProtocol = DD4ProtocolTransfer.Serial_Port
                         LoadDupliDiskProperties(mySysInfo.TotalDevices - 1)
                         ' On success the port stays open for later commands. Ports that do not
                         ' answer are closed before the next is tried.

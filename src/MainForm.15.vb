@@ -620,15 +620,10 @@ Partial Public Class MainForm
             ' sides must run under the same culture settings. Text that does not parse lands in
             ' the Catch and counts as not due.
             LastExcutionTime = Convert.ToDateTime(GetSwapRegistryValue("Email.Notification", FromRegistry))
-            ' A stored time is due only during its exact minute. Because RegisterNextEmailTime
-            ' rounds to the hour, an email goes out only if a tick lands in the first minute of
-            ' the stored hour.
-            If LastExcutionTime.Date = CurrentTime.Date And LastExcutionTime.Hour = CurrentTime.Hour And LastExcutionTime.Minute = CurrentTime.Minute Then
-                If LastExcutionTime.ToString("tt").Equals("PM") <> CurrentTime.ToString("tt").Equals("PM") Then
-                    Return False
-                Else
-                    Return True
-                End If
+            ' A stored time is due once it has been reached, so a tick that misses its minute
+            ' (program closed, timer busy) still sends on a later tick.
+            If CurrentTime >= LastExcutionTime Then
+                Return True
             Else
                 Return False
             End If

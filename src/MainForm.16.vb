@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports DD4.DD4Functions
-Imports Interop.enhanceWebSDK
 Imports System.IO
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
@@ -20,14 +19,14 @@ Partial Public Class MainForm
 
         yourkey = Microsoft.Win32.Registry.LocalMachine
         Try
-            If yourkey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then
+            If yourkey.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then
                 Exit Sub
             End If
 
             ' The first OpenSubKey only checks that the product key exists. If the
             ' email.Notification subkey is missing, this returns Nothing and the next call throws.
             ' The Catch below then swallows it, so no value is written and the caller is not told.
-            yourkey = yourkey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\email.Notification", True)
+            yourkey = yourkey.OpenSubKey("Software\DPS\DupliDisk-4\\email.Notification", True)
 
             ' Each value is written only when it differs from "Any Time". A missing value compares
             ' as different, so it gets created.

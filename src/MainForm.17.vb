@@ -491,7 +491,7 @@ Partial Public Class MainForm
     End Function
 
 
-    Public Sub tree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Public Sub tree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvJobListFiles.MouseDown
 
         Dim msub As ToolStripMenuItem
         Dim subtext As String = ""

@@ -89,7 +89,7 @@ Partial Public Class MainForm
         Dim i As Integer
 
         ' Array Type (DupliDiskTechnologies.Disable - Mirror - Incubation)
-        i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.ArrayType, 0)
+        i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.ArrayType, 0)
 
         ' The byte is turned into its decimal text and then converted to DupliDiskType. For
         ' example, byte 1 becomes "1", which becomes the type's value 1.
@@ -160,7 +160,7 @@ Partial Public Class MainForm
         'The total ammong of disk space available to the host on the array
         ' this as convert to Gigabyte as shown bellow
 
-        i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.LogicalDiskCapacity, 0)
+        i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.LogicalDiskCapacity, 0)
         ' Capacity is found by its own offset lookup, not by continuing the byte run above. It is
         ' a count of 512-byte blocks.
         mySysInfo.Devices(Device).DupliInfo.RaidArray.LogicalDiskCapacity = ConvertToLong(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer, i)
@@ -187,7 +187,7 @@ Partial Public Class MainForm
 
         ' ch is 1-based; every array index and offset lookup below uses ch - 1.
         For ch As Integer = 1 To mySysInfo.Devices(Device).DupliInfo.MaxChennels
-            i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.Channels, CType(ch - 1, Byte))
+            i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.ChannelServiceMode, CType(ch - 1, Byte))
 
 
             mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Service = Convert.ToBoolean(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i))
@@ -207,7 +207,7 @@ Partial Public Class MainForm
             ' This control the mount unmount of channel on host.. Will show it on the channel Icon later. Move it out to channel 
             ' later once it has been tested.
             ' On Track Bar it is controled by cbMounted
-            i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.CDriveMN, CType(ch - 1, Byte))
+            i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.ChannelModelNumber, CType(ch - 1, Byte))
 
             For j As Integer = 1 To 20
                 ' Within each two-byte pair the first character sits at the odd byte (i + 1) and
@@ -217,7 +217,7 @@ Partial Public Class MainForm
                 mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Model_Number += Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i + ((j - 1) * 2)))
             Next
 
-            i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.CDriveSN, CType(ch - 1, Byte))
+            i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.ChannelSerialNumber, CType(ch - 1, Byte))
 
             For j As Integer = 1 To 10
                 ' Same pair order as the model number, over 10 pairs (20 bytes).
@@ -233,13 +233,13 @@ Partial Public Class MainForm
                 mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Model_Number = ""
             End If
 
-            i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.CDriveNotUsed, CType(ch - 1, Byte))
+            i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.LedStatus, CType(ch - 1, Byte))
 
 
             mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Led = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
             'The led status is controled by the firmware. Only to read the status and disply it.
 
-            i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.CDriveCapacity, CType(ch - 1, Byte))
+            i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.DiskCapacity, CType(ch - 1, Byte))
 
             mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Capacity = ConvertToLong(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer, i)
 
@@ -289,7 +289,7 @@ Partial Public Class MainForm
         Next
 
 
-        i = EzImage.GetDupliDiskRaidArrayMemberOffset(RaidArrayAttributesOffsets.StatusLed, 0)
+        i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.StatusLEDState, 0)
 
         mySysInfo.Devices(Device).DupliInfo.RaidArray.StatusLed = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
 

@@ -193,7 +193,7 @@ Partial Public Class MainForm
 
         ' When the log is missing, its folder and a one-line placeholder are created, so Notepad
         ' always has a file to open. File.CreateText fails if the folder does not exist.
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         If File.Exists(LogFile) = False Then
             If Directory.Exists(Path.GetDirectoryName(LogFile)) = False Then
                 Directory.CreateDirectory(Path.GetDirectoryName(LogFile))
@@ -213,7 +213,7 @@ Partial Public Class MainForm
         MySender = CType(sender, MenuItem)
         Device = CType(MySender.Tag, Byte)
 
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         If File.Exists(LogFile) = False Then
             If Directory.Exists(Path.GetDirectoryName(LogFile)) = False Then
                 Directory.CreateDirectory(Path.GetDirectoryName(LogFile))
@@ -232,7 +232,7 @@ Partial Public Class MainForm
         MySender = CType(sender, ToolStripMenuItem)
 
         Device = CType(MySender.Tag, Byte)
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         ClearLogFile(LogFile)
     End Sub
     Public Sub mnuClearDeviceLogs_Click_Tools(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -242,7 +242,7 @@ Partial Public Class MainForm
         sender.GetType()
         MySender = CType(sender, MenuItem)
         Device = CType(MySender.Tag, Byte)
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         ClearLogFile(LogFile)
     End Sub
     Public Sub mnuRetriveDeviceLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -252,7 +252,7 @@ Partial Public Class MainForm
         sender.GetType()
         MySender = CType(sender, ToolStripMenuItem)
         Device = CType(MySender.Tag, Byte)
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         ' Notepad starts only after GetRebuildErrorList returns, so anything it writes to the log
         ' is already there when the file opens. No placeholder is made on this path.
         GetRebuildErrorList(Device)
@@ -265,7 +265,7 @@ Partial Public Class MainForm
         sender.GetType()
         MySender = CType(sender, MenuItem)
         Device = CType(MySender.Tag, Byte)
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         GetRebuildErrorList(Device)
         Process.Start("NotePad", LogFile)
     End Sub
@@ -278,7 +278,7 @@ Partial Public Class MainForm
         Dim LogFile As String
         Dim LogStream As StreamWriter
         Dim LogFileMetaData As FileInfo
-        LogFile = get_RebuilLogsFile(Device)
+        LogFile = RebuilLogsFile(Device)
         Try
             If File.Exists(LogFile) = False Then
                 If Directory.Exists(Path.GetDirectoryName(LogFile)) = False Then
@@ -399,13 +399,13 @@ Partial Public Class MainForm
         mySysInfo.Logging.LastCommand.SubCommand = SubCommandCode
         mySysInfo.Logging.LastCommand.Protocol = mySysInfo.Devices(Device).DD4TransferProtocol
         Select Case mySysInfo.Devices(Device).DD4TransferProtocol
-            Case DD4ProtocolTransfer.HpiSupport
+            Case DD4ProtocolTransfer.ATAPI_Buffer
                 ReturnStatus = SendNew_DD4Command(Volume, Device, CommandCode, SubCommandCode, AddressOf UpdateFirmwareUpgradeProgress, Buffer)
-            Case DD4ProtocolTransfer.SataHpiSupport
+            Case DD4ProtocolTransfer.ATA_Buffer
                 ReturnStatus = SendNew_DD4Command(Volume, Device, CommandCode, SubCommandCode, AddressOf UpdateFirmwareUpgradeProgress, Buffer)
-            Case DD4ProtocolTransfer.UDMA
+            Case DD4ProtocolTransfer.File_Transfer
                 ReturnStatus = SendNew_DD4Command(Volume, Device, CommandCode, SubCommandCode, AddressOf UpdateFirmwareUpgradeProgress, Buffer)
-            Case DD4ProtocolTransfer.Serial
+            Case DD4ProtocolTransfer.Serial_Port
                 ReturnStatus = ProcessDD4SerialCommand(Device, CommandCode, SubCommandCode, bytes)
                 CopyBuffer(Buffer, bytes(0), 512)
         End Select

@@ -320,7 +320,7 @@ Partial Public Class MainForm
         Dim Rebuildphase As Byte = mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitStatus
 
         Select Case Rebuildphase
-            Case ReBuildStates.Running
+            Case Rebuild.RebuildInProgress
                 mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = True
         End Select
     End Sub
@@ -398,7 +398,7 @@ Partial Public Class MainForm
             Select Case mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitStatus
 
                 '-- Stand By
-                Case ReBuildStates.StandBy
+                Case Rebuild.IdealMode
 
                     ' StandBy with the flag clear means the unit is idle, so just keep polling.
                     ' With the flag set, a rebuild has just ended.
@@ -479,13 +479,13 @@ Partial Public Class MainForm
 
 
                 ' Duplication is pennding
-                Case ReBuildStates.Pennding
+                Case Rebuild.RebuildIsPennding
                     EnableDisableMainMenu(False)
 
                     RebuildisPennding(Device)
 
                 '-- Duplication is running
-                Case ReBuildStates.Running
+                Case Rebuild.RebuildInProgress
                     EnableDisableMainMenu(False)
 
                     ' This is the form-level picture box, not the per-device Direction control

@@ -257,21 +257,21 @@ Partial Public Class MainForm
     Sub UpdateDuplicatorSettings(ByVal Device As Byte)
         Dim MemOffset As Integer
 
-        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationValues.FDupliCopyMode)
-        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationValues.FDupliCopyType)
+        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.ImageCopyType)
+        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.ImageCopyType)
 
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(MemOffset) = CByte(CBDuplicationType.SelectedIndex)
 
-        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationValues.FCopyTolerance)
+        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.CopyTolerance)
 
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(MemOffset) = CByte(CB2Percent.SelectedIndex)
 
-        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationValues.FMaxSizeToCopy)
+        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DriveSizeToCopy)
 
         ' The percentage is stored as one byte, so CByte overflows above 255.
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(MemOffset) = CByte(NumericUpDownPercentToDuplicate.Value)
 
-        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationValues.FDupliCopyStype)
+        MemOffset = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DuplicatorType)
 
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(MemOffset) = CByte(CBDuplicatorStyle.SelectedIndex)
     End Sub
@@ -337,7 +337,7 @@ Partial Public Class MainForm
 
         Dim rebuilderrorpath As String
 
-        rebuilderrorpath = get_RebuilLogsFile(Device)
+        rebuilderrorpath = RebuilLogsFile(Device)
 
         ' Three slots, indexes 0..2. RW(2) is never assigned.
         ReDim RW(2)
@@ -436,7 +436,7 @@ Partial Public Class MainForm
         Dim LogFileName As String
         Dim Result As Integer
 
-        LogFileName = get_ChannelLogsFile(Device, Channel)
+        LogFileName = ChannelLogsFile(Device, Channel)
 
         ' The channel number is passed to the device in the first byte of the command buffer.
         Buffer(0) = Channel

@@ -148,16 +148,16 @@ Partial Public Class MainForm
 
         ' The offsets come from EzImage and each field is read as a single byte, so Pecent is
         ' limited to 0..255 and the partition counters to 255.
-        Index = EzImage.GetUtiltyBufferMemberOffset(UtiltyBufferMemberName.StatusPtr)
+        Index = EzImage.GetUtiltyBufferMemberOffset(UtilityMemberInfo.Status)
         mySysInfo.Devices(Device).DupliInfo.Rebuild.Status = mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(Index)
 
 
-        Index = EzImage.GetUtiltyBufferMemberOffset(UtiltyBufferMemberName.Pecentage)
+        Index = EzImage.GetUtiltyBufferMemberOffset(UtilityMemberInfo.Precent)
         mySysInfo.Devices(Device).DupliInfo.Rebuild.Pecent = mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(Index)
-        Index = EzImage.GetUtiltyBufferMemberOffset(UtiltyBufferMemberName.TotalPartitions)
+        Index = EzImage.GetUtiltyBufferMemberOffset(UtilityMemberInfo.TotalPartition)
         mySysInfo.Devices(Device).DupliInfo.Rebuild.TotalPartitions = mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(Index)
 
-        Index = EzImage.GetUtiltyBufferMemberOffset(UtiltyBufferMemberName.CurrentPartition)
+        Index = EzImage.GetUtiltyBufferMemberOffset(UtilityMemberInfo.CurrentPartition)
         mySysInfo.Devices(Device).DupliInfo.Rebuild.CurrentPartition = mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(Index)
 
         Return True

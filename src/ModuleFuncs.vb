@@ -153,6 +153,11 @@ Module ModuleFuncs
 
                 Info.Help = "No DupliDisks Found"
                 NoDupliDisk = SetHelpText(Info, doc4, MyString)
+                Info.Help = "Image Backup" : ImageBackupHelp = SetHelpText(Info, doc4, MyString)
+                Info.Help = "Image Restore" : ImageRestoreHelp = SetHelpText(Info, doc4, MyString)
+                Info.Help = "Creating Disk" : CreateDiskHelp = SetHelpText(Info, doc4, MyString)
+                Info.Help = "Volume Format" : FormatingDriveHelp = SetHelpText(Info, doc4, MyString)
+                Info.Help = "Programming Firmware" : ProgrammingFirmwareHelp = SetHelpText(Info, doc4, MyString)
 
                 Info.Help = "Array Tab"
                 ConfigurationTabs(0) = SetHelpText(Info, doc4, MyString)

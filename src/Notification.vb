@@ -169,12 +169,12 @@ ShowDialog:
 
         ' Creates the Email.Notification subkey when it is absent. The parent key must already
         ' exist, and the process needs write access to HKEY_LOCAL_MACHINE.
-        If hklmRegKey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\Email.Notification", False) Is Nothing Then
-            hklmRegKey = hklmRegKey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+        If hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", False) Is Nothing Then
+            hklmRegKey = hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             hklmRegKey.CreateSubKey("Email.Notification")
         End If
 
-        emailRegistryKey = emailRegistryKey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\Email.Notification", True)
+        emailRegistryKey = emailRegistryKey.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", True)
 
         emailRegistryKey.SetValue("From.Email.Address", setupEmailForm.txtFromAddress.Text)
         emailRegistryKey.SetValue("To.Email.Address", setupEmailForm.txtToAddress.Text)
@@ -243,7 +243,7 @@ ShowDialog:
 
         Try
             Web.Mail.SmtpMail.Send(mailMsg)
-            WriteToLog("Sent a notification e-mail message (#" & countSendMail & ") to " & m_ToEmailAddress & " at " & Now())
+            WriteToLog("Sent a notification e-mail message (#" & countSendMail & ") to " & mySysInfo.Email.Toaddress & " at " & Now())
         Catch ex As Web.HttpException
             ' Logs the innermost exception's message, because System.Web.Mail wraps the underlying
             ' SMTP failure in outer exceptions.
@@ -252,7 +252,7 @@ ShowDialog:
                 lastError = lastError.InnerException
             End While
 
-            WriteToLog("An error occurred while sending a notification e-mail message (#" & countSendMail & ") to " & m_ToEmailAddress & " at " & Now() & ": " & lastError.Message)
+            WriteToLog("An error occurred while sending a notification e-mail message (#" & countSendMail & ") to " & mySysInfo.Email.Toaddress & " at " & Now() & ": " & lastError.Message)
 
         End Try
 

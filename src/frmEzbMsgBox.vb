@@ -240,6 +240,16 @@ Public Class frmEzbMsgBox
 
   Protected Shared LocationTable()() As Point 'table of tables, giving the button location for each row position and total rows of buttons
 
+  'buttons are 92 wide on a 370 wide form: each row is centered
+  Shared Sub New()
+    loc_1_of_1 = New Point(139, 32)
+    loc_1_of_2 = New Point(91, 32) : loc_2_of_2 = New Point(187, 32)
+    loc_1_of_3 = New Point(43, 32) : loc_2_of_3 = New Point(139, 32) : loc_3_of_3 = New Point(235, 32)
+    loc_1_of_4 = New Point(1, 32) : loc_2_of_4 = New Point(93, 32) : loc_3_of_4 = New Point(185, 32) : loc_4_of_4 = New Point(277, 32)
+    LocationTable = New Point()() {New Point() {loc_1_of_1}, New Point() {loc_1_of_2, loc_2_of_2}, _
+                                   New Point() {loc_1_of_3, loc_2_of_3, loc_3_of_3}, New Point() {loc_1_of_4, loc_2_of_4, loc_3_of_4, loc_4_of_4}}
+  End Sub
+
   Protected Sub AddButtons(ByVal ButtonList As IList)
 
     Dim btnPic As PictureBox

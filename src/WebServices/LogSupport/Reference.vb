@@ -325,6 +325,10 @@ Namespace WebServices.LogSupport
     End Class
     
     '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub SendLogSupportEmailCompletedEventHandler(ByVal sender As Object, ByVal e As SendLogSupportEmailCompletedEventArgs)
+    
+    '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -352,6 +356,10 @@ Namespace WebServices.LogSupport
             End Get
         End Property
     End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub SendLogSupportPackageCompletedEventHandler(ByVal sender As Object, ByVal e As SendLogSupportPackageCompletedEventArgs)
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433"),  _

@@ -1,0 +1,31 @@
+#!/bin/bash
+# Builds everything (program, stand-ins, tests) into bin/ and runs the tests under Mono and Xvfb.
+# Installs what is missing first. "./build.sh --no-tests" only builds.
+set -e
+cd "$(dirname "$0")"
+need=()
+command -v mono >/dev/null || need+=(mono-complete)
+command -v xvfb-run >/dev/null || need+=(xvfb xauth)
+command -v gcc >/dev/null || need+=(gcc)
+command -v socat >/dev/null || need+=(socat)
+python3 -c "import pyftpdlib" 2>/dev/null || need+=(python3-pyftpdlib)
+if [ ${#need[@]} -gt 0 ]; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
+fi
+command -v dotnet >/dev/null || { echo "the .NET SDK (dotnet) is required" >&2; exit 1; }
+dotnet build -nologo -v q tests/DD4.Tests/DD4.Tests.vbproj
+dotnet build -nologo -v q stubs/server/Server.vbproj
+bash stubs/native/build.sh bin
+[ "$1" = "--no-tests" ] && exit 0
+export MONO_IOMAP=all
+export MONO_REGISTRY_PATH=$(mktemp -d)
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+set +e
+xvfb-run -a mono "$runner" bin/DD4.Tests.dll -xml bin/results.xml -noshadow
+rc=$?
+python3 - <<'PY'
+import xml.etree.ElementTree as ET
+a = ET.parse('bin/results.xml').getroot().find('assembly')
+print(f"{int(a.get('passed'))} passed, {int(a.get('failed'))+int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
+PY
+exit $rc

@@ -1,0 +1,120 @@
+' Stand-in for Infragistics.Win.UltraWinToolTip (Infragistics NetAdvantage, commercial, not available
+' here): UltraToolTipManager shows each control's UltraToolTipInfo through a Windows Forms ToolTip.
+
+Imports System.ComponentModel
+
+Namespace Infragistics.Win.UltraWinToolTip
+
+    Public Class UltraToolTipInfo
+        Private _toolTipText As String
+        Private _toolTipImage As Infragistics.Win.ToolTipImage
+        Private _toolTipTitle As String
+        Private _enabled As Infragistics.Win.DefaultableBoolean
+
+        Public Sub New()
+            Me.New("", Infragistics.Win.ToolTipImage.Default, Nothing, Infragistics.Win.DefaultableBoolean.Default)
+        End Sub
+
+        Public Sub New(ByVal toolTipText As String, ByVal toolTipImage As Infragistics.Win.ToolTipImage, ByVal toolTipTitle As String, ByVal enabled As Infragistics.Win.DefaultableBoolean)
+            _toolTipText = toolTipText
+            _toolTipImage = toolTipImage
+            _toolTipTitle = toolTipTitle
+            _enabled = enabled
+        End Sub
+
+        Public Property ToolTipText() As String
+            Get
+                Return _toolTipText
+            End Get
+            Set(ByVal value As String)
+                _toolTipText = value
+            End Set
+        End Property
+
+        Public Property ToolTipImage() As Infragistics.Win.ToolTipImage
+            Get
+                Return _toolTipImage
+            End Get
+            Set(ByVal value As Infragistics.Win.ToolTipImage)
+                _toolTipImage = value
+            End Set
+        End Property
+
+        Public Property ToolTipTitle() As String
+            Get
+                Return _toolTipTitle
+            End Get
+            Set(ByVal value As String)
+                _toolTipTitle = value
+            End Set
+        End Property
+
+        Public Property Enabled() As Infragistics.Win.DefaultableBoolean
+            Get
+                Return _enabled
+            End Get
+            Set(ByVal value As Infragistics.Win.DefaultableBoolean)
+                _enabled = value
+            End Set
+        End Property
+    End Class
+
+    Public Class UltraToolTipManager
+        Inherits Component
+
+        Private ReadOnly _toolTip As New System.Windows.Forms.ToolTip
+        Private ReadOnly _infos As New Dictionary(Of Control, UltraToolTipInfo)
+
+        Public Sub New()
+            MyBase.New()
+            _toolTip.ShowAlways = True
+            AddHandler _toolTip.Popup, AddressOf ToolTip_Popup
+        End Sub
+
+        Public Sub New(ByVal container As IContainer)
+            Me.New()
+            If container IsNot Nothing Then container.Add(Me)
+        End Sub
+
+        ''' <summary>Gives the control its tip; a disabled or empty info removes it.</summary>
+        Public Sub SetUltraToolTip(ByVal control As Control, ByVal info As UltraToolTipInfo)
+            If control Is Nothing Then Return
+            If info Is Nothing OrElse info.Enabled = Infragistics.Win.DefaultableBoolean.False OrElse String.IsNullOrEmpty(info.ToolTipText) Then
+                _infos.Remove(control)
+                _toolTip.SetToolTip(control, Nothing)
+                Return
+            End If
+            _infos(control) = info
+            _toolTip.SetToolTip(control, info.ToolTipText)
+        End Sub
+
+        Public Function GetUltraToolTip(ByVal control As Control) As UltraToolTipInfo
+            Dim info As UltraToolTipInfo = Nothing
+            If control IsNot Nothing AndAlso _infos.TryGetValue(control, info) Then Return info
+            Return Nothing
+        End Function
+
+        ''' <summary>Title and icon follow the info of the control whose tip opens.</summary>
+        Private Sub ToolTip_Popup(ByVal sender As Object, ByVal e As PopupEventArgs)
+            Dim info As UltraToolTipInfo = GetUltraToolTip(e.AssociatedControl)
+            If info Is Nothing Then Return
+            _toolTip.ToolTipTitle = If(info.ToolTipTitle, "")
+            Select Case info.ToolTipImage
+                Case Infragistics.Win.ToolTipImage.Info
+                    _toolTip.ToolTipIcon = ToolTipIcon.Info
+                Case Infragistics.Win.ToolTipImage.Warning
+                    _toolTip.ToolTipIcon = ToolTipIcon.Warning
+                Case Infragistics.Win.ToolTipImage.Error
+                    _toolTip.ToolTipIcon = ToolTipIcon.Error
+                Case Else
+                    _toolTip.ToolTipIcon = ToolTipIcon.None
+            End Select
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then _toolTip.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
+
+End Namespace
