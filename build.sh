@@ -21,7 +21,7 @@ export MONO_IOMAP=all
 export MONO_REGISTRY_PATH=$(mktemp -d)
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 set +e
-xvfb-run -a mono "$runner" bin/DD4.Tests.dll -xml bin/results.xml -noshadow
+xvfb-run -a mono "$runner" bin/DD4.Tests.dll -xml bin/results.xml -noshadow -parallel none -maxthreads 1
 rc=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET

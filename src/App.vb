@@ -584,7 +584,7 @@ Module App
         If (Buffer(EzImage.GetDeviceMemberOffset(20) - 4)) = 1 Then
             mySysInfo.Devices(Device).DD4Device = "YES"
             mySysInfo.Devices(Device).DD4TransferProtocol = Buffer(j - 4 + 1)
-            WriteToLog($"DupliDisk Device - {Device} Transfer Protocol -> {MainForm.GetTransferProtocol(Device)}")
+            WriteToLog($"DupliDisk Device - {Device} Transfer Protocol -> {MainForm.GetTransferProtocol(mySysInfo.Devices(Device).DD4TransferProtocol)}")
             MainForm.LoadDupliDiskProperties(Device)
         End If
 

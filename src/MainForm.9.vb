@@ -139,7 +139,11 @@ Partial Public Class MainForm
         RebuildSignature = Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0)) & _
                        Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(1)) & _
                        Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(2)) & _
-                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(3))
+                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(3)) & _
+                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(4)) & _
+                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(5)) & _
+                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(6)) & _
+                       Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(7))
 
         If (RebuildSignature <> "BRIRELIA") Then
 
