@@ -602,7 +602,7 @@ Module App
 
         HardwareProperty.SerialNumber = ""
         HardwareProperty.BiosRev = "N\A"
-        If GetDriveInfo("SourceDrive", "Status") = "Valid" Then
+        If GetDeviceRegistryValue("SourceDrive", "Status") = "Valid" Then
             HardwareProperty.SourceID = GetDeviceRegistryValue("SourceDrive", "Device ID")
             HardwareProperty.SourceDriveSerial = mySysInfo.Devices(sourceDevice).SerialId
             HardwareProperty.SourceDriveCapacity = GetDeviceRegistryValue("SourceDrive", "Capacity")
@@ -616,7 +616,7 @@ Module App
 
         ' The source serial always comes from slot 0, whatever the registry status.
         HardwareProperty.SourceDriveSerial = mySysInfo.Devices(sourceDevice).SerialId
-        If GetDriveInfo("TargetDrive", "Status") = "Valid" Then
+        If GetDeviceRegistryValue("TargetDrive", "Status") = "Valid" Then
             HardwareProperty.DestDriveID = GetDeviceRegistryValue("TargetDrive", "Device ID")
             HardwareProperty.DestDriveSerial = mySysInfo.Devices(targetDevice).SerialId
             HardwareProperty.DestDriveCapacity = GetDeviceRegistryValue("TargetDrive", "Capacity")

@@ -163,8 +163,8 @@ Module Backup
 
         '== Do not write any scanning time, if not initialize yes
         If GetSwapRegValue("Initialization") <> "Valid" Then
-            If rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
-            rregistry = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Snapshot.Run", "None")
             rregistry.Close()
             Exit Sub
@@ -185,8 +185,8 @@ Module Backup
             scanres = current.AddHours(refreq)
 
             '===== 1. Write new date for next time run
-            If rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
-            rregistry = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             ' FormatDateTime uses the general date format of the current culture, so whatever
             ' reads this value must parse it with the same culture.
             rregistry.SetValue("Next.Snapshot.Run", FormatDateTime(scanres))
@@ -209,13 +209,13 @@ Module Backup
         Dim current As DateTime, scanres As DateTime
 
         current = DateAndTime.Now                    '// Current date
-        current.AddMinutes(-current.Minute) '// always go to hour boundary
-        current.AddSeconds(-current.Second)
+        current = current.AddMinutes(-current.Minute) '// always go to hour boundary
+        current = current.AddSeconds(-current.Second)
 
         '== Do not write any scanning time, if not initialize yes
         If GetSwapRegValue("Initialization") <> "Valid" Then
-            If rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
-            rregistry = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Image.Run", "None")
             rregistry.Close()
             Exit Sub
@@ -243,8 +243,8 @@ Module Backup
             End Select
 
             '===== 1. Write new date for next time run
-            If rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
-            rregistry = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
+            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Image.Run", FormatDateTime(scanres))
             rregistry.Close()
 

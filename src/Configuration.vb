@@ -314,7 +314,7 @@ Module Configuration
         End If
 
 
-        MyKey = MyKey.OpenSubKey("Software\DPS\DupliDisk-4\\" & Device, True)
+        MyKey = MyKey.OpenSubKey("Software\DPS\DupliDisk-4\" & Device, True)
         If MyKey Is Nothing Then Return ""
         keyvalue = MyKey.GetValue(Name)
 
@@ -556,12 +556,12 @@ Module Configuration
         MyKey = Registry.LocalMachine
         PrefKey = Registry.LocalMachine
 
-        If MyKey.OpenSubKey("Software\DPS\DupliDisk-4\\Prefernces", False) Is Nothing Then
+        If MyKey.OpenSubKey("Software\DPS\DupliDisk-4\Prefernces", False) Is Nothing Then
             MyKey = MyKey.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             MyKey.CreateSubKey("Prefernces")
 
         End If
-        PrefKey = PrefKey.OpenSubKey("Software\DPS\DupliDisk-4\\Prefernces", True)
+        PrefKey = PrefKey.OpenSubKey("Software\DPS\DupliDisk-4\Prefernces", True)
 
         If MainForm.CheckBoxLoadAtStartup.CheckState = CheckState.Checked Then
 

@@ -517,6 +517,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ResetDupliDiskControlBorder(ByRef DupliDisk As PictureBox)
+        ' A border change remakes the window, which reports a leave while the pointer is still over it.
+        If DupliDisk.ClientRectangle.Contains(DupliDisk.PointToClient(Control.MousePosition)) Then Return
         DupliDisk.BorderStyle = BorderStyle.None
     End Sub
 
@@ -525,9 +527,9 @@ Partial Public Class MainForm
         If (btnSourceDisk.Text = String.Empty) OrElse _
             (btnDestinationDisk.Text = String.Empty) OrElse _
             (PanelCopyDrive_AreSameDrivesSelected() = True) Then
-            SetArrows("True", "False", "False", "Duplicattor_3")
+            SetArrows("True", "False", "False", "Duplicate Drives")
         Else
-            SetArrows("True", "False", "True", "Duplicattor_3")
+            SetArrows("True", "False", "True", "Duplicate Drives")
         End If
 
     End Sub

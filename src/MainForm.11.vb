@@ -110,9 +110,9 @@ Partial Public Class MainForm
                     LoadHistoryPanel()
                 End If
 
+            Else
+                NotefyUserWithTypeOfError("Disk Copy", e.Result)
             End If
-        Else
-            NotefyUserWithTypeOfError("Disk Copy", e.Result)
         End If
 
     End Sub

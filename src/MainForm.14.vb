@@ -28,6 +28,8 @@ Partial Public Class MainForm
     Private Sub uxplbarNavigationBar_ActiveGroupChanged(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinExplorerBar.GroupEventArgs) Handles uxplbarNavigationBar.ActiveGroupChanged
 
         Dim strKey As String = e.Group.Key
+        ' The Rebuild group's text follows the active unit (discovery leaves the last unit's text).
+        uxplbarNavigationBar.Groups("Rebuild").Text = If(mySysInfo.Devices(ActiveDupliDisk).DupliInfo.ProductType = "Duplicator", "Duplicate", "Rebuild")
         '|----------------------------------------------------------------------------------------
         '|   Group Selection for Rebuild
         '|----------------------------------------------------------------------------------------

@@ -223,6 +223,7 @@ Partial Public Class MainForm
         Else
             ChBEnableApplicationLogs.Checked = False
         End If
+        ChBEnableEzImageDllLogs.Checked = (GetDeviceRegistryValue("Prefernces", "Log EzImage Dll Data") = "Yes")
 
         ' The radio is checked only for exactly "9600"; any other stored rate clears it.
         If GetDeviceRegistryValue("Prefernces", "Serial Port Baud Rate") = "9600" Then
@@ -655,7 +656,7 @@ Partial Public Class MainForm
         ' Writes go under HKLM and need write access there. Any failure is swallowed, leaving the
         ' previous value in place.
         Try
-            reg = reg.OpenSubKey("Software\DPS\DupliDisk-4\\email.Notification", True)
+            reg = reg.OpenSubKey("Software\DPS\DupliDisk-4\email.Notification", True)
 
             Select Case mySysInfo.Email.Frequency
                 Case "Once"

@@ -26,7 +26,7 @@ Partial Public Class MainForm
             ' The first OpenSubKey only checks that the product key exists. If the
             ' email.Notification subkey is missing, this returns Nothing and the next call throws.
             ' The Catch below then swallows it, so no value is written and the caller is not told.
-            yourkey = yourkey.OpenSubKey("Software\DPS\DupliDisk-4\\email.Notification", True)
+            yourkey = yourkey.OpenSubKey("Software\DPS\DupliDisk-4\email.Notification", True)
 
             ' Each value is written only when it differs from "Any Time". A missing value compares
             ' as different, so it gets created.
@@ -161,7 +161,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub mmuDupliFirmwareUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Private Sub mmuDupliFirmwareUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Dim ctlSender As ToolStripMenuItem
 
@@ -175,7 +175,7 @@ Partial Public Class MainForm
         ModuleFuncs.SetArrows("True", "False", "True", "Firmware - Location Selector")
         ViewPanel(PanelFrimWareUpgrade)
     End Sub
-    Private Sub mmuDupliFirmwareUpgrade_Click_Tools(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Private Sub mmuDupliFirmwareUpgrade_Click_Tools(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim ctlSender As MenuItem
 
         sender.GetType()
@@ -433,6 +433,8 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Me.Hide()
+        ' Closing the window only hides it; File > Exit and the tray's Exit end the program.
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
     End Sub
 
     Sub ViewPanel(ByVal CurrentPanel As System.Windows.Forms.Panel)

@@ -146,7 +146,7 @@ Partial Public Class MainForm
     '' represent the raidure unit index that will be handle by this
     '' specific sub menu piece
 
-    Public Sub mnuDupliLogsMenager_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuDupliLogsMenager_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Tray submenus are ToolStripMenuItem, while the _Tools handlers serve the menu bar and
         ' cast to MenuItem. Each item's Tag holds the unit index, and a sender of the other type
         ' makes the CType throw.
@@ -158,7 +158,7 @@ Partial Public Class MainForm
         ' Routines that read ActiveDupliDisk act on this unit after this point.
         ActiveDupliDisk = CType(MySender.Tag, Integer)
     End Sub
-    Public Sub mnuFactoryDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuFactoryDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim MySender As ToolStripMenuItem
         Dim Index As Byte
         sender.GetType()
@@ -171,7 +171,7 @@ Partial Public Class MainForm
         RestoreFactorySetting(Index, 1)
 
     End Sub
-    Public Sub mnuFactoryDefault_Click_Tools(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuFactoryDefault_Click_Tools(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim MySender As MenuItem
         Dim Index As Byte
         sender.GetType()

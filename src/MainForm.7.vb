@@ -74,7 +74,7 @@ Partial Public Class MainForm
 
         SetToolTip(Duplicator1_2_TargetDrive1, ToolTipStr)
 
-        ToolTipStr = mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(1).Model_Number & vbCrLf & "Capacity - " & mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(1).CapacityGB
+        ToolTipStr = mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(2).Model_Number & vbCrLf & "Capacity - " & mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(2).CapacityGB
 
         SetToolTip(Duplicator1_2_TargetDrive2, ToolTipStr)
 
@@ -374,7 +374,6 @@ Partial Public Class MainForm
 
         If mySysInfo.Devices(Device).DupliInfo.RebuildErrors.Source = 1 Then
             RW(0) = "Writing"
-        Else
             RW(1) = "Reading"
         End If
 

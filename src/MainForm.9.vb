@@ -455,7 +455,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Public Sub mnuScanChannel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuScanChannel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim Item As System.Windows.Forms.ToolStripMenuItem
         Dim Buffer(512) As Byte
         Dim Result As Integer
@@ -476,7 +476,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Public Sub mnuViewChannelLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuViewChannelLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim Item As System.Windows.Forms.ToolStripMenuItem
 
 
@@ -510,7 +510,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Public Sub mnuClearChannelLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mnuClearChannelLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim Item As System.Windows.Forms.ToolStripMenuItem
         Dim Buffer(512) As Byte
         Dim Result As Integer
@@ -519,11 +519,13 @@ Partial Public Class MainForm
         Channel = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
-        Select Case Item.Tag
+        ' The Tag reads "<device> <channel>", as for the view item.
+        Dim Splits() As String = Item.Tag.ToString().Split(" "c)
+        Select Case Splits(1)
             Case "Primary"
-                Result = SendDD4Command(Channel, 0, CommandSet.CLEAR_LOGS, 0, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 0, Buffer(0))
             Case "Mirrored"
-                Result = SendDD4Command(Channel, 0, CommandSet.CLEAR_LOGS, 1, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 1, Buffer(0))
         End Select
         If (Result <> 0) Then
         End If
@@ -536,7 +538,7 @@ Partial Public Class MainForm
             Return "YES"
         End If
     End Function
-    Public Sub mmuRebuildChannel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mmuFirmwareUpgrade.Click
+    Public Sub mmuRebuildChannel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim Item As System.Windows.Forms.ToolStripMenuItem
 
         Dim Channel As Char

@@ -682,11 +682,11 @@ Module ModuleFuncs
         DeviceRegistry = Microsoft.Win32.Registry.LocalMachine
         ' The key is opened read-only first, so a missing key returns False before the writable
         ' open below.
-        If BaseKey.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", False) Is Nothing Then
+        If BaseKey.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", False) Is Nothing Then
             Return False
         End If
 
-        DeviceRegistry = DeviceRegistry.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", True)
+        DeviceRegistry = DeviceRegistry.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", True)
         Dim TestKey As Object = DeviceRegistry.GetValue("Email.Configuration")
         ' Only the exact value "Valid" counts as configured.
         If TestKey = "Valid" Then

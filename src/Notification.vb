@@ -169,12 +169,12 @@ ShowDialog:
 
         ' Creates the Email.Notification subkey when it is absent. The parent key must already
         ' exist, and the process needs write access to HKEY_LOCAL_MACHINE.
-        If hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", False) Is Nothing Then
+        If hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", False) Is Nothing Then
             hklmRegKey = hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             hklmRegKey.CreateSubKey("Email.Notification")
         End If
 
-        emailRegistryKey = emailRegistryKey.OpenSubKey("Software\DPS\DupliDisk-4\\Email.Notification", True)
+        emailRegistryKey = emailRegistryKey.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", True)
 
         emailRegistryKey.SetValue("From.Email.Address", setupEmailForm.txtFromAddress.Text)
         emailRegistryKey.SetValue("To.Email.Address", setupEmailForm.txtToAddress.Text)

@@ -1,5 +1,3 @@
-Imports SOLROTIA.Update
-
 Partial Module Updates
 
   ''' <summary>

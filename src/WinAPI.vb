@@ -28,6 +28,8 @@ Module WinAPI
         End Try
         IO.File.WriteAllText(InstanceFile, CStr(Process.GetCurrentProcess.Id))
         m_InstanceWatcher = New IO.FileSystemWatcher(IO.Path.GetTempPath(), Application.ProductName & ".activate")
+        ' The events are raised on the main form's thread; MainForm names that thread's instance.
+        m_InstanceWatcher.SynchronizingObject = MainForm
         AddHandler m_InstanceWatcher.Created, AddressOf ShowThisInstance
         AddHandler m_InstanceWatcher.Changed, AddressOf ShowThisInstance
         m_InstanceWatcher.EnableRaisingEvents = True
@@ -39,7 +41,9 @@ Module WinAPI
     End Sub
 
     Private Sub ShowThisInstance(ByVal sender As Object, ByVal e As IO.FileSystemEventArgs)
-        If MainForm.IsHandleCreated Then MainForm.BeginInvoke(New Action(Sub() ActivateWindow(MainForm.Handle)))
+        WriteToLog("Another start asked this instance to show itself at " & Now)
+        MainForm.Show()
+        ActivateWindow(MainForm.Handle)
     End Sub
 
     ''' <summary>

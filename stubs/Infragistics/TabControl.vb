@@ -289,6 +289,12 @@ Namespace Infragistics.Win.UltraWinTabControl
                 Next
                 If wasSelected IsNot Nothing AndAlso TabPages.Contains(wasSelected) Then
                     MyBase.SelectedTab = wasSelected
+                ElseIf wasSelected IsNot Nothing AndAlso TabPages.Count > 0 Then
+                    ' The shown tab was hidden: the next visible one is picked and its page shown
+                    ' (Windows Forms keeps the index but does not show the page now under it).
+                    Dim index As Integer = Math.Max(0, Math.Min(SelectedIndex, TabPages.Count - 1))
+                    MyBase.SelectedIndex = -1
+                    MyBase.SelectedIndex = index
                 End If
             Finally
                 _syncing = False

@@ -80,12 +80,17 @@ Namespace Infragistics.Win.UltraWinToolTip
         Public Sub SetUltraToolTip(ByVal control As Control, ByVal info As UltraToolTipInfo)
             If control Is Nothing Then Return
             If info Is Nothing OrElse info.Enabled = Infragistics.Win.DefaultableBoolean.False OrElse String.IsNullOrEmpty(info.ToolTipText) Then
-                _infos.Remove(control)
+                If _infos.Remove(control) Then RemoveHandler control.MouseDown, AddressOf Control_MouseDown
                 _toolTip.SetToolTip(control, Nothing)
                 Return
             End If
+            Dim previous As UltraToolTipInfo = Nothing
+            If Not _infos.TryGetValue(control, previous) Then AddHandler control.MouseDown, AddressOf Control_MouseDown
             _infos(control) = info
-            _toolTip.SetToolTip(control, info.ToolTipText)
+            ' The program refreshes its tips every second: the same text again leaves a tip that is up alone.
+            If previous Is Nothing OrElse previous.ToolTipText <> info.ToolTipText Then
+                _toolTip.SetToolTip(control, info.ToolTipText)
+            End If
         End Sub
 
         Public Function GetUltraToolTip(ByVal control As Control) As UltraToolTipInfo
@@ -94,12 +99,43 @@ Namespace Infragistics.Win.UltraWinToolTip
             Return Nothing
         End Function
 
+        ''' <summary>A click closes the tip (the click may bring up another panel over the control).</summary>
+        Private Sub Control_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            _toolTip.Hide(DirectCast(sender, Control))
+        End Sub
+
+        ''' <summary>True when the topmost control under the mouse pointer is the control or one of its children.</summary>
+        Private Shared Function IsUnderPointer(ByVal control As Control) As Boolean
+            If control Is Nothing OrElse Not control.Visible Then Return False
+            Dim top As Control = control.TopLevelControl
+            If top Is Nothing Then Return True
+            Dim current As Control = top
+            Do
+                Dim p As Point = current.PointToClient(System.Windows.Forms.Control.MousePosition)
+                Dim child As Control = current.GetChildAtPoint(p, GetChildAtPointSkip.Invisible)
+                If child Is Nothing Then Exit Do
+                current = child
+            Loop
+            While current IsNot Nothing
+                If current Is control Then Return True
+                current = current.Parent
+            End While
+            Return False
+        End Function
+
         ''' <summary>Title and icon follow the info of the control whose tip opens.</summary>
         Private Sub ToolTip_Popup(ByVal sender As Object, ByVal e As PopupEventArgs)
             Dim info As UltraToolTipInfo = GetUltraToolTip(e.AssociatedControl)
             If info Is Nothing Then Return
+            If Not IsUnderPointer(e.AssociatedControl) Then
+                ' Another panel was brought over the control meanwhile: no tip.
+                e.Cancel = True
+                Return
+            End If
             _toolTip.ToolTipTitle = If(info.ToolTipTitle, "")
-            Select Case info.ToolTipImage
+            ' As in Windows Forms, the icon goes with a title only.
+            Dim image As Infragistics.Win.ToolTipImage = If(_toolTip.ToolTipTitle = "", Infragistics.Win.ToolTipImage.None, info.ToolTipImage)
+            Select Case image
                 Case Infragistics.Win.ToolTipImage.Info
                     _toolTip.ToolTipIcon = ToolTipIcon.Info
                 Case Infragistics.Win.ToolTipImage.Warning

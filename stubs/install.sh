@@ -1,0 +1,49 @@
+#!/bin/sh
+# Stand-in for the product's installer, which is not part of this program: leaves on this machine
+# what the installer leaves for the program (registry values, files), for a run of bin/DD4.exe
+# under Mono with the device stand-in (stubs/native, units file in DD4_UNITS or stubs/units.txt).
+# Usage: stubs/install.sh REGISTRY_FOLDER DATA_FOLDER
+#   REGISTRY_FOLDER: Mono's file registry (MONO_REGISTRY_PATH); DATA_FOLDER: the device stand-in's
+#   data folder (DD4_DATA). Each step below is one thing the installer leaves.
+set -e
+reg="${1:?usage: install.sh REGISTRY_FOLDER DATA_FOLDER}"
+mkdir -p "$2"
+data="$(cd "$2" && pwd)"
+units="${DD4_UNITS:-$(dirname "$0")/units.txt}"
+
+# regval KEY NAME VALUE: sets a string value under HKEY_LOCAL_MACHINE\KEY in Mono's file registry
+# (<reg>/LocalMachine/<key path in lower case>/values.xml, the form Mono itself writes).
+regval() {
+  dir="$reg/LocalMachine/$(printf '%s' "$1" | tr 'A-Z\\' 'a-z/')"
+  mkdir -p "$dir"
+  [ -f "$dir/values.xml" ] || printf '<values>\n</values>\n' > "$dir/values.xml"
+  v=$(printf '%s' "$3" | sed 's/&/\&amp;/g; s/</\&lt;/g; s/>/\&gt;/g; s/"/\&quot;/g')
+  awk -v n="<value name=\"$2\"" -v line="<value name=\"$2\" type=\"string\">$v</value>" '
+    index($0, n) == 1 { skip = 1 }
+    skip { if (index($0, "</value>")) skip = 0; next }
+    $0 == "</values>" { print line }
+    { print }' "$dir/values.xml" > "$dir/values.xml.new"
+  mv "$dir/values.xml.new" "$dir/values.xml"
+}
+
+# The simulated disks in the units file, numbered as the device stand-in numbers them: the system
+# disk is the swap source; the swap disk's volume (its first letter, Z when the file has no swap
+# disk) is a folder of the data folder, as the device stand-in maps "Z:\".
+source_index=$(awk '$1 ~ /^(disk|raid1|duplicator|ezcopy)$/ { if ($1 == "disk" && / system( |$)/) { print n; exit } n++ }' "$units")
+swap_letter=$(awk '$1 == "disk" && / swap( |$)/ && match($0, / letters=[A-Za-z]/) { print toupper(substr($0, RSTART + 9, 1)); exit }' "$units")
+swap_volume="$data/drive-${swap_letter:-Z}/"
+mkdir -p "$swap_volume"
+
+# The EzBackup swap drives: the source disk and the swap drive that quick backups write to
+# (Software\DPS\EzBackup\Swap\SourceDrive and \TargetDrive). Mono cannot open a drive letter, so
+# the target's "Drive Letter" is the folder that stands for the swap drive's volume.
+regval 'Software\DPS\EzBackup\Swap\SourceDrive' 'OsIndex' "${source_index:-0}"
+regval 'Software\DPS\EzBackup\Swap\SourceDrive' 'Status' 'Valid'
+regval 'Software\DPS\EzBackup\Swap\TargetDrive' 'Drive Letter' "$swap_volume"
+regval 'Software\DPS\EzBackup\Swap\TargetDrive' 'Status' 'Valid'
+
+# The program's key with the swap drives set up and the default backup schedule
+# (as App.vb SetImageAndSnopShotDefaultSetting words it).
+regval 'Software\DPS\DupliDisk-4' 'Initialization' 'Valid'
+regval 'Software\DPS\DupliDisk-4' 'Schedule.Image' 'Weekly Every Sunday at 5:00 PM'
+regval 'Software\DPS\DupliDisk-4' 'Schedule.Snapshot' 'Every 1 Hour'
