@@ -8,7 +8,7 @@ command -v mono >/dev/null || need+=(mono-complete)
 command -v xvfb-run >/dev/null || need+=(xvfb xauth)
 command -v gcc >/dev/null || need+=(gcc)
 command -v socat >/dev/null || need+=(socat)
-python3 -c "import pyftpdlib" 2>/dev/null || need+=(python3-pyftpdlib)
+/usr/bin/python3 -c "import pyftpdlib" 2>/dev/null || need+=(python3-pyftpdlib)
 if [ ${#need[@]} -gt 0 ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
 fi
@@ -16,6 +16,10 @@ command -v dotnet >/dev/null || { echo "the .NET SDK (dotnet) is required" >&2; 
 dotnet build -nologo -v q tests/DD4.Tests/DD4.Tests.vbproj
 dotnet build -nologo -v q stubs/server/Server.vbproj
 bash stubs/native/build.sh bin
+# Mono starts no child process in a working directory written with a trailing backslash, as the
+# program writes its own folder (m_AppPath): that name is a link to the folder.
+ln -sfn bin 'bin\'
+dotnet build -nologo -v q stubs/serial/SerialUnit.vbproj
 [ "$1" = "--no-tests" ] && exit 0
 export MONO_IOMAP=all
 export MONO_REGISTRY_PATH=$(mktemp -d)

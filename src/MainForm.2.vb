@@ -428,6 +428,7 @@ Partial Public Class MainForm
         ' Loop through each device connected to that controller
 
         PanelDupliDisks.Controls.Clear()
+        MenuItemTools.MenuItems.Clear()
 
         ' Devices is zero-based while the loop counts from 1, hence Device - 1 throughout; the
         ' index is passed as a Byte, so only indexes up to 255 convert.

@@ -27,8 +27,6 @@ Partial Public Class MainForm
         ' ReDim gives slots 0 to 2 and drops any LED boxes stored for this device before. Slots 0
         ' and 1 are filled below; the status LED is kept in StatusLed instead.
         ReDim Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.ChannelsLed(2)
-        ' Clearing here means the Tools menu holds only the entries added by the most recent call.
-        MenuItemTools.MenuItems.Clear()
         Try
             ' Add Device Name and Device ID
             MainPanel.Name = "Device" & Device

@@ -345,6 +345,7 @@ Partial Public Class MainForm
             mySysInfo.Devices(Device).DupliInfo.Configuration.HostUnit.Valid = "NO"
             mySysInfo.Devices(Device).DupliInfo.Configuration.Start.Valid = "NO"
             mySysInfo.Devices(Device).DupliInfo.Configuration.Buzzer.Valid = "NO"
+            mySysInfo.Devices(Device).DupliInfo.Configuration.Duplicator.Valid = "NO"
             UpdateStartupOptions(Device)
             UpdateGeneralInfo(Device)
             LoadStartupValues()
@@ -352,6 +353,7 @@ Partial Public Class MainForm
             LoadHostUnitValues()
             LoadRaidUnitValues()
             LoadChannelsValues()
+            LoadDuplicatorSettingValues()
         Else
             EzbMsgBox("Setting Factrory Default Setting Failed.", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Configuration Setting")
             Exit Sub

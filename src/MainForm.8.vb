@@ -210,8 +210,8 @@ Partial Public Class MainForm
 
         'Load Channel Info for each Channels
         Dim myCount, Count As Integer
-        ' Only entries 0 and 1 are given controls above, so MaxChennels must not exceed 2.
-        For myCount = 1 To mySysInfo.Devices(device).DupliInfo.MaxChennels
+        ' Only entries 0 and 1 are given controls above, so a third channel is not shown.
+        For myCount = 1 To Math.Min(mySysInfo.Devices(device).DupliInfo.MaxChennels, 2)
             mySysInfo.Devices(device).DupliInfo.ChannelsTab(myCount - 1).AutoScanControl.Items.Clear()
             ' Each array has three slots (ReDim to 2), and this loop stops at Length - 1. Only
             ' "Disable" and "Enable" are added, so the stored AutoScan and Interrupt values must

@@ -6,7 +6,8 @@
  * for its contents. Every unit keeps its configuration buffer (saved beside those files, so a
  * saved setting is what the next read returns), and the library builds its array, rebuild status,
  * rebuild error log and channel logs from the unit's state. A rebuild or duplication runs by the
- * wall clock and really copies the channel files; disk copy and image backup really copy files.
+ * wall clock (each unit's rebuild_seconds, or $DD4_REBUILD_SECONDS when set) and really copies the
+ * channel files; disk copy and image backup really copy files.
  *
  * The member offsets handed out by the Get*MemberOffset functions are this stand-in's own layout,
  * chosen so that what the program decodes is what it saves (see the layout notes below).
@@ -40,8 +41,9 @@ enum {
     ERR_UTIL_PLOG_EMPTY = 23, ERR_UTIL_TARGET_DEVICE_CAP_TOOSMALL = 32,
     ERR_UTIL_MIRROR_HARDWARE_NOT_PRESENT = 33, ERR_UTIL_INVALID_FW_IMAGE_SIZE = 44
 };
-/* EzImageStatus (Global_Enums.vb), for disk copy. */
-enum { ST_TARGET_SMALL = 6, ST_ABORTED = 7, ST_SAME_HANDLE = 8, ST_BAD_SOURCE = 9, ST_BAD_BACKUP = 10,
+/* Disk copy: EzImageStatus.DuplicationComletedSuccesfully (Global_Enums.vb) on success; a failure
+ * is one of the error codes that the program words for it (ModuleFuncs.vb GetErrorMessage). */
+enum { ST_TARGET_SMALL = 4, ST_ABORTED = 18, ST_SAME_HANDLE = 1, ST_BAD_SOURCE = 12, ST_BAD_BACKUP = 11,
        ST_DUPLICATION_DONE = 21 };
 /* EzImageErrorCodes (EzImage.vb), for image backup. */
 enum { IMG_OK = 0, IMG_ERR_OPEN = 2, IMG_ERR_CREATE = 7, IMG_BAD_SOURCE = 12, IMG_ABORTED = 18 };
@@ -169,7 +171,7 @@ typedef struct {
     int rebuild_seconds, errors_cfg;
     int rb_state, rb_sub, rb_cmd, rb_src, rb_parts, rb_pct, identical, buzzer;
     unsigned rb_targets;
-    double rb_start;
+    double rb_start, rb_secs;
     uint64_t rb_done, rb_total;
     int errlog_valid;
     unsigned char errlog[4097];
@@ -476,7 +478,7 @@ static void default_config(const Dev *d, unsigned char *b)
     put16(b, S + 14, 3);       /* host retries */
     b[S + 16] = 1; b[S + 18] = 1; b[S + 19] = 1; b[S + 20] = 1; b[S + 27] = 1;
     b[S + 32] = 1;             /* EzCopy target channel */
-    b[CFG_DUPTYPE] = d->kind == KIND_DUPLICATOR ? 1 : 0;
+    b[CFG_DUPTYPE] = 0;        /* the program's first style: one source onto the other channels */
     for (int c = 0; c < MAXCH; c++) {
         int o = CFG_CHANNEL + 32 * c;
         put16(b, o + 0, 1); put16(b, o + 2, 30); put16(b, o + 4, 10); put16(b, o + 6, 5);
@@ -614,7 +616,8 @@ static void channel_log(Channel *ch, int event, int reg, uint64_t lba, unsigned 
 }
 
 /* The rebuild error log: valid, request, source, targets, count at 5..6, 16-byte records from 10
- * (direction 0 read / 1 write, error type, error register, LBA, blocks). */
+ * (channel: the source for a read error, a target for a write error; error type, error register,
+ * LBA, blocks). */
 static void write_error_log(Dev *d)
 {
     unsigned char *b = d->errlog;
@@ -626,13 +629,13 @@ static void write_error_log(Dev *d)
     for (int k = 0; k < n; k++) {
         unsigned char *r = b + 10 + 16 * k;
         uint64_t lba = total * (uint64_t)(k + 1) / (uint64_t)(n + 1);
-        r[0] = k % 2;            /* reading the source, writing a target */
+        int c = k % 2 ? -1 : d->rb_src; /* reading the source, writing a target */
+        for (int t = 0; c < 0 && t < d->nch; t++) if (d->rb_targets & (1u << t)) c = t;
+        r[0] = (unsigned char)c;
         r[1] = k % 2 ? 1 : 9;    /* Time_Out_Error, Bad_Status */
         r[2] = 0x40;             /* uncorrectable data */
         put64(r, 3, lba);
         r[11] = 8;
-        int c = k % 2 ? -1 : d->rb_src;
-        for (int t = 0; c < 0 && t < d->nch; t++) if (d->rb_targets & (1u << t)) c = t;
         channel_log(&d->ch[c], r[1], r[2], lba, 8);
     }
     d->errlog_valid = 1;
@@ -660,7 +663,7 @@ static void finish_run(Dev *d, int sub)
 static void advance(Dev *d)
 {
     if (d->rb_state != RBS_RUNNING) return;
-    double secs = d->rebuild_seconds > 0 ? d->rebuild_seconds : 1;
+    double secs = d->rb_secs > 0 ? d->rb_secs : 1;
     double f = (now() - d->rb_start) / secs;
     if (f > 1) f = 1;
     uint64_t upto = (uint64_t)(d->rb_total * f);
@@ -680,7 +683,7 @@ static int start_run(Dev *d, int cmd)
     if (d->kind == KIND_RAID1) {
         targets = 1u << (src == 0 ? 1 : 0);
     } else {
-        int want = d->kind == KIND_DUPLICATOR ? d->config[CFG_DUPTYPE] + 1 : 1;
+        int want = d->kind == KIND_DUPLICATOR ? d->nch - 1 : 1;
         for (int c = 1; c < d->nch && want > 0; c++)
             if (d->ch[c].state != CH_MISSING) { targets |= 1u << c; want--; }
     }
@@ -697,6 +700,8 @@ static int start_run(Dev *d, int cmd)
     d->rb_total = size; d->rb_done = 0; d->rb_pct = 0;
     d->rb_parts = d->partitions > 0 ? d->partitions : 1;
     d->rb_start = now();
+    const char *e = getenv("DD4_REBUILD_SECONDS"); /* a run's length for all units (tests) */
+    d->rb_secs = e && *e ? atof(e) : d->rebuild_seconds;
     d->rb_state = RBS_RUNNING;
     d->rb_sub = 0;
     d->identical = 0;
