@@ -23,9 +23,10 @@ dotnet build -nologo -v q stubs/serial/SerialUnit.vbproj
 [ "$1" = "--no-tests" ] && exit 0
 export MONO_IOMAP=all
 export MONO_REGISTRY_PATH=$(mktemp -d)
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+# The runner runs from bin/, so the program's own folder (Application.StartupPath) is bin/.
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit* bin/
 set +e
-xvfb-run -a mono "$runner" bin/DD4.Tests.dll -xml bin/results.xml -noshadow -parallel none -maxthreads 1
+xvfb-run -a mono bin/xunit.console.exe bin/DD4.Tests.dll -xml bin/results.xml -noshadow -parallel none -maxthreads 1
 rc=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET

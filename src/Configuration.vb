@@ -275,7 +275,7 @@ Module Configuration
 
         End If
 
-        MyKey = MyKey.OpenSubKey("Software\DPS\DupliDisk-4\\" & Device, True)
+        MyKey = MyKey.OpenSubKey("Software\DPS\DupliDisk-4\" & Device, True)
 
         MyKey.SetValue("Device ID", mySysInfo.Devices(Drive).productid)
         MyKey.SetValue("Guid", mySysInfo.Devices(Drive).GUID)
