@@ -23,4 +23,23 @@ Public Class StartupTests
         TestApp.Main.Show()
     End Sub
 
+    ' J16: Help > About lists the program and the device library's components with their
+    ' versions; the tray's About shows the program's version.
+    <Fact>
+    Public Sub AboutListsTheComponentVersions()
+        TestApp.Start()
+        TestApp.Main.mnuAboutApp.PerformClick()
+        Dim names As New List(Of String)
+        For Each row As DataRowView In TestApp.Main.cmbModuleVersions.Items
+            names.Add(row("Name") & " " & row("Version"))
+        Next
+        Assert.Equal("Application " & App.VersionString(), names(0))
+        Assert.StartsWith("EzImage.dll ", names(1))
+        TestApp.Messages.Clear()
+        App.mNotify.ContextMenu.MenuItems(2).PerformClick()
+        TestApp.Pump(5, Function() TestApp.Messages.Count > 0)
+        Assert.StartsWith("EzRaid Application v." & App.VersionString(), TestApp.Messages(0))
+        TestApp.Main.LoadHomePanel()
+    End Sub
+
 End Class

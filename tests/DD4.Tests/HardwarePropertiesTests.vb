@@ -1,0 +1,71 @@
+' J18, View > Hardware Properties: the source and target drives that the program registered (their
+' status, ID and capacity in the registry) with the serial numbers of the discovered disks; "N\A"
+' for a drive not registered. (Tools > Swap Drive > Properties is offered only with a swap device,
+' which the default units leave out, as it would count as a licensed unit.)
+Public Class HardwarePropertiesTests
+    Implements IDisposable
+
+    Private Const PROGRAM_KEY As String = "Software\DPS\DupliDisk-4\"
+    Private ReadOnly seeded As New List(Of Tuple(Of String, String, Object))
+
+    Public Sub New()
+        TestApp.Start()
+    End Sub
+
+    ' Puts back every registry value that the test set and the properties read from them.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each s As Tuple(Of String, String, Object) In Enumerable.Reverse(seeded)
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(s.Item1)
+                If s.Item3 Is Nothing Then key.DeleteValue(s.Item2, False) Else key.SetValue(s.Item2, s.Item3)
+            End Using
+        Next
+        App.LoadHardwareProperty()
+        TestApp.Main.LoadHomePanel()
+    End Sub
+
+    Private Sub Seed(ByVal keyName As String, ByVal name As String, ByVal value As String)
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyName)
+            seeded.Add(Tuple.Create(keyName, name, key.GetValue(name)))
+            key.SetValue(name, value)
+        End Using
+    End Sub
+
+    ' What the drive registration leaves for one drive.
+    Private Sub Register(ByVal drive As String, ByVal status As String, ByVal id As String, ByVal capacity As String)
+        Seed(PROGRAM_KEY & drive, "Status", status)
+        Seed(PROGRAM_KEY & drive, "Device ID", id)
+        Seed(PROGRAM_KEY & drive, "Capacity", capacity)
+    End Sub
+
+    Private Shared Function InFront(ByVal panel As System.Windows.Forms.Panel) As Boolean
+        Return panel.Parent.Controls.GetChildIndex(panel) = 0
+    End Function
+
+    <Fact>
+    Public Sub HardwarePropertiesShowTheRegisteredDrivesWithTheDiscoveredSerials()
+        Register("SourceDrive", "Valid", "ST3160815AS ATA  (160 GB)", "160 GB")
+        Register("TargetDrive", "Valid", "HDS721616PLA380 USB  (160 GB)", "160 GB")
+        App.LoadHardwareProperty()
+        Dim form As MainForm = TestApp.Main
+
+        form.MenuHardwareProperties.PerformClick()
+
+        Assert.True(InFront(form.PanelHardwareProperties))
+        Assert.Equal({"ST3160815AS ATA  (160 GB)", mySysInfo.Devices(0).SerialId, "160 GB", "HDS721616PLA380 USB  (160 GB)", mySysInfo.Devices(1).SerialId, "160 GB"},
+                     {form.lblSourceID.Text, form.lblSourceDriveSerial.Text, form.lblSourceDriveCapacity.Text, form.lblDestDriveID.Text, form.lblDestDriveSerial.Text, form.lblDestDriveCapacity.Text})
+    End Sub
+
+    <Fact>
+    Public Sub ADriveThatIsNotRegisteredShowsNotAvailable()
+        Register("SourceDrive", "Not Valid", "ST3160815AS ATA  (160 GB)", "160 GB")
+        Register("TargetDrive", "Not Valid", "HDS721616PLA380 USB  (160 GB)", "160 GB")
+        App.LoadHardwareProperty()
+        Dim form As MainForm = TestApp.Main
+
+        form.MenuHardwareProperties.PerformClick()
+
+        Assert.Equal({"N\A", mySysInfo.Devices(0).SerialId, "N\A", "N\A", "N\A", "N\A"},
+                     {form.lblSourceID.Text, form.lblSourceDriveSerial.Text, form.lblSourceDriveCapacity.Text, form.lblDestDriveID.Text, form.lblDestDriveSerial.Text, form.lblDestDriveCapacity.Text})
+    End Sub
+
+End Class
