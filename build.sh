@@ -22,6 +22,8 @@ ln -sfn bin 'bin\'
 dotnet build -nologo -v q stubs/serial/SerialUnit.vbproj
 [ "$1" = "--no-tests" ] && exit 0
 export MONO_IOMAP=all
+# Mono opens a serial port only through this shim when the port is a pseudo-terminal (stubs/serial).
+export LD_PRELOAD=$PWD/bin/libptymodem.so
 export MONO_REGISTRY_PATH=$(mktemp -d)
 # The runner runs from bin/, so the program's own folder (Application.StartupPath) is bin/.
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit* bin/
