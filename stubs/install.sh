@@ -47,3 +47,15 @@ regval 'Software\DPS\EzBackup\Swap\TargetDrive' 'Status' 'Valid'
 regval 'Software\DPS\DupliDisk-4' 'Initialization' 'Valid'
 regval 'Software\DPS\DupliDisk-4' 'Schedule.Image' 'Weekly Every Sunday at 5:00 PM'
 regval 'Software\DPS\DupliDisk-4' 'Schedule.Snapshot' 'Every 1 Hour'
+
+# The product's version file, which the update library reads and updates, in the program's
+# application data folder (APPDATAPATH: CommonApplicationData, /usr/share under Mono); left as it is
+# when already installed, since it records the updates downloaded since.
+appdata=/usr/share/DPS/DupliDisk-4
+mkdir -p "$appdata"
+[ -f "$appdata/CurrentVersionInformation.xml" ] || cp "$(dirname "$0")/CurrentVersionInformation.xml" "$appdata/"
+
+# The key under which the program stores the user's details for log support
+# (HKEY_LOCAL_MACHINE\Software\SOLROTIA\DupliDisk-4; SaveUserDataInTheRegistry opens it, it does
+# not create it).
+mkdir -p "$reg/LocalMachine/software/solrotia/duplidisk-4"
