@@ -8,7 +8,7 @@
 set -e
 cd "$(dirname "$0")"
 root=$PWD
-[ -f bin/DD4.exe ] && [ -f bin/libEzImage.so ] || ./build.sh --no-tests
+[ -f bin/DD4.exe ] && [ -f bin/libEzImage.so ] && [ -f stubs/server/bin/Debug/net48/StubServer.exe ] && [ -L 'bin\' ] || ./build.sh --no-tests
 run=$root/run
 mkdir -p "$run/registry" "$run/data"
 [ -d "$run/services" ] || cp -r stubs/server/data "$run/services"

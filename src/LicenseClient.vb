@@ -5,8 +5,8 @@ Imports Microsoft.Win32
 ''' that starts on the first check and runs TRIAL_PERIOD_DAYS days from the start date stored in
 ''' the registry, and the licence code of an activation that the licence server accepted.
 ''' A code is only ever taken from the licence server's answer; nothing here makes or checks one.
-''' The licence server is an outside service; what stands in for it here (RequestActivation,
-''' RequestUnlock) always refuses, so the program stays in its trial.
+''' The licence server is an outside service; its stand-in (stubs/LicenseServer.vb) always refuses,
+''' so the program stays in its trial.
 ''' </summary>
 Friend Class LicenseClient
 
@@ -118,7 +118,7 @@ Friend Class LicenseClient
         Dim unlockCode As String = InputBox("Enter the unlock code you were given for this license code:", "Manual Activation")
         If unlockCode.Trim = "" Then Return ReturnCodes.FAILURE
 
-        If Not RequestUnlock(licenseCode.Trim, unlockCode.Trim) Then
+        If Not LicenseServer.RequestUnlock(licenseCode.Trim, unlockCode.Trim) Then
             WriteToLog(_Scheme & " licensing: unlock code refused at " & Now)
             EzbMsgBox(AppResources.Messages.LicenseCouldNotVerify, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Manual Activation")
             Return ReturnCodes.FAILURE
@@ -127,7 +127,7 @@ Friend Class LicenseClient
     End Function
 
     Private Function Activate(ByVal licenseCode As String) As ReturnCodes
-        If Not RequestActivation(licenseCode) Then
+        If Not LicenseServer.RequestActivation(licenseCode) Then
             WriteToLog(_Scheme & " licensing: activation refused at " & Now)
             EzbMsgBox(AppResources.Messages.LicenseCouldNotVerify, frmEzbMsgBox.EzbMsgBoxButtons.OK, "License Activation")
             Return ReturnCodes.FAILURE
@@ -141,21 +141,6 @@ Friend Class LicenseClient
         WriteToLog(_Scheme & " licensing: activated at " & _ActivationDate)
         EzbMsgBox(AppResources.Messages.LicenseActivated, frmEzbMsgBox.EzbMsgBoxButtons.OK, "License Activation")
         Return ReturnCodes.SUCCESS
-    End Function
-
-    ''' <summary>
-    ''' Stands in for the licence server's activation call (an outside service): it always refuses.
-    ''' </summary>
-    Private Function RequestActivation(ByVal licenseCode As String) As Boolean
-        Return False
-    End Function
-
-    ''' <summary>
-    ''' Stands in for the licence server's check of an unlock code (an outside service): it always
-    ''' refuses.
-    ''' </summary>
-    Private Function RequestUnlock(ByVal licenseCode As String, ByVal unlockCode As String) As Boolean
-        Return False
     End Function
 
 End Class

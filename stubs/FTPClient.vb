@@ -1,21 +1,19 @@
 ' Stand-in for the FTPClient library (FTPClient.FTPConnection), which is not available here. It
 ' hands the work on to the framework's FtpWebRequest. The host may carry a port ("host:port").
 ' Open logs in (and throws when it cannot); GetFile records a refused transfer in MessageList and
-' leaves no local file, which is what its callers check for.
+' leaves no local file, which is what its callers check for. Transfers are passive and binary, the
+' only mode and type the program asks for.
 
-Imports System.Collections
 Imports System.IO
 Imports System.Net
 
 Namespace FTPClient
 
     Public Enum FTPMode
-        Active
         Passive
     End Enum
 
     Public Enum FTPFileTransferType
-        ASCII
         Binary
     End Enum
 
@@ -23,35 +21,20 @@ Namespace FTPClient
 
         Private m_Host As String
         Private m_Credentials As NetworkCredential
-        Private m_Passive As Boolean = True
-        Private m_LogMessages As Boolean
-        Private m_MessageList As New ArrayList
 
         ''' <summary>
         ''' When True, every command and server reply is kept in MessageList.
         ''' </summary>
         Public Property LogMessages() As Boolean
-            Get
-                Return m_LogMessages
-            End Get
-            Set(ByVal value As Boolean)
-                m_LogMessages = value
-            End Set
-        End Property
 
-        Public ReadOnly Property MessageList() As ArrayList
-            Get
-                Return m_MessageList
-            End Get
-        End Property
+        Public ReadOnly Property MessageList() As New ArrayList
 
         ''' <summary>
         ''' Connects and logs in by asking for the working directory.
         ''' </summary>
-        Public Sub Open(ByVal remoteHost As String, ByVal user As String, ByVal password As String, Optional ByVal mode As FTPMode = FTPMode.Active)
+        Public Sub Open(ByVal remoteHost As String, ByVal user As String, ByVal password As String, ByVal mode As FTPMode)
             m_Host = remoteHost
             m_Credentials = New NetworkCredential(user, password)
-            m_Passive = (mode = FTPMode.Passive)
 
             Dim request As FtpWebRequest = CreateRequest("", WebRequestMethods.Ftp.PrintWorkingDirectory)
             Log("OPEN " & remoteHost & " USER " & user)
@@ -64,13 +47,12 @@ Namespace FTPClient
         ''' <summary>
         ''' Copies remoteFile (relative to the login directory) to localFile.
         ''' </summary>
-        Public Sub GetFile(ByVal remoteFile As String, ByVal localFile As String, Optional ByVal type As FTPFileTransferType = FTPFileTransferType.Binary)
+        Public Sub GetFile(ByVal remoteFile As String, ByVal localFile As String, ByVal type As FTPFileTransferType)
             If m_Host Is Nothing Then
                 Throw New InvalidOperationException("Open must be called before GetFile.")
             End If
 
             Dim request As FtpWebRequest = CreateRequest(remoteFile, WebRequestMethods.Ftp.DownloadFile)
-            request.UseBinary = (type = FTPFileTransferType.Binary)
             Log("RETR " & remoteFile)
             Try
                 Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
@@ -92,14 +74,13 @@ Namespace FTPClient
             Dim request As FtpWebRequest = CType(WebRequest.Create("ftp://" & m_Host & "/" & remotePath.TrimStart("/"c)), FtpWebRequest)
             request.Method = method
             request.Credentials = m_Credentials
-            request.UsePassive = m_Passive
             request.KeepAlive = False
             Return request
         End Function
 
         Private Sub Log(ByVal message As String)
-            If m_LogMessages AndAlso Not String.IsNullOrEmpty(message) Then
-                m_MessageList.Add(message.TrimEnd())
+            If LogMessages AndAlso Not String.IsNullOrEmpty(message) Then
+                MessageList.Add(message.TrimEnd())
             End If
         End Sub
 

@@ -1,13 +1,12 @@
+' Stand-in for System.Windows.Forms.Help.ShowHelp(Control, String, HelpNavigator, Object), which
+' Mono ships as a stub that does nothing. It sits in the program's namespace, so the program's
+' Help.ShowHelp calls bind here before the imported System.Windows.Forms.Help. As on Windows, an
+' HTML help file is looked up as given or beside the program and handed to the desktop's opener,
+' xdg-open (Mono's own shell execute opens no documents); a topic becomes the page's anchor; a
+' file that is not there throws ArgumentException.
+
 Namespace DD4
 
-    ''' <summary>
-    ''' Stands in for System.Windows.Forms.Help.ShowHelp(Control, String, HelpNavigator, Object), which
-    ''' Mono ships as a stub that does nothing. It sits in the program's namespace, so the program's
-    ''' Help.ShowHelp calls bind here before the imported System.Windows.Forms.Help. As on Windows, an
-    ''' HTML help file is looked up as given or beside the program and handed to the desktop's opener,
-    ''' xdg-open (Mono's own shell execute opens no documents); a topic becomes the page's anchor; a
-    ''' file that is not there throws ArgumentException.
-    ''' </summary>
     Public NotInheritable Class Help
 
         Private Sub New()

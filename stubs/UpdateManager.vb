@@ -6,10 +6,8 @@
 ' fetches the files of the update into the program's folder and records the new component versions
 ' in the version file. Server side: stubs/server (POST <url>Check, GET <url>Files/<source>).
 
-Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
-Imports System.Xml.Linq
 
 Namespace SOLROTIA.Update
 
@@ -26,7 +24,6 @@ Namespace SOLROTIA.Update
     End Class
 
     Public Class ProductInfo
-        Public Name As String
         Public Versions() As VersionInfo = New VersionInfo() {}
     End Class
 
@@ -154,7 +151,10 @@ Namespace SOLROTIA.Update
         End Function
 
         Private Function ServerURL() As String
-            Dim url As String = System.Configuration.ConfigurationManager.AppSettings(SERVER_URL_KEY)
+            ' Read from the program's config file itself: once a web-service proxy has been made, Mono
+            ' answers ConfigurationManager.AppSettings from the web configuration instead.
+            Dim setting As System.Configuration.KeyValueConfigurationElement = System.Configuration.ConfigurationManager.OpenExeConfiguration(System.Configuration.ConfigurationUserLevel.None).AppSettings.Settings(SERVER_URL_KEY)
+            Dim url As String = If(setting Is Nothing, "", setting.Value)
             If String.IsNullOrEmpty(url) Then
                 Throw New InvalidOperationException("No update server is configured (appSettings key " & SERVER_URL_KEY & ").")
             End If
@@ -172,7 +172,7 @@ Namespace SOLROTIA.Update
             Dim info As New UpdateInformation
             Dim products As New List(Of ProductInfo)
             For Each p As XElement In doc.Root.Elements("Product")
-                Dim product As New ProductInfo With {.Name = CStr(p.Attribute("Name"))}
+                Dim product As New ProductInfo
                 Dim versions As New List(Of VersionInfo)
                 For Each v As XElement In p.Elements("Version")
                     Dim version As New VersionInfo With {.Number = CStr(v.Attribute("Number"))}

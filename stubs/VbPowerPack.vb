@@ -10,15 +10,6 @@ Namespace VbPowerPack
     ''' <summary>A tree node standing for the root folder of a file system.</summary>
     Public Class FileSystemTreeRootNode
         Inherits System.Windows.Forms.TreeNode
-
-        Public Sub New()
-            MyBase.New()
-        End Sub
-
-        Public Sub New(ByVal rootPath As String)
-            MyBase.New(rootPath)
-            Name = rootPath
-        End Sub
     End Class
 
 End Namespace

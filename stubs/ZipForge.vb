@@ -10,35 +10,18 @@ Namespace ComponentAce.Compression.ZipForge
 
     Public Class ZipForge
 
-        Private m_FileName As String = ""
-        Private m_BaseDir As String = ""
         Private m_Stream As FileStream
         Private m_Archive As ZipArchive
 
-        Public Property FileName() As String
-            Get
-                Return m_FileName
-            End Get
-            Set(ByVal value As String)
-                m_FileName = value
-            End Set
-        End Property
-
-        Public Property BaseDir() As String
-            Get
-                Return m_BaseDir
-            End Get
-            Set(ByVal value As String)
-                m_BaseDir = value
-            End Set
-        End Property
+        Public Property FileName() As String = ""
+        Public Property BaseDir() As String = ""
 
         ''' <summary>
         ''' FileMode.Create starts a new archive; Open / OpenOrCreate add to an existing one.
         ''' </summary>
         Public Sub OpenArchive(ByVal mode As FileMode)
             If m_Archive IsNot Nothing Then CloseArchive()
-            m_Stream = New FileStream(LocalPath(m_FileName), mode, FileAccess.ReadWrite)
+            m_Stream = New FileStream(LocalPath(FileName), mode, FileAccess.ReadWrite)
             m_Archive = New ZipArchive(m_Stream, ZipArchiveMode.Update)
         End Sub
 
@@ -48,12 +31,12 @@ Namespace ComponentAce.Compression.ZipForge
             End If
 
             Dim mask As String = LocalPath(fileMask)
-            Dim baseDir As String = LocalPath(m_BaseDir)
+            Dim baseDir As String = LocalPath(Me.BaseDir)
             If Not Path.IsPathRooted(mask) Then mask = Path.Combine(baseDir, mask)
             Dim folder As String = Path.GetDirectoryName(mask)
             If Not Directory.Exists(folder) Then Return
 
-            Dim archivePath As String = Path.GetFullPath(LocalPath(m_FileName))
+            Dim archivePath As String = Path.GetFullPath(LocalPath(FileName))
             For Each found As String In Directory.GetFiles(folder, Path.GetFileName(mask), SearchOption.AllDirectories)
                 If String.Equals(Path.GetFullPath(found), archivePath, StringComparison.OrdinalIgnoreCase) Then Continue For
 

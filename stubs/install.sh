@@ -59,3 +59,19 @@ mkdir -p "$appdata"
 # (HKEY_LOCAL_MACHINE\Software\SOLROTIA\DupliDisk-4; SaveUserDataInTheRegistry opens it, it does
 # not create it).
 mkdir -p "$reg/LocalMachine/software/solrotia/duplidisk-4"
+
+# The program's install folder: the device library keeps its log in <folder>EzImage\ when logging
+# is switched on in the Preferences.
+regval 'Software\DPS\EzBackup' 'InstallDir' "$(cd "$(dirname "$0")/../bin" && pwd)/"
+
+# The drives registered at setup as source (the system disk) and target (the next plain disk), as
+# the program registers a drive (Configuration.vb RegisterDevice): model, capacity and status.
+awk '$1 == "disk" { m = ""; c = ""; for (i = 2; i <= NF; i++) { if ($i ~ /^model=/) m = substr($i, 7); if ($i ~ /^capacity=/) c = substr($i, 10) }
+  gsub(/"/, "", m); sub(/G$/, " GB", c); print (/ system( |$)/ ? "SourceDrive" : "TargetDrive") "\t" m "\t" c }' "$units" |
+while IFS="$(printf '\t')" read -r drive model capacity; do
+  [ "$drive" = TargetDrive ] && [ -n "$target_done" ] && continue
+  [ "$drive" = TargetDrive ] && target_done=1
+  regval "Software\\DPS\\DupliDisk-4\\$drive" 'Device ID' "$model"
+  regval "Software\\DPS\\DupliDisk-4\\$drive" 'Capacity' "$capacity"
+  regval "Software\\DPS\\DupliDisk-4\\$drive" 'Status' 'Valid'
+done

@@ -9,15 +9,10 @@ Namespace Infragistics.Win.UltraWinEditors
         Private WithEvents _appearance As New Infragistics.Win.Appearance
         Private _image As Image
 
-        Public Property Appearance() As Infragistics.Win.Appearance
+        Public ReadOnly Property Appearance() As Infragistics.Win.Appearance
             Get
                 Return _appearance
             End Get
-            Set(ByVal value As Infragistics.Win.Appearance)
-                If value Is Nothing Then value = New Infragistics.Win.Appearance
-                _appearance = value
-                Invalidate()
-            End Set
         End Property
 
         ''' <summary>Drawn centred, shrunk to fit, with the appearance's opacity.</summary>

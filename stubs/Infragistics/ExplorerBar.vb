@@ -6,12 +6,9 @@
 Namespace Infragistics.Win.UltraWinExplorerBar
 
     Public Class UltraExplorerBarGroup
-        Private _key As String = ""
-        Private _text As String = ""
         Private _enabled As Boolean = True
         Private _visible As Boolean = True
         Private _container As UltraExplorerBarContainerControl
-        Private _tag As Object
         Friend Owner As UltraExplorerBar
         Friend ReadOnly Header As New Button
 
@@ -21,30 +18,17 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Header.Height = 28
             Header.Font = New Font(Header.Font, FontStyle.Bold)
             Header.TabStop = False
-            AddHandler Header.Click, AddressOf Header_Click
+            AddHandler Header.Click, Sub(sender, e) Owner.HeaderClicked(Me)
         End Sub
 
-        Public Sub New(ByVal key As String)
-            Me.New()
-            Me.Key = key
-        End Sub
-
-        Public Property Key() As String
-            Get
-                Return _key
-            End Get
-            Set(ByVal value As String)
-                _key = If(value, "")
-            End Set
-        End Property
+        Public Property Key() As String = ""
 
         Public Property Text() As String
             Get
-                Return _text
+                Return Header.Text
             End Get
             Set(ByVal value As String)
-                _text = If(value, "")
-                Header.Text = _text
+                Header.Text = value
             End Set
         End Property
 
@@ -69,15 +53,6 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             End Set
         End Property
 
-        Public Property Tag() As Object
-            Get
-                Return _tag
-            End Get
-            Set(ByVal value As Object)
-                _tag = value
-            End Set
-        End Property
-
         ''' <summary>The panel shown under the header while this group is selected.</summary>
         Public Property Container() As UltraExplorerBarContainerControl
             Get
@@ -89,17 +64,6 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Owner IsNot Nothing Then Owner.AttachGroup(Me)
             End Set
         End Property
-
-        Public ReadOnly Property Index() As Integer
-            Get
-                If Owner Is Nothing Then Return -1
-                Return Owner.Groups.IndexOf(Me)
-            End Get
-        End Property
-
-        Private Sub Header_Click(ByVal sender As Object, ByVal e As EventArgs)
-            If Owner IsNot Nothing Then Owner.HeaderClicked(Me)
-        End Sub
     End Class
 
     Public Class UltraExplorerBarContainerControl
@@ -109,112 +73,32 @@ Namespace Infragistics.Win.UltraWinExplorerBar
     Public Class GroupEventArgs
         Inherits EventArgs
 
-        Private ReadOnly _group As UltraExplorerBarGroup
+        Public ReadOnly Group As UltraExplorerBarGroup
 
         Public Sub New(ByVal group As UltraExplorerBarGroup)
-            _group = group
+            Me.Group = group
         End Sub
-
-        Public ReadOnly Property Group() As UltraExplorerBarGroup
-            Get
-                Return _group
-            End Get
-        End Property
     End Class
 
     Public Delegate Sub GroupEventHandler(ByVal sender As Object, ByVal e As GroupEventArgs)
 
-    ''' <summary>The bar's groups, by index or by key (a missing key throws ArgumentException).</summary>
-    Public Class UltraExplorerBarGroupsCollection
-        Implements IEnumerable
-
-        Private ReadOnly _owner As UltraExplorerBar
-        Private ReadOnly _list As New List(Of UltraExplorerBarGroup)
-
-        Friend Sub New(ByVal owner As UltraExplorerBar)
-            _owner = owner
-        End Sub
-
-        Default Public ReadOnly Property Item(ByVal key As String) As UltraExplorerBarGroup
-            Get
-                For Each g As UltraExplorerBarGroup In _list
-                    If String.Equals(g.Key, key, StringComparison.OrdinalIgnoreCase) Then Return g
-                Next
-                Throw New ArgumentException("No group with key '" & key & "'.", "key")
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraExplorerBarGroup
-            Get
-                Return _list(index)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Exists(ByVal key As String) As Boolean
-            For Each g As UltraExplorerBarGroup In _list
-                If String.Equals(g.Key, key, StringComparison.OrdinalIgnoreCase) Then Return True
-            Next
-            Return False
-        End Function
-
-        Public Function IndexOf(ByVal group As UltraExplorerBarGroup) As Integer
-            Return _list.IndexOf(group)
-        End Function
-
-        Public Function Add(ByVal group As UltraExplorerBarGroup) As UltraExplorerBarGroup
-            If Exists(group.Key) AndAlso group.Key <> "" Then
-                Throw New ArgumentException("A group with key '" & group.Key & "' already exists.", "group")
-            End If
-            _list.Add(group)
-            group.Owner = _owner
-            _owner.AttachGroup(group)
-            Return group
-        End Function
-
-        Public Function Add(ByVal key As String) As UltraExplorerBarGroup
-            Return Add(key, key)
-        End Function
-
-        Public Function Add(ByVal key As String, ByVal text As String) As UltraExplorerBarGroup
-            Dim group As New UltraExplorerBarGroup(key)
-            group.Text = text
-            Return Add(group)
-        End Function
-
-        Public Sub AddRange(ByVal groups As UltraExplorerBarGroup())
-            For Each g As UltraExplorerBarGroup In groups
-                Add(g)
-            Next
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
-    End Class
-
     Public Class UltraExplorerBar
         Inherits System.Windows.Forms.Panel
 
-        Private ReadOnly _groups As UltraExplorerBarGroupsCollection
+        Private ReadOnly _groups As Infragistics.Win.KeyedItems(Of UltraExplorerBarGroup)
         Private _selectedGroup As UltraExplorerBarGroup
         Private _activeGroup As UltraExplorerBarGroup
 
         Public Event ActiveGroupChanged As GroupEventHandler
-        Public Event SelectedGroupChanged As GroupEventHandler
 
         Public Sub New()
             MyBase.New()
-            _groups = New UltraExplorerBarGroupsCollection(Me)
+            _groups = New Infragistics.Win.KeyedItems(Of UltraExplorerBarGroup)(Function(g) g.Key, AddressOf AttachGroup)
             BackColor = SystemColors.Window
         End Sub
 
-        Public ReadOnly Property Groups() As UltraExplorerBarGroupsCollection
+        ''' <summary>The bar's groups by key.</summary>
+        Public ReadOnly Property Groups() As Infragistics.Win.KeyedItems(Of UltraExplorerBarGroup)
             Get
                 Return _groups
             End Get
@@ -229,7 +113,6 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If value Is _selectedGroup Then Return
                 _selectedGroup = value
                 ArrangeGroups()
-                RaiseEvent SelectedGroupChanged(Me, New GroupEventArgs(value))
             End Set
         End Property
 
@@ -242,15 +125,12 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If value Is _activeGroup Then Return
                 _activeGroup = value
                 ArrangeGroups()
-                If value IsNot Nothing Then OnActiveGroupChanged(New GroupEventArgs(value))
+                If value IsNot Nothing Then RaiseEvent ActiveGroupChanged(Me, New GroupEventArgs(value))
             End Set
         End Property
 
-        Protected Overridable Sub OnActiveGroupChanged(ByVal e As GroupEventArgs)
-            RaiseEvent ActiveGroupChanged(Me, e)
-        End Sub
-
         Friend Sub AttachGroup(ByVal group As UltraExplorerBarGroup)
+            group.Owner = Me
             If Not Controls.Contains(group.Header) Then Controls.Add(group.Header)
             If group.Container IsNot Nothing AndAlso Not Controls.Contains(group.Container) Then
                 Controls.Add(group.Container)

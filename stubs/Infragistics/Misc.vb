@@ -11,7 +11,6 @@ Namespace Infragistics.Win.Misc
         Private WithEvents _appearance As New Infragistics.Win.Appearance
         Private WithEvents _hotTrackAppearance As New Infragistics.Win.Appearance
         Private WithEvents _pressedAppearance As New Infragistics.Win.Appearance
-        Private _useOsThemes As Infragistics.Win.DefaultableBoolean = Infragistics.Win.DefaultableBoolean.Default
         Private _buttonStyle As Infragistics.Win.UIElementButtonStyle = Infragistics.Win.UIElementButtonStyle.Default
         Private _imageSize As Size = Size.Empty
         Private _acceptsFocus As Boolean = True
@@ -34,37 +33,20 @@ Namespace Infragistics.Win.Misc
             End Set
         End Property
 
-        Public Property HotTrackAppearance() As Infragistics.Win.Appearance
+        Public ReadOnly Property HotTrackAppearance() As Infragistics.Win.Appearance
             Get
                 Return _hotTrackAppearance
             End Get
-            Set(ByVal value As Infragistics.Win.Appearance)
-                If value Is Nothing Then value = New Infragistics.Win.Appearance
-                _hotTrackAppearance = value
-                Invalidate()
-            End Set
         End Property
 
-        Public Property PressedAppearance() As Infragistics.Win.Appearance
+        Public ReadOnly Property PressedAppearance() As Infragistics.Win.Appearance
             Get
                 Return _pressedAppearance
             End Get
-            Set(ByVal value As Infragistics.Win.Appearance)
-                If value Is Nothing Then value = New Infragistics.Win.Appearance
-                _pressedAppearance = value
-                Invalidate()
-            End Set
         End Property
 
+        ''' <summary>Stored only: the button is always drawn from its appearances.</summary>
         Public Property UseOsThemes() As Infragistics.Win.DefaultableBoolean
-            Get
-                Return _useOsThemes
-            End Get
-            Set(ByVal value As Infragistics.Win.DefaultableBoolean)
-                _useOsThemes = value
-                Invalidate()
-            End Set
-        End Property
 
         Public Property ButtonStyle() As Infragistics.Win.UIElementButtonStyle
             Get
@@ -187,7 +169,7 @@ Namespace Infragistics.Win.Misc
                 TextRenderer.DrawText(g, Text, Font, bounds, If(Enabled, ForeColor, SystemColors.GrayText), TextFormatFlags.WordBreak Or TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
             End If
 
-            ' Border: two colours (outer, inner) when given; borderless styles draw none unless a colour is set.
+            ' Border: two colours (outer, inner) when given; the flat borderless style draws none unless a colour is set.
             Dim border As Color
             If Enabled AndAlso _pressed Then
                 border = PickColor(_pressedAppearance.BorderColor, _appearance.BorderColor)
@@ -196,8 +178,7 @@ Namespace Infragistics.Win.Misc
             Else
                 border = _appearance.BorderColor
             End If
-            If border.IsEmpty AndAlso _buttonStyle <> Infragistics.Win.UIElementButtonStyle.FlatBorderless _
-                AndAlso _buttonStyle <> Infragistics.Win.UIElementButtonStyle.Borderless Then
+            If border.IsEmpty AndAlso _buttonStyle <> Infragistics.Win.UIElementButtonStyle.FlatBorderless Then
                 border = SystemColors.ControlDark
             End If
             If Not border.IsEmpty AndAlso border.A > 0 Then

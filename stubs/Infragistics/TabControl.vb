@@ -8,18 +8,8 @@ Namespace Infragistics.Win.UltraWinTabControl
     Public Class UltraTabPageControl
         Inherits System.Windows.Forms.TabPage
 
-        Private _tab As UltraTab
-
         ''' <summary>The tab this page belongs to.</summary>
-        Public ReadOnly Property Tab() As UltraTab
-            Get
-                Return _tab
-            End Get
-        End Property
-
-        Friend Sub SetTab(ByVal tab As UltraTab)
-            _tab = tab
-        End Sub
+        Friend Tab As UltraTab
     End Class
 
     ''' <summary>Holds controls shown on every tab; kept by the tab control, not shown as a tab.</summary>
@@ -28,29 +18,12 @@ Namespace Infragistics.Win.UltraWinTabControl
     End Class
 
     Public Class UltraTab
-        Private _key As String = ""
         Private _text As String = ""
         Private _visible As Boolean = True
-        Private _enabled As Boolean = True
         Private _tabPage As UltraTabPageControl
-        Private _tag As Object
         Friend Owner As UltraTabControl
 
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal key As String)
-            Me.Key = key
-        End Sub
-
-        Public Property Key() As String
-            Get
-                Return _key
-            End Get
-            Set(ByVal value As String)
-                _key = If(value, "")
-            End Set
-        End Property
+        Public Property Key() As String = ""
 
         Public Property Text() As String
             Get
@@ -73,151 +46,38 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
-        Public Property Enabled() As Boolean
-            Get
-                Return _enabled
-            End Get
-            Set(ByVal value As Boolean)
-                _enabled = value
-                If _tabPage IsNot Nothing Then _tabPage.Enabled = value
-            End Set
-        End Property
-
-        Public Property Tag() As Object
-            Get
-                Return _tag
-            End Get
-            Set(ByVal value As Object)
-                _tag = value
-            End Set
-        End Property
-
         Public Property TabPage() As UltraTabPageControl
             Get
                 Return _tabPage
             End Get
             Set(ByVal value As UltraTabPageControl)
-                If _tabPage IsNot Nothing Then _tabPage.SetTab(Nothing)
+                If _tabPage IsNot Nothing Then _tabPage.Tab = Nothing
                 _tabPage = value
                 If value IsNot Nothing Then
-                    value.SetTab(Me)
+                    value.Tab = Me
                     If _text <> "" Then value.Text = _text Else _text = value.Text
-                    value.Enabled = _enabled
                 End If
                 If Owner IsNot Nothing Then Owner.SyncPages()
             End Set
         End Property
-
-        Public ReadOnly Property Index() As Integer
-            Get
-                If Owner Is Nothing Then Return -1
-                Return Owner.Tabs.IndexOf(Me)
-            End Get
-        End Property
-
-        ''' <summary>Picks this tab in its control.</summary>
-        Public Sub [Select]()
-            If Owner IsNot Nothing Then Owner.SelectedTab = Me
-        End Sub
     End Class
 
     Public Class ActiveTabChangedEventArgs
         Inherits EventArgs
 
-        Private ReadOnly _tab As UltraTab
+        Public ReadOnly Tab As UltraTab
 
         Public Sub New(ByVal tab As UltraTab)
-            _tab = tab
+            Me.Tab = tab
         End Sub
-
-        Public ReadOnly Property Tab() As UltraTab
-            Get
-                Return _tab
-            End Get
-        End Property
     End Class
 
     Public Delegate Sub ActiveTabChangedEventHandler(ByVal sender As Object, ByVal e As ActiveTabChangedEventArgs)
 
-    ''' <summary>The control's tabs by index or key (a missing key throws ArgumentException).</summary>
-    Public Class UltraTabsCollection
-        Implements IEnumerable
-
-        Private ReadOnly _owner As UltraTabControl
-        Private ReadOnly _list As New List(Of UltraTab)
-
-        Friend Sub New(ByVal owner As UltraTabControl)
-            _owner = owner
-        End Sub
-
-        Default Public ReadOnly Property Item(ByVal key As String) As UltraTab
-            Get
-                For Each t As UltraTab In _list
-                    If String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase) Then Return t
-                Next
-                Throw New ArgumentException("No tab with key '" & key & "'.", "key")
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraTab
-            Get
-                Return _list(index)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Exists(ByVal key As String) As Boolean
-            For Each t As UltraTab In _list
-                If String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase) Then Return True
-            Next
-            Return False
-        End Function
-
-        Public Function IndexOf(ByVal tab As UltraTab) As Integer
-            Return _list.IndexOf(tab)
-        End Function
-
-        Public Function Add(ByVal tab As UltraTab) As UltraTab
-            If tab.Key <> "" AndAlso Exists(tab.Key) Then
-                Throw New ArgumentException("A tab with key '" & tab.Key & "' already exists.", "tab")
-            End If
-            _list.Add(tab)
-            tab.Owner = _owner
-            If tab.TabPage Is Nothing Then tab.TabPage = New UltraTabPageControl
-            _owner.SyncPages()
-            Return tab
-        End Function
-
-        Public Function Add(ByVal key As String) As UltraTab
-            Return Add(key, key)
-        End Function
-
-        Public Function Add(ByVal key As String, ByVal text As String) As UltraTab
-            Dim tab As New UltraTab(key)
-            tab.Text = text
-            Return Add(tab)
-        End Function
-
-        Public Sub AddRange(ByVal tabs As UltraTab())
-            For Each t As UltraTab In tabs
-                Add(t)
-            Next
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
-    End Class
-
     Public Class UltraTabControl
         Inherits System.Windows.Forms.TabControl
 
-        Private ReadOnly _tabs As UltraTabsCollection
+        Private ReadOnly _tabs As Infragistics.Win.KeyedItems(Of UltraTab)
         Private _sharedControlsPage As UltraTabSharedControlsPage
         Private _syncing As Boolean
         Private _lastTab As UltraTab
@@ -226,10 +86,11 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Public Sub New()
             MyBase.New()
-            _tabs = New UltraTabsCollection(Me)
+            _tabs = New Infragistics.Win.KeyedItems(Of UltraTab)(Function(t) t.Key, AddressOf AttachTab)
         End Sub
 
-        Public ReadOnly Property Tabs() As UltraTabsCollection
+        ''' <summary>The control's tabs by key.</summary>
+        Public ReadOnly Property Tabs() As Infragistics.Win.KeyedItems(Of UltraTab)
             Get
                 Return _tabs
             End Get
@@ -260,14 +121,10 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
-        Public Property ActiveTab() As UltraTab
-            Get
-                Return SelectedTab
-            End Get
-            Set(ByVal value As UltraTab)
-                SelectedTab = value
-            End Set
-        End Property
+        Private Sub AttachTab(ByVal tab As UltraTab)
+            tab.Owner = Me
+            SyncPages()
+        End Sub
 
         ''' <summary>Shows the pages of the visible tabs, in the tabs' order, keeping the shown tab when it stays.</summary>
         Friend Sub SyncPages()
@@ -325,11 +182,7 @@ Namespace Infragistics.Win.UltraWinTabControl
             Dim current As UltraTab = SelectedTab
             If current Is _lastTab Then Return
             _lastTab = current
-            If current IsNot Nothing Then OnActiveTabChanged(New ActiveTabChangedEventArgs(current))
-        End Sub
-
-        Protected Overridable Sub OnActiveTabChanged(ByVal e As ActiveTabChangedEventArgs)
-            RaiseEvent ActiveTabChanged(Me, e)
+            If current IsNot Nothing Then RaiseEvent ActiveTabChanged(Me, New ActiveTabChangedEventArgs(current))
         End Sub
 
         Protected Overrides Function CreateControlsInstance() As System.Windows.Forms.Control.ControlCollection

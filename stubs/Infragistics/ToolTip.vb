@@ -6,57 +6,17 @@ Imports System.ComponentModel
 Namespace Infragistics.Win.UltraWinToolTip
 
     Public Class UltraToolTipInfo
-        Private _toolTipText As String
-        Private _toolTipImage As Infragistics.Win.ToolTipImage
-        Private _toolTipTitle As String
-        Private _enabled As Infragistics.Win.DefaultableBoolean
-
-        Public Sub New()
-            Me.New("", Infragistics.Win.ToolTipImage.Default, Nothing, Infragistics.Win.DefaultableBoolean.Default)
-        End Sub
+        Public ReadOnly ToolTipText As String
+        Public ReadOnly ToolTipImage As Infragistics.Win.ToolTipImage
+        Public ReadOnly ToolTipTitle As String
+        Public ReadOnly Enabled As Infragistics.Win.DefaultableBoolean
 
         Public Sub New(ByVal toolTipText As String, ByVal toolTipImage As Infragistics.Win.ToolTipImage, ByVal toolTipTitle As String, ByVal enabled As Infragistics.Win.DefaultableBoolean)
-            _toolTipText = toolTipText
-            _toolTipImage = toolTipImage
-            _toolTipTitle = toolTipTitle
-            _enabled = enabled
+            Me.ToolTipText = toolTipText
+            Me.ToolTipImage = toolTipImage
+            Me.ToolTipTitle = toolTipTitle
+            Me.Enabled = enabled
         End Sub
-
-        Public Property ToolTipText() As String
-            Get
-                Return _toolTipText
-            End Get
-            Set(ByVal value As String)
-                _toolTipText = value
-            End Set
-        End Property
-
-        Public Property ToolTipImage() As Infragistics.Win.ToolTipImage
-            Get
-                Return _toolTipImage
-            End Get
-            Set(ByVal value As Infragistics.Win.ToolTipImage)
-                _toolTipImage = value
-            End Set
-        End Property
-
-        Public Property ToolTipTitle() As String
-            Get
-                Return _toolTipTitle
-            End Get
-            Set(ByVal value As String)
-                _toolTipTitle = value
-            End Set
-        End Property
-
-        Public Property Enabled() As Infragistics.Win.DefaultableBoolean
-            Get
-                Return _enabled
-            End Get
-            Set(ByVal value As Infragistics.Win.DefaultableBoolean)
-                _enabled = value
-            End Set
-        End Property
     End Class
 
     Public Class UltraToolTipManager
@@ -65,14 +25,9 @@ Namespace Infragistics.Win.UltraWinToolTip
         Private ReadOnly _toolTip As New System.Windows.Forms.ToolTip
         Private ReadOnly _infos As New Dictionary(Of Control, UltraToolTipInfo)
 
-        Public Sub New()
-            MyBase.New()
+        Public Sub New(ByVal container As IContainer)
             _toolTip.ShowAlways = True
             AddHandler _toolTip.Popup, AddressOf ToolTip_Popup
-        End Sub
-
-        Public Sub New(ByVal container As IContainer)
-            Me.New()
             If container IsNot Nothing Then container.Add(Me)
         End Sub
 
@@ -134,17 +89,11 @@ Namespace Infragistics.Win.UltraWinToolTip
             End If
             _toolTip.ToolTipTitle = If(info.ToolTipTitle, "")
             ' As in Windows Forms, the icon goes with a title only.
-            Dim image As Infragistics.Win.ToolTipImage = If(_toolTip.ToolTipTitle = "", Infragistics.Win.ToolTipImage.None, info.ToolTipImage)
-            Select Case image
-                Case Infragistics.Win.ToolTipImage.Info
-                    _toolTip.ToolTipIcon = ToolTipIcon.Info
-                Case Infragistics.Win.ToolTipImage.Warning
-                    _toolTip.ToolTipIcon = ToolTipIcon.Warning
-                Case Infragistics.Win.ToolTipImage.Error
-                    _toolTip.ToolTipIcon = ToolTipIcon.Error
-                Case Else
-                    _toolTip.ToolTipIcon = ToolTipIcon.None
-            End Select
+            If _toolTip.ToolTipTitle <> "" AndAlso info.ToolTipImage = Infragistics.Win.ToolTipImage.Info Then
+                _toolTip.ToolTipIcon = ToolTipIcon.Info
+            Else
+                _toolTip.ToolTipIcon = ToolTipIcon.None
+            End If
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)

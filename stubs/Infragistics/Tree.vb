@@ -14,7 +14,7 @@ Namespace Infragistics.Win.UltraWinTree
         OptionButton = 4
     End Enum
 
-    ''' <summary>Settings that a node (or the whole tree) overrides.</summary>
+    ''' <summary>Settings that a node overrides.</summary>
     Public Class Override
         Private _nodeStyle As NodeStyle = NodeStyle.Default
         Friend Event Changed As EventHandler
@@ -33,29 +33,14 @@ Namespace Infragistics.Win.UltraWinTree
     Public Class NodeEventArgs
         Inherits EventArgs
 
-        Private ReadOnly _node As UltraTreeNode
+        Public ReadOnly TreeNode As UltraTreeNode
 
         Public Sub New(ByVal node As UltraTreeNode)
-            _node = node
+            TreeNode = node
         End Sub
-
-        Public ReadOnly Property TreeNode() As UltraTreeNode
-            Get
-                Return _node
-            End Get
-        End Property
     End Class
 
     Public Delegate Sub AfterNodeChangedEventHandler(ByVal sender As Object, ByVal e As NodeEventArgs)
-
-    ''' <summary>The whole tree's surface.</summary>
-    Public Class UltraTreeUIElement
-        Inherits Infragistics.Win.UIElement
-
-        Public Sub New(ByVal tree As UltraTree, ByVal rect As Rectangle)
-            MyBase.New(Nothing, tree, rect)
-        End Sub
-    End Class
 
     ''' <summary>The tree's vertical scrollbar.</summary>
     Public Class VerticalScrollbarUIElement
@@ -68,41 +53,17 @@ Namespace Infragistics.Win.UltraWinTree
 
     ''' <summary>The images drawn left of a node's text (the first one is shown).</summary>
     Public Class NodeImagesCollection
-        Implements IEnumerable
-
         Private ReadOnly _owner As UltraTreeNode
-        Private ReadOnly _list As New List(Of Image)
+        Friend ReadOnly Images As New List(Of Image)
 
         Friend Sub New(ByVal owner As UltraTreeNode)
             _owner = owner
         End Sub
 
-        Public Function Add(ByVal image As Image) As Integer
-            _list.Add(image)
-            _owner.ApplyImage()
-            Return _list.Count - 1
-        End Function
-
-        Public Sub Clear()
-            _list.Clear()
+        Public Sub Add(ByVal image As Image)
+            Images.Add(image)
             _owner.ApplyImage()
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Image
-            Get
-                Return _list(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>
@@ -112,11 +73,9 @@ Namespace Infragistics.Win.UltraWinTree
         Implements IEnumerable
 
         Private ReadOnly _nodes As TreeNodeCollection
-        Private ReadOnly _tree As UltraTree
 
-        Friend Sub New(ByVal nodes As TreeNodeCollection, ByVal tree As UltraTree)
+        Friend Sub New(ByVal nodes As TreeNodeCollection)
             _nodes = nodes
-            _tree = tree
         End Sub
 
         Private Function Find(ByVal key As String) As UltraTreeNode
@@ -147,10 +106,6 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
         End Property
 
-        Public Function Exists(ByVal key As String) As Boolean
-            Return Find(key) IsNot Nothing
-        End Function
-
         ''' <summary>Position of the node with this key (-1 when none).</summary>
         Public Function IndexOf(ByVal key As String) As Integer
             Dim node As UltraTreeNode = Find(key)
@@ -158,37 +113,23 @@ Namespace Infragistics.Win.UltraWinTree
             Return _nodes.IndexOf(node)
         End Function
 
-        Public Function IndexOf(ByVal node As UltraTreeNode) As Integer
-            Return _nodes.IndexOf(node)
+        Public Function Add(ByVal key As String) As UltraTreeNode
+            Return Add(key, key)
         End Function
 
-        Public Function Add(ByVal node As UltraTreeNode) As UltraTreeNode
-            If node.Key <> "" AndAlso Exists(node.Key) Then
-                Throw New ArgumentException("A node with key '" & node.Key & "' already exists.", "node")
+        ''' <summary>A key already in the collection throws ArgumentException.</summary>
+        Public Function Add(ByVal key As String, ByVal text As String) As UltraTreeNode
+            If key <> "" AndAlso Find(key) IsNot Nothing Then
+                Throw New ArgumentException("A node with key '" & key & "' already exists.", "key")
             End If
+            Dim node As New UltraTreeNode(key, text)
             _nodes.Add(node)
             node.Attached()
             Return node
         End Function
 
-        Public Function Add() As UltraTreeNode
-            Return Add(New UltraTreeNode())
-        End Function
-
-        Public Function Add(ByVal key As String) As UltraTreeNode
-            Return Add(New UltraTreeNode(key, key))
-        End Function
-
-        Public Function Add(ByVal key As String, ByVal text As String) As UltraTreeNode
-            Return Add(New UltraTreeNode(key, text))
-        End Function
-
         Public Sub Remove(ByVal node As UltraTreeNode)
-            If node IsNot Nothing AndAlso _nodes.Contains(node) Then _nodes.Remove(node)
-        End Sub
-
-        Public Sub RemoveAt(ByVal index As Integer)
-            _nodes.RemoveAt(index)
+            _nodes.Remove(node)
         End Sub
 
         Public Sub Clear()
@@ -214,27 +155,20 @@ Namespace Infragistics.Win.UltraWinTree
         Private _nodes As TreeNodesCollection
         Private _leftImages As NodeImagesCollection
 
-        Public Sub New()
-            MyBase.New()
-        End Sub
-
-        Public Sub New(ByVal key As String, ByVal text As String)
+        Friend Sub New(ByVal key As String, ByVal text As String)
             MyBase.New(If(text, ""))
             Name = If(key, "")
         End Sub
 
-        Public Property Key() As String
+        Public ReadOnly Property Key() As String
             Get
                 Return Name
             End Get
-            Set(ByVal value As String)
-                Name = If(value, "")
-            End Set
         End Property
 
         Public Shadows ReadOnly Property Nodes() As TreeNodesCollection
             Get
-                If _nodes Is Nothing Then _nodes = New TreeNodesCollection(MyBase.Nodes, Nothing)
+                If _nodes Is Nothing Then _nodes = New TreeNodesCollection(MyBase.Nodes)
                 Return _nodes
             End Get
         End Property
@@ -245,7 +179,7 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
         End Property
 
-        Public ReadOnly Property Control() As UltraTree
+        Friend ReadOnly Property Control() As UltraTree
             Get
                 Return TryCast(TreeView, UltraTree)
             End Get
@@ -264,12 +198,10 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
         End Property
 
-        ''' <summary>The node's own style, else the tree's, else Standard.</summary>
+        ''' <summary>The node's own style, else Standard.</summary>
         Public ReadOnly Property NodeStyleResolved() As NodeStyle
             Get
                 If _override.NodeStyle <> NodeStyle.Default Then Return _override.NodeStyle
-                Dim tree As UltraTree = Control
-                If tree IsNot Nothing AndAlso tree.Override.NodeStyle <> NodeStyle.Default Then Return tree.Override.NodeStyle
                 Return NodeStyle.Standard
             End Get
         End Property
@@ -319,14 +251,14 @@ Namespace Infragistics.Win.UltraWinTree
         Friend Sub ApplyImage()
             Dim tree As UltraTree = Control
             If tree Is Nothing Then Return
-            If _leftImages Is Nothing OrElse _leftImages.Count = 0 Then
+            If _leftImages Is Nothing OrElse _leftImages.Images.Count = 0 Then
                 If tree.ImageList IsNot Nothing Then
                     ImageIndex = 0
                     SelectedImageIndex = 0
                 End If
                 Return
             End If
-            Dim index As Integer = tree.ImageIndexOf(_leftImages(0))
+            Dim index As Integer = tree.ImageIndexOf(_leftImages.Images(0))
             ImageIndex = index
             SelectedImageIndex = index
         End Sub
@@ -353,7 +285,6 @@ Namespace Infragistics.Win.UltraWinTree
         Friend Const StateOptionOn As Integer = 4
 
         Private ReadOnly _nodes As TreeNodesCollection
-        Private WithEvents _override As New Override
         Private _images As ImageList
         Private ReadOnly _imageIndexes As New Dictionary(Of Image, Integer)
         Private _hoverElement As Infragistics.Win.UIElement
@@ -365,7 +296,7 @@ Namespace Infragistics.Win.UltraWinTree
 
         Public Sub New()
             MyBase.New()
-            _nodes = New TreeNodesCollection(MyBase.Nodes, Me)
+            _nodes = New TreeNodesCollection(MyBase.Nodes)
             StateImageList = BuildStateImages()
         End Sub
 
@@ -375,35 +306,11 @@ Namespace Infragistics.Win.UltraWinTree
             End Get
         End Property
 
-        Public ReadOnly Property Override() As Override
-            Get
-                Return _override
-            End Get
-        End Property
-
-        Public Property ActiveNode() As UltraTreeNode
+        Public ReadOnly Property ActiveNode() As UltraTreeNode
             Get
                 Return TryCast(SelectedNode, UltraTreeNode)
             End Get
-            Set(ByVal value As UltraTreeNode)
-                SelectedNode = value
-            End Set
         End Property
-
-        Private Sub Override_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles _override.Changed
-            For Each node As UltraTreeNode In AllNodes(_nodes)
-                node.ShowState()
-            Next
-        End Sub
-
-        Private Shared Function AllNodes(ByVal nodes As TreeNodesCollection) As List(Of UltraTreeNode)
-            Dim result As New List(Of UltraTreeNode)
-            For Each node As UltraTreeNode In nodes
-                result.Add(node)
-                result.AddRange(AllNodes(node.Nodes))
-            Next
-            Return result
-        End Function
 
         Private Shared Function BuildStateImages() As ImageList
             Dim list As New ImageList()
@@ -503,7 +410,7 @@ Namespace Infragistics.Win.UltraWinTree
         ' ---- UI elements under the pointer: the tree and its vertical scrollbar ----
 
         Private Function ElementAt(ByVal p As Point) As Infragistics.Win.UIElement
-            Dim root As New UltraTreeUIElement(Me, New Rectangle(0, 0, Width, Height))
+            Dim root As New Infragistics.Win.UIElement(Nothing, Me, New Rectangle(0, 0, Width, Height))
             If HasVerticalScrollbar() Then
                 Dim barWidth As Integer = SystemInformation.VerticalScrollBarWidth
                 Dim bar As New VerticalScrollbarUIElement(root, New Rectangle(Math.Max(0, Width - barWidth - 2), 0, barWidth + 2, Height))

@@ -1,9 +1,8 @@
 ' Stand-in for the Infragistics.Win shared types (Infragistics NetAdvantage for Windows Forms, a commercial
 ' control suite that cannot be had here): appearances, the defaultable booleans and styles the program
-' sets, the UI elements that grid and tree hand to their callers, and the tooltip images.
+' sets, the UI elements that grid and tree hand to their callers, the tooltip images, and the keyed
+' collection behind the explorer bar's groups and the tab control's tabs.
 ' Written from the program's calls only.
-
-Imports System.ComponentModel
 
 Namespace Infragistics.Win
 
@@ -15,53 +14,20 @@ Namespace Infragistics.Win
 
     Public Enum UIElementButtonStyle
         [Default] = 0
-        Borderless = 1
-        Button = 2
-        Button3D = 3
-        Flat = 4
         FlatBorderless = 5
-        PopupBorderless = 6
-        PopupSoft = 7
-        Office2003ToolbarButton = 8
-        ButtonSoft = 9
-        WindowsXPCommandButton = 10
-        VisualStudio2005Button = 11
-        Office2007RibbonButton = 12
-        ScenicRibbonButton = 13
-        Office2010Button = 14
         WindowsVista = 15
-        ButtonSoftExtended = 16
-        Office2007ScrollbarButton = 17
-        Office2003ToolbarButtonEx = 18
-        Button3DOld = 19
         ItemButtonToolbar = 20
     End Enum
 
     Public Enum UIElementBorderStyle
         [Default] = 0
-        None = 1
-        Dotted = 2
-        Dashed = 3
-        Solid = 4
-        Inset = 5
-        Raised = 6
-        InsetSoft = 7
-        RaisedSoft = 8
-        Etched = 9
-        Rounded1 = 10
         Rounded1Etched = 11
-        Rounded3 = 12
         Rounded4 = 13
-        TwoColor = 14
-        WindowsVista = 15
     End Enum
 
     Public Enum ToolTipImage
         [Default] = 0
-        None = 1
-        [Error] = 2
         Info = 3
-        Warning = 4
     End Enum
 
     ''' <summary>
@@ -195,39 +161,22 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>
-    ''' A piece of a control's surface (a row, a cell, a header, a scrollbar). GetContext returns the
+    ''' A piece of a control's surface (a row, a cell, a scrollbar). GetContext returns the
     ''' object of the asked type that the element or one of its parents stands for.
     ''' </summary>
     Public Class UIElement
         Private ReadOnly _parent As UIElement
         Private ReadOnly _context As Object
         Private ReadOnly _rect As Rectangle
-        Private ReadOnly _children As New List(Of UIElement)
+        ''' <summary>Filled on demand by the elements that override PositionChildElements.</summary>
+        Protected ReadOnly ChildElements As New List(Of UIElement)
 
         Public Sub New(ByVal parent As UIElement, ByVal context As Object, ByVal rect As Rectangle)
             _parent = parent
             _context = context
             _rect = rect
-            If parent IsNot Nothing Then parent._children.Add(Me)
+            If parent IsNot Nothing Then parent.ChildElements.Add(Me)
         End Sub
-
-        Public ReadOnly Property Parent() As UIElement
-            Get
-                Return _parent
-            End Get
-        End Property
-
-        Public ReadOnly Property Rect() As Rectangle
-            Get
-                Return _rect
-            End Get
-        End Property
-
-        Public ReadOnly Property ChildElements() As List(Of UIElement)
-            Get
-                Return _children
-            End Get
-        End Property
 
         ''' <summary>Overridden by elements that build their children on demand.</summary>
         Protected Overridable Sub PositionChildElements()
@@ -237,7 +186,7 @@ Namespace Infragistics.Win
         Public Function ElementFromPoint(ByVal point As Point) As UIElement
             If Not _rect.Contains(point) Then Return Nothing
             PositionChildElements()
-            For Each child As UIElement In _children
+            For Each child As UIElement In ChildElements
                 Dim hit As UIElement = child.ElementFromPoint(point)
                 If hit IsNot Nothing Then Return hit
             Next
@@ -259,19 +208,50 @@ Namespace Infragistics.Win
     Public Class UIElementEventArgs
         Inherits EventArgs
 
-        Private ReadOnly _element As UIElement
+        Public ReadOnly Element As UIElement
 
         Public Sub New(ByVal element As UIElement)
-            _element = element
+            Me.Element = element
         End Sub
-
-        Public ReadOnly Property Element() As UIElement
-            Get
-                Return _element
-            End Get
-        End Property
     End Class
 
     Public Delegate Sub UIElementEventHandler(ByVal sender As Object, ByVal e As UIElementEventArgs)
+
+    ''' <summary>
+    ''' Items in order (For Each) and by key, a missing key throwing ArgumentException: the explorer
+    ''' bar's groups and the tab control's tabs. AddRange hands each added item to its owner (attach).
+    ''' </summary>
+    Public Class KeyedItems(Of T)
+        Implements IEnumerable
+
+        Private ReadOnly _items As New List(Of T)
+        Private ReadOnly _keyOf As Func(Of T, String)
+        Private ReadOnly _attach As Action(Of T)
+
+        Friend Sub New(ByVal keyOf As Func(Of T, String), ByVal attach As Action(Of T))
+            _keyOf = keyOf
+            _attach = attach
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal key As String) As T
+            Get
+                For Each i As T In _items
+                    If String.Equals(_keyOf(i), key, StringComparison.OrdinalIgnoreCase) Then Return i
+                Next
+                Throw New ArgumentException("No item with key '" & key & "'.", "key")
+            End Get
+        End Property
+
+        Public Sub AddRange(ByVal items As T())
+            For Each i As T In items
+                _items.Add(i)
+                _attach(i)
+            Next
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _items.GetEnumerator()
+        End Function
+    End Class
 
 End Namespace

@@ -23,7 +23,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Text
 Imports System.Threading
-Imports System.Xml.Linq
 
 Public Module Server
 
