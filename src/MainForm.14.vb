@@ -131,7 +131,7 @@ Partial Public Class MainForm
     ' Flexiable Next Button -----------------------------------------------
     Private Sub PicNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PicNext.Click
         ' Next dispatches on the RequestedFunction string, so each case must match exactly,
-        ' spelling included ("Duplicattor_3", "Rebuild Conformation"). A value with no case makes
+        ' spelling included ("Rebuild Conformation"). A value with no case makes
         ' Next do nothing.
         Select Case RequestedFunction
             Case "Drives Configuration"  'From Configuration Configure Drives

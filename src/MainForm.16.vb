@@ -428,12 +428,11 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Close is not cancelled here, so FormClosed still runs and Application.Exit ends the whole
-    ''' program. Only mnuCloseApp keeps the program running with the window hidden.
+    ''' A user's close is cancelled, so the program keeps running with the window hidden; Exit
+    ''' (File menu or tray) closes it for good, and FormClosed then ends the program.
     ''' </summary>
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Me.Hide()
-        ' Closing the window only hides it; File > Exit and the tray's Exit end the program.
         e.Cancel = (e.CloseReason = CloseReason.UserClosing)
     End Sub
 

@@ -287,8 +287,8 @@ Partial Public Class MainForm
 
             ' The main menu stays disabled while the selected device is rebuilding.
             EnableDisableMainMenu(Not mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress)
-            ' As for a RAID-1 unit, the tabs are filled from the clicked unit: a tab that stays
-            ' selected raises no tab change.
+            ' The tabs are filled from the clicked unit: a tab that stays selected raises no tab
+            ' change.
             mySysInfo.Devices(Device).DupliInfo.Configuration.Duplicator.Valid = "NO"
             LoadGeneralTabValues(Device)
             LoadDuplicatorSettingValues()

@@ -157,7 +157,6 @@ Module ModuleFuncs
                 Info.Help = "Image Restore" : ImageRestoreHelp = SetHelpText(Info, doc4, MyString)
                 Info.Help = "Creating Disk" : CreateDiskHelp = SetHelpText(Info, doc4, MyString)
                 Info.Help = "Volume Format" : FormatingDriveHelp = SetHelpText(Info, doc4, MyString)
-                Info.Help = "Programming Firmware" : ProgrammingFirmwareHelp = SetHelpText(Info, doc4, MyString)
 
                 Info.Help = "Array Tab"
                 ConfigurationTabs(0) = SetHelpText(Info, doc4, MyString)

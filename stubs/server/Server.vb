@@ -119,7 +119,8 @@ Public Module Server
             Case "ezupgrade.setnewactivationdate"
                 result = SetActivationDate(ParamText(call_, "newLicenseCode"), "", ParamText(call_, "licenseScheme"), ParamText(call_, "schemeCustomerID"), ParamText(call_, "oldLicenseCode"))
             Case "ezupgrade.islicenseeligible"
-                result = FindActivation(ParamText(call_, "licenseCode")) IsNot Nothing
+                ' Licence checks always refuse here.
+                result = False
             Case "ezmessagequeue.getproductmessagesfordate"
                 result = GetProductMessagesForDate(ParamText(call_, "productName"), ParamText(call_, "date"))
             Case Else
@@ -199,12 +200,6 @@ Public Module Server
     Private Function LoadActivations() As XDocument
         If File.Exists(ActivationsFile()) Then Return XDocument.Load(ActivationsFile())
         Return New XDocument(New XElement("Activations"))
-    End Function
-
-    Private Function FindActivation(ByVal licenseCode As String) As XElement
-        SyncLock m_Lock
-            Return LoadActivations().Root.Elements("Activation").FirstOrDefault(Function(a) CStr(a.Attribute("LicenseCode")) = licenseCode)
-        End SyncLock
     End Function
 
     ''' <summary>

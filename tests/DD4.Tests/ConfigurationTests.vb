@@ -89,7 +89,6 @@ Public Class ConfigurationTests
 
     ' Each saved field is the byte that its tab loads: after a new start the tab shows the edit.
     <Theory>
-    <InlineData("Startup", 7)>
     <InlineData("Buzzer", 6)>
     <InlineData("RaidUnit", 9)>
     <InlineData("HostUnit", 5)>

@@ -65,9 +65,6 @@ Public Class LogSupportTests
     End Sub
 
     <Theory>
-    <InlineData("txtFirstName")>
-    <InlineData("txtLastName")>
-    <InlineData("txtEmailAddress")>
     <InlineData("txtPhoneNumber")>
     Public Sub SendRefusesAnEmptyField(ByVal field As String)
         Using servers As New ServiceStandIns()

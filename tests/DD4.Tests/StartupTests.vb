@@ -14,7 +14,9 @@ Public Class StartupTests
         TestApp.Start()
         TestApp.Main.mnuCloseApp.PerformClick()
         Assert.False(TestApp.Main.Visible)
-        App.mNotify.ContextMenu.MenuItems(0).Text = "Show EzRaid Application"
+        ' A right click on the tray icon names the first item after the window's state.
+        GetType(App).GetMethod("mNotify_MouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {App.mNotify, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Right, 1, 0, 0, 0)})
+        Assert.Equal("Show EzRaid Application", App.mNotify.ContextMenu.MenuItems(0).Text)
         App.mNotify.ContextMenu.MenuItems(0).PerformClick()
         Assert.True(TestApp.Main.Visible)
         TestApp.Main.Close()
