@@ -27,12 +27,26 @@ export LD_PRELOAD=$PWD/bin/libptymodem.so
 export MONO_REGISTRY_PATH=$(mktemp -d)
 # The runner runs from bin/, so the program's own folder (Application.StartupPath) is bin/.
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit* bin/
-set +e
-xvfb-run -a mono bin/xunit.console.exe bin/DD4.Tests.dll -xml bin/results.xml -noshadow -parallel none -maxthreads 1
-rc=$?
+# In the runner's own domain the configuration is the runner's: it gets the program's appSettings.
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
-a = ET.parse('bin/results.xml').getroot().find('assembly')
-print(f"{int(a.get('passed'))} passed, {int(a.get('failed'))+int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
+runner = ET.parse('bin/xunit.console.exe.config')
+if runner.getroot().find('appSettings') is None:
+    runner.getroot().insert(0, ET.parse('bin/DD4.exe.config').getroot().find('appSettings'))
+    runner.write('bin/xunit.console.exe.config', encoding='utf-8', xml_declaration=True)
 PY
-exit $rc
+rm -f bin/results.xml
+set +e
+# The tests run in the runner's own domain (no domain unload to wait on at the end); the result is
+# read from the runner's XML report.
+timeout -k 10 1800 xvfb-run -a mono bin/xunit.console.exe bin/DD4.Tests.dll -xml bin/results.xml -noshadow -parallel none -maxthreads 1 -appdomains denied
+python3 - <<'PY'
+import sys, xml.etree.ElementTree as ET
+try:
+    a = ET.parse('bin/results.xml').getroot().find('assembly')
+except Exception as e:
+    print(f"0 passed, 1 failed (no test report: {e})"); sys.exit(1)
+failed = int(a.get('failed')) + int(a.get('errors', 0))
+print(f"{int(a.get('passed'))} passed, {failed} failed, {a.get('skipped')} skipped")
+sys.exit(1 if failed or int(a.get('total')) == 0 else 0)
+PY

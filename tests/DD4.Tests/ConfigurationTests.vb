@@ -8,11 +8,7 @@ Public Class ConfigurationTests
     Public Sub New()
         TestApp.Start()
         TestApp.Main.Show()
-        ' The tabs show help text read from BarMenuDD4.rtf beside the started exe: under the test
-        ' runner that is the runner's folder, where there is none.
-        For i As Integer = 0 To ConfigurationTabs.Length - 1
-            If ConfigurationTabs(i) Is Nothing Then ConfigurationTabs(i) = New System.Windows.Forms.RichTextBox()
-        Next
+        TestApp.NoHelpFile(ConfigurationTabs)
         TestApp.Main.LoadHomePanel()
     End Sub
 
@@ -74,7 +70,7 @@ Public Class ConfigurationTests
         Dim offered As Boolean = TestApp.Main.SaveConfigurationSetting.Visible
         Dim before As Integer = TestApp.Messages.Count
 
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
 
         Assert.Equal(TestApp.Main.PanelConfigurationTabControl, TestApp.Main.PanelConfigurationTabControl.Parent.Controls(0))
         Assert.Superset(New HashSet(Of String)({"Array", "General", "Startup", "Buzzer", "RaidUnit"}), New HashSet(Of String)(tabs))
@@ -100,7 +96,7 @@ Public Class ConfigurationTests
         Units.ShowTab(tab)
         Dim factory As Decimal = Shown(tab)
         Change(tab, value)
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
 
         Units.ReadAtStart(device)
         Change(tab, factory)
@@ -120,7 +116,7 @@ Public Class ConfigurationTests
         TestApp.Main.NumericUpDownRejectCount.Value = 8
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Cancel
 
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
 
         Assert.Equal(stored, Units.Stored(raid))
         Assert.True(TestApp.Main.SaveConfigurationSetting.Visible)
@@ -134,10 +130,10 @@ Public Class ConfigurationTests
         Units.Click(raid)
         Units.ShowTab("RaidUnit")
         TestApp.Main.NumericUpDownRejectCount.Value = 9
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
         Units.ShowTab("Buzzer")
         TestApp.Main.CBBuzzerModeControl.SelectedIndex = 0
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
         Dim before As Integer = TestApp.Messages.Count
 
         Units.ToolsItem(raid, "Restore Factory Settings").PerformClick()
@@ -157,12 +153,12 @@ Public Class ConfigurationTests
         Units.Click(raid)
         Units.ShowTab("RaidUnit")
         TestApp.Main.NumericUpDownRejectCount.Value = 9
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
         Units.ShowTab("HostUnit")
         TestApp.Main.NumericUpDownHostMaxRetry.Value = 6
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
 
-        Units.ClickControl(TestApp.Main.RestoreFactoryDefault)
+        TestApp.Click(TestApp.Main.RestoreFactoryDefault)
 
         Assert.Equal(3D, TestApp.Main.NumericUpDownHostMaxRetry.Value)
         Units.ReadAtStart(raid)
@@ -176,11 +172,11 @@ Public Class ConfigurationTests
         Units.Click(raid)
         Units.ShowTab("Startup")
         TestApp.Main.CBLazyDriveTypeOptions.SelectedIndex = 5
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
         Dim stored As Byte() = Units.Stored(raid)
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.No
 
-        Units.ClickControl(TestApp.Main.RestoreFactoryDefault)
+        TestApp.Click(TestApp.Main.RestoreFactoryDefault)
 
         Assert.Equal(stored, Units.Stored(raid))
         Assert.Equal(5, TestApp.Main.CBLazyDriveTypeOptions.SelectedIndex)
@@ -224,7 +220,7 @@ Public Class ConfigurationTests
         Units.Click(duplicator)
         Units.ShowTab("Duplicator")
         TestApp.Main.CBDuplicatorStyle.SelectedIndex = 3
-        Units.ClickControl(TestApp.Main.SaveConfigurationSetting)
+        TestApp.Click(TestApp.Main.SaveConfigurationSetting)
         Dim before As Integer = TestApp.Messages.Count
 
         TestApp.Main.mnuFactoryDefault_Click(New System.Windows.Forms.ToolStripMenuItem("Restore Factory Settings") With {.Tag = CByte(duplicator)}, EventArgs.Empty)
@@ -243,13 +239,14 @@ Friend Module Units
         Return Array.FindIndex(mySysInfo.Devices, Function(d) d.DD4Device = "YES" AndAlso d.DupliInfo.ProductType = productType)
     End Function
 
-    Public Sub ClickControl(ByVal control As System.Windows.Forms.Control)
-        GetType(System.Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
-    End Sub
-
     ' A left click on the unit's picture on the home panel.
     Public Sub Click(ByVal device As Integer)
         TestApp.Main.LoadHomePanel()
+        ClickPicture(device)
+    End Sub
+
+    ' A left click on the unit's picture, on the panel that is shown now.
+    Public Sub ClickPicture(ByVal device As Integer)
         GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mySysInfo.Devices(device).DupliInfo.DupliDisk.Dupli, New Object() {New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 10, 10, 0)})
     End Sub
 

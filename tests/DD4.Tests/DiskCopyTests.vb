@@ -7,10 +7,7 @@ Public Class DiskCopyTests
     Public Sub New()
         TestApp.Start()
         ' After a copy the program restarts the target with devcon (stand-in in stubs/bin).
-        Dim host As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "bin"))
-        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(host) Then
-            Environment.SetEnvironmentVariable("PATH", host & ":" & Environment.GetEnvironmentVariable("PATH"))
-        End If
+        HostPrograms.Use()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -28,11 +25,6 @@ Public Class DiskCopyTests
         Return Array.FindIndex(mySysInfo.Devices, Function(d) Not String.IsNullOrEmpty(d.productid) AndAlso d.SystemDisk <> "YES" AndAlso d.DD4Device <> "YES")
     End Function
 
-    ' The file that holds a simulated disk's contents (device stand-in: <data>/<index>-<name>/disk.img).
-    Private Shared Function DiskFile(ByVal device As Integer) As String
-        Return Path.Combine(Directory.GetDirectories(Environment.GetEnvironmentVariable("DD4_DATA"), device & "-*").Single(), "disk.img")
-    End Function
-
     Private Shared Function DiskButton(ByVal device As Integer) As Infragistics.Win.Misc.UltraButton
         Return TestApp.Main.pnlDiskDrives.Controls.OfType(Of Infragistics.Win.Misc.UltraButton).First(Function(b) CInt(b.Tag) = device)
     End Function
@@ -45,10 +37,6 @@ Public Class DiskCopyTests
         copy.Tag = disk
         copy.Location = New System.Drawing.Point(cursor.X - copy.Width \ 2, cursor.Y - copy.Height \ 2)
         TestApp.Main.DiskSlots_MouseEnter(slot, EventArgs.Empty)
-    End Sub
-
-    Private Shared Sub Click(ByVal picture As System.Windows.Forms.Control)
-        GetType(System.Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picture, New Object() {EventArgs.Empty})
     End Sub
 
     ' Next is usable when its picture lies over its grayed twin.
@@ -65,43 +53,43 @@ Public Class DiskCopyTests
     <Fact>
     Public Sub DiskCopyLeavesTheTargetEqualToTheSource()
         Dim source As Integer = SystemDisk(), target As Integer = OtherDisk()
-        File.WriteAllBytes(DiskFile(target), New Byte(CInt(New FileInfo(DiskFile(target)).Length) - 1) {})
+        TestApp.Blank(TestApp.DeviceFile(target, "disk.img"))
         Dim before As Integer = TestApp.Messages.Count
         Environment.SetEnvironmentVariable("DD4_COPY_SECONDS", "2")
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
 
         ChooseDisks(source, target)
         Assert.True(NextIsOn())
-        Click(TestApp.Main.PicNext)
+        TestApp.Click(TestApp.Main.PicNext)
 
         Assert.Equal({"This function will erase all data on your traget drive" & vbCrLf & "Do you like to Continue?", "Disk Copy Completed Successful"}, TestApp.Messages.Skip(before))
-        Assert.Equal(File.ReadAllBytes(DiskFile(source)), File.ReadAllBytes(DiskFile(target)))
+        Assert.Equal(File.ReadAllBytes(TestApp.DeviceFile(source, "disk.img")), File.ReadAllBytes(TestApp.DeviceFile(target, "disk.img")))
     End Sub
 
     <Fact>
     Public Sub CancelStopsARunningDiskCopy()
         Dim source As Integer = SystemDisk(), target As Integer = OtherDisk()
-        Dim size As Integer = CInt(New FileInfo(DiskFile(target)).Length)
-        File.WriteAllBytes(DiskFile(target), New Byte(size - 1) {})
+        Dim size As Integer = CInt(New FileInfo(TestApp.DeviceFile(target, "disk.img")).Length)
+        TestApp.Blank(TestApp.DeviceFile(target, "disk.img"))
         Dim before As Integer = TestApp.Messages.Count
         Environment.SetEnvironmentVariable("DD4_COPY_SECONDS", "30")
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
         Dim cancel As New System.Windows.Forms.Timer With {.Interval = 2000}
         AddHandler cancel.Tick, Sub()
                                     cancel.Stop()
-                                    Click(TestApp.Main.PicCancel)
+                                    TestApp.Click(TestApp.Main.PicCancel)
                                 End Sub
 
         ChooseDisks(source, target)
         Dim watch As Stopwatch = Stopwatch.StartNew()
         cancel.Start()
-        Click(TestApp.Main.PicNext)
+        TestApp.Click(TestApp.Main.PicNext)
         cancel.Dispose()
 
         Assert.True(watch.Elapsed.TotalSeconds < 15, "the copy ran on after Cancel")
         Assert.Equal({"Cancel Disk Copy?", "Backup aborted by user."}, TestApp.Messages.Skip(before + 1))
-        Dim copied As Byte() = File.ReadAllBytes(DiskFile(target))
-        Assert.Equal(File.ReadAllBytes(DiskFile(source)).Take(4096), copied.Take(4096))
+        Dim copied As Byte() = File.ReadAllBytes(TestApp.DeviceFile(target, "disk.img"))
+        Assert.Equal(File.ReadAllBytes(TestApp.DeviceFile(source, "disk.img")).Take(4096), copied.Take(4096))
         Assert.True(copied.Skip(size - 4096).All(Function(b) b = 0), "the end of the target was written")
     End Sub
 

@@ -13,32 +13,6 @@ Public Class EmailNotificationTests
     ' uses (25), on a loopback address of this run's own; it prints each message that it receives.
     Private Shared ReadOnly SmtpHost As String = "127.0.0." & (2 + Process.GetCurrentProcess.Id Mod 250)
 
-    Private Shared Function StartSmtpSink(ByVal received As System.Text.StringBuilder) As Process
-        Dim sink As New Process
-        sink.StartInfo = New ProcessStartInfo("/usr/bin/python3", "-u -m smtpd -n -c DebuggingServer " & SmtpHost & ":25")
-        sink.StartInfo.UseShellExecute = False
-        sink.StartInfo.RedirectStandardOutput = True
-        sink.StartInfo.RedirectStandardError = True
-        AddHandler sink.OutputDataReceived, Sub(s, e)
-                                                SyncLock received
-                                                    received.AppendLine(e.Data)
-                                                End SyncLock
-                                            End Sub
-        sink.Start()
-        sink.BeginOutputReadLine()
-        sink.BeginErrorReadLine()
-        For i As Integer = 1 To 50
-            Try
-                Using probe As New System.Net.Sockets.TcpClient(SmtpHost, 25)
-                End Using
-                Exit For
-            Catch ex As System.Net.Sockets.SocketException
-                System.Threading.Thread.Sleep(100)
-            End Try
-        Next
-        Return sink
-    End Function
-
     ' Opens the dialog as Edit > Email Notification does (the menu also shows the help text, which
     ' is read from beside the test runner here) and, once it is up, does what the user does in it
     ' and presses OK. Shown again (the values were refused), it is cancelled.
@@ -63,9 +37,9 @@ Public Class EmailNotificationTests
 
     <Fact>
     Public Sub SavedSettingsAreReadBackAndSingleModeIsMailedOncePerInterval()
-        Dim raid As Integer = Array.FindIndex(mySysInfo.Devices, Function(d) d.DupliInfo.ProductType = "Raid-1")
+        Dim raid As Integer = Units.Of("Raid-1")
         Dim received As New System.Text.StringBuilder
-        Dim sink As Process = StartSmtpSink(received)
+        Dim sink As Process = TestApp.StartServer("/usr/bin/python3", "-u -m smtpd -n -c DebuggingServer " & SmtpHost & ":25", SmtpHost, 25, 5, received)
         Dim shown As String = Nothing
         Try
             ConfigureEmail(Sub(dlg)

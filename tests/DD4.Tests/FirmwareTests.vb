@@ -6,11 +6,7 @@ Public Class FirmwareTests
 
     Public Sub New()
         TestApp.Start()
-        ' The screens show help text read from BarMenuDD4.rtf beside the started exe: under the
-        ' test runner that is the runner's folder, where there is none.
-        For i As Integer = 0 To FirmwareUpgradeHelp.Length - 1
-            If FirmwareUpgradeHelp(i) Is Nothing Then FirmwareUpgradeHelp(i) = New System.Windows.Forms.RichTextBox()
-        Next
+        TestApp.NoHelpFile(FirmwareUpgradeHelp)
     End Sub
 
     Private Shared ReadOnly Property Raid() As Integer
@@ -23,22 +19,6 @@ Public Class FirmwareTests
     Private Shared Sub WriteHexFile(ByVal path As String)
         File.WriteAllLines(path, {":020000040000FA", ":10000000457A52616964206669726D776172652014", ":10001000322E313020FFFFFFFFFFFFFFFFFFFFFF0A", ":00000001FF"})
     End Sub
-
-    Private Shared Function StartServer(ByVal arguments As String, ByVal port As Integer) As Process
-        Dim server As Process = Process.Start(New ProcessStartInfo("/usr/bin/python3", arguments) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})
-        server.BeginErrorReadLine()
-        server.BeginOutputReadLine()
-        For i As Integer = 1 To 50
-            Try
-                Using probe As New System.Net.Sockets.TcpClient("127.0.0.1", port)
-                End Using
-                Exit For
-            Catch ex As System.Net.Sockets.SocketException
-                System.Threading.Thread.Sleep(100)
-            End Try
-        Next
-        Return server
-    End Function
 
     ' Runs the upgrade as Next on the location panel does, answering every box with Yes, until the
     ' final status has been shown and the home panel is back; then reads the unit again.
@@ -105,8 +85,8 @@ Public Class FirmwareTests
         Dim webPort As Integer = CType(free.LocalEndpoint, System.Net.IPEndPoint).Port
         free.Stop()
         Dim probe As String = Global.DD4.My.MySettings.Default.InternetProbeURL
-        Dim ftp As Process = StartServer("-m pyftpdlib -i 127.0.0.1 -p " & ftpPort & " -d " & site & " -u YOUR_FTP_USER -P YOUR_FTP_PASSWORD", ftpPort)
-        Dim web As Process = StartServer("-m http.server " & webPort & " --bind 127.0.0.1 --directory " & site, webPort)
+        Dim ftp As Process = TestApp.StartServer("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & ftpPort & " -d " & site & " -u YOUR_FTP_USER -P YOUR_FTP_PASSWORD", "127.0.0.1", ftpPort, 5)
+        Dim web As Process = TestApp.StartServer("/usr/bin/python3", "-m http.server " & webPort & " --bind 127.0.0.1 --directory " & site, "127.0.0.1", webPort, 5)
         Global.DD4.My.MySettings.Default("InternetProbeURL") = "http://127.0.0.1:" & webPort & "/"
         TestApp.Main.RbUpgrateFromSolrotiaWebSite.Checked = True
         Try

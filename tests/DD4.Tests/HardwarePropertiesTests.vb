@@ -6,7 +6,7 @@ Public Class HardwarePropertiesTests
     Implements IDisposable
 
     Private Const PROGRAM_KEY As String = "Software\DPS\DupliDisk-4\"
-    Private ReadOnly seeded As New List(Of Tuple(Of String, String, Object))
+    Private ReadOnly seeded As New SeededRegistry
 
     Public Sub New()
         TestApp.Start()
@@ -14,27 +14,16 @@ Public Class HardwarePropertiesTests
 
     ' Puts back every registry value that the test set and the properties read from them.
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each s As Tuple(Of String, String, Object) In Enumerable.Reverse(seeded)
-            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(s.Item1)
-                If s.Item3 Is Nothing Then key.DeleteValue(s.Item2, False) Else key.SetValue(s.Item2, s.Item3)
-            End Using
-        Next
+        seeded.PutBack()
         App.LoadHardwareProperty()
         TestApp.Main.LoadHomePanel()
     End Sub
 
-    Private Sub Seed(ByVal keyName As String, ByVal name As String, ByVal value As String)
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyName)
-            seeded.Add(Tuple.Create(keyName, name, key.GetValue(name)))
-            key.SetValue(name, value)
-        End Using
-    End Sub
-
     ' What the drive registration leaves for one drive.
     Private Sub Register(ByVal drive As String, ByVal status As String, ByVal id As String, ByVal capacity As String)
-        Seed(PROGRAM_KEY & drive, "Status", status)
-        Seed(PROGRAM_KEY & drive, "Device ID", id)
-        Seed(PROGRAM_KEY & drive, "Capacity", capacity)
+        seeded.Seed(PROGRAM_KEY & drive, "Status", status)
+        seeded.Seed(PROGRAM_KEY & drive, "Device ID", id)
+        seeded.Seed(PROGRAM_KEY & drive, "Capacity", capacity)
     End Sub
 
     Private Shared Function InFront(ByVal panel As System.Windows.Forms.Panel) As Boolean

@@ -16,16 +16,12 @@ Public Class HelpAndLogsTests
         TestApp.Main.LoadHomePanel()
     End Sub
 
-    Private Shared Sub Click(ByVal control As System.Windows.Forms.Control)
-        GetType(System.Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub HelpTopicsWithNoReaderShowsTheMessageAndOpensTheReadersPage()
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Adobe\Acrobat Reader", False)
         Dim before As Integer = HostPrograms.Opened.Count
 
-        Dim shown As String = HostPrograms.AnswerMessageBox(System.Windows.Forms.DialogResult.Yes, Sub() TestApp.Main.mnuHelpTopics.PerformClick())
+        Dim shown As String = TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.Yes, Sub() TestApp.Main.mnuHelpTopics.PerformClick())
 
         Assert.Equal(AppResources.Messages.AdobeReaderRequired, shown)
         Assert.Equal({"IExplore http://www.adobe.com/products/acrobat/readstep2.html"}, HostPrograms.Opened(before + 1).Skip(before))
@@ -36,7 +32,7 @@ Public Class HelpAndLogsTests
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Adobe\Acrobat Reader", False)
         Dim before As Integer = HostPrograms.Opened.Count
 
-        HostPrograms.AnswerMessageBox(System.Windows.Forms.DialogResult.No, Sub() TestApp.Main.mnuHelpTopics.PerformClick())
+        TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.No, Sub() TestApp.Main.mnuHelpTopics.PerformClick())
 
         TestApp.Pump(1)
         Assert.Equal(before, HostPrograms.Opened.Count)
@@ -47,8 +43,8 @@ Public Class HelpAndLogsTests
         Dim manual As String = New Uri(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HTM_EzRAID_DD4_Manual.htm")).AbsoluteUri
         Dim before As Integer = HostPrograms.Opened.Count
 
-        Click(TestApp.Main.Help_GeneralTab)
-        Click(TestApp.Main.Help_ChannelsTab)
+        TestApp.Click(TestApp.Main.Help_GeneralTab)
+        TestApp.Click(TestApp.Main.Help_ChannelsTab)
 
         Assert.Equal({"xdg-open " & manual, "xdg-open " & manual}, HostPrograms.Opened(before + 2).Skip(before))
     End Sub
@@ -74,7 +70,7 @@ Public Class HelpAndLogsTests
         Dim before As Integer = HostPrograms.Opened.Count
 
         TestApp.Main.mnuViewApplicationLog.PerformClick()
-        Dim asked As String = HostPrograms.AnswerMessageBox(System.Windows.Forms.DialogResult.OK, Sub() TestApp.Main.mnuClearApplicationLogs.PerformClick())
+        Dim asked As String = TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK, Sub() TestApp.Main.mnuClearApplicationLogs.PerformClick())
         Dim cleared As String = File.ReadAllText(m_LogFile)
 
         Assert.Equal({"NotePad " & HostPrograms.NativePath(m_LogFile)}, HostPrograms.Opened(before + 1).Skip(before))
@@ -87,7 +83,7 @@ Public Class HelpAndLogsTests
     Public Sub CancellingTheClearKeepsTheLog()
         WriteToLog("an entry that stays")
 
-        HostPrograms.AnswerMessageBox(System.Windows.Forms.DialogResult.Cancel, Sub() TestApp.Main.MenuClearDupliDiskLogs.PerformClick())
+        TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.Cancel, Sub() TestApp.Main.MenuClearDupliDiskLogs.PerformClick())
 
         Assert.Contains("an entry that stays", File.ReadAllText(m_LogFile))
     End Sub
@@ -122,50 +118,3 @@ Public Class HelpAndLogsTests
     End Sub
 
 End Class
-
-' The host programs that the program starts by name (IExplore, NotePad, xdg-open) are the stand-ins
-' in stubs/bin, put first on PATH; each appends what it was asked to open to the file in DD4_OPENED.
-Friend Module HostPrograms
-
-    Private ReadOnly record As String = Path.Combine(Path.GetTempPath(), "dd4-opened-" & Process.GetCurrentProcess.Id & ".txt")
-
-    Public Sub Use()
-        Dim stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "bin"))
-        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(stubs & ":") Then
-            Environment.SetEnvironmentVariable("PATH", stubs & ":" & Environment.GetEnvironmentVariable("PATH"))
-        End If
-        Environment.SetEnvironmentVariable("DD4_OPENED", record)
-    End Sub
-
-    ' The lines recorded so far; with a count, waits (pumping) until that many are there.
-    Public Function Opened(Optional ByVal count As Integer = 0) As List(Of String)
-        TestApp.Pump(10, Function() File.Exists(record) AndAlso File.ReadAllLines(record).Length >= count)
-        Return If(File.Exists(record), File.ReadAllLines(record).ToList(), New List(Of String))
-    End Function
-
-    ' A Windows path of the program's (backslashes) as a path of this system.
-    Public Function NativePath(ByVal windowsPath As String) As String
-        Return Path.GetFullPath(windowsPath.Replace("\"c, "/"c))
-    End Function
-
-    ' Runs the action and answers the plain message box (MessageBox.Show) that it shows; returns
-    ' the box's text.
-    Public Function AnswerMessageBox(ByVal answer As System.Windows.Forms.DialogResult, ByVal action As Action) As String
-        Dim text As String = Nothing
-        Dim answerer As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler answerer.Tick, Sub()
-                                      For Each box As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form).Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
-                                          text = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
-                                          box.DialogResult = answer
-                                      Next
-                                  End Sub
-        answerer.Start()
-        Try
-            action()
-        Finally
-            answerer.Dispose()
-        End Try
-        Return text
-    End Function
-
-End Module

@@ -6,17 +6,13 @@ Public Class HomePanelTests
         TestApp.Start()
     End Sub
 
-    Private Shared Function Unit(ByVal productType As String) As Integer
-        Return Array.FindIndex(mySysInfo.Devices, Function(d) d.DupliInfo.ProductType = productType)
-    End Function
-
     Private Shared Function Tip(ByVal control As System.Windows.Forms.Control) As String
         Return TestApp.Main.ToolTipManager.GetUltraToolTip(control).ToolTipText
     End Function
 
     <Fact>
     Public Sub EachUnitShowsItsChannelsAndItsTimerKeepsThemCurrent()
-        Dim raid As Integer = Unit("Raid-1")
+        Dim raid As Integer = Units.Of("Raid-1")
         With mySysInfo.Devices(raid).DupliInfo.DupliDisk
             Assert.Equal({"(R/W)", "(W/O)"}, { .Channels(0).Text, .Channels(1).Text})
             Assert.StartsWith("Channel - (1) (Primary) - Active for Read/Write" & vbCrLf & "WDC WD5000AAKS-00A7B0", Tip(.Channels(0)))
@@ -24,8 +20,8 @@ Public Class HomePanelTests
             Assert.NotNull(.ChannelsLed(1).Image)
             Assert.NotNull(.StatusLed.Image)
         End With
-        Assert.Equal(3, mySysInfo.Devices(Unit("Duplicator")).DupliInfo.DupliDisk.Channels.Count(Function(c) c IsNot Nothing))
-        Assert.Equal(2, mySysInfo.Devices(Unit("EzCopy")).DupliInfo.DupliDisk.Channels.Count(Function(c) c IsNot Nothing))
+        Assert.Equal(3, mySysInfo.Devices(Units.Of("Duplicator")).DupliInfo.DupliDisk.Channels.Count(Function(c) c IsNot Nothing))
+        Assert.Equal(2, mySysInfo.Devices(Units.Of("EzCopy")).DupliInfo.DupliDisk.Channels.Count(Function(c) c IsNot Nothing))
 
         ' What the panel shows goes stale; the next tick of the unit's timer reads the unit again.
         mySysInfo.Devices(raid).DupliInfo.DupliDisk.Channels(1).Text = ""

@@ -7,7 +7,7 @@ Public Class PreferencesTests
 
     Private Const PREFERENCES_KEY As String = "Software\DPS\DupliDisk-4\Prefernces"
     Private ReadOnly installFolder As String = Path.Combine(Path.GetTempPath(), "dd4-install-" & Process.GetCurrentProcess.Id)
-    Private ReadOnly seeded As New List(Of Tuple(Of String, String, Object))
+    Private ReadOnly seeded As New SeededRegistry
 
     Public Sub New()
         TestApp.Start()
@@ -18,28 +18,17 @@ Public Class PreferencesTests
         End If
         ' What the product's installer leaves: the program's key and its install folder.
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\DPS\DupliDisk-4").Close()
-        Seed("Software\DPS\EzBackup", "InstallDir", installFolder & "\")
+        seeded.Seed("Software\DPS\EzBackup", "InstallDir", installFolder & "\")
         For Each name As String In {"Load At Startup", "Log Application Data", "Log EzImage Dll Data", "Serial Ports Search", "Serial Port Baud Rate"}
-            Seed(PREFERENCES_KEY, name, Nothing)
+            seeded.Seed(PREFERENCES_KEY, name, Nothing)
         Next
     End Sub
 
     ' Puts back every registry value that the test changed and applies the logging they say.
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each s As Tuple(Of String, String, Object) In Enumerable.Reverse(seeded)
-            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(s.Item1)
-                If s.Item3 Is Nothing Then key.DeleteValue(s.Item2, False) Else key.SetValue(s.Item2, s.Item3)
-            End Using
-        Next
+        seeded.PutBack()
         App.ProgramLoggingOptions()
         TestApp.Main.LoadHomePanel()
-    End Sub
-
-    Private Sub Seed(ByVal keyName As String, ByVal name As String, ByVal value As String)
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyName)
-            seeded.Add(Tuple.Create(keyName, name, key.GetValue(name)))
-            If value Is Nothing Then key.DeleteValue(name, False) Else key.SetValue(name, value)
-        End Using
     End Sub
 
     Private Shared Function Preference(ByVal name As String) As Object
@@ -63,7 +52,7 @@ Public Class PreferencesTests
         form.CBSearchSerailPort.Checked = searchSerialPorts
         form.RBBaudRate.Checked = baud9600
         form.RadioButton4.Checked = Not baud9600
-        GetType(System.Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.PicNext, New Object() {EventArgs.Empty})
+        TestApp.Click(form.PicNext)
     End Sub
 
     <Fact>
@@ -98,7 +87,7 @@ Public Class PreferencesTests
     <Fact>
     Public Sub TheLibraryLogIsSwitchedOnOnlyWithAnInstallFolder()
         SavePreferences(False, False, False, False, False)
-        Seed("Software\DPS\EzBackup", "InstallDir", "")
+        seeded.Seed("Software\DPS\EzBackup", "InstallDir", "")
 
         SavePreferences(False, False, True, False, False)
 

@@ -7,7 +7,7 @@ Public Class QuickBackupTests
     Private Const SWAP_KEY As String = "Software\DPS\EzBackup\Swap"
     Private Const PROGRAM_KEY As String = "Software\DPS\DupliDisk-4\"
     Private ReadOnly volume As String = Path.Combine(Path.GetTempPath(), "dd4-swap-" & Process.GetCurrentProcess.Id) & "/"
-    Private ReadOnly seeded As New List(Of Tuple(Of String, String, Object))
+    Private ReadOnly seeded As New SeededRegistry
 
     Public Sub New()
         TestApp.Start()
@@ -17,20 +17,9 @@ Public Class QuickBackupTests
 
     ' Puts back every registry value that the test set.
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each s As Tuple(Of String, String, Object) In Enumerable.Reverse(seeded)
-            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(s.Item1)
-                If s.Item3 Is Nothing Then key.DeleteValue(s.Item2, False) Else key.SetValue(s.Item2, s.Item3)
-            End Using
-        Next
+        seeded.PutBack()
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.OK
         TestApp.Main.LoadHomePanel()
-    End Sub
-
-    Private Sub Seed(ByVal keyName As String, ByVal name As String, ByVal value As String)
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(keyName)
-            seeded.Add(Tuple.Create(keyName, name, key.GetValue(name)))
-            key.SetValue(name, value)
-        End Using
     End Sub
 
     Private Shared Function RegistryValue(ByVal keyName As String, ByVal name As String) As Object
@@ -43,20 +32,20 @@ Public Class QuickBackupTests
     ' source, a folder standing for the swap drive's volume as the target, the default schedule.
     Private Function Install() As Integer
         Dim source As Integer = Array.FindIndex(mySysInfo.Devices, Function(d) d.SystemDisk = "YES")
-        Seed(SWAP_KEY & "\SourceDrive", "OsIndex", CStr(mySysInfo.Devices(source).OsIndex))
-        Seed(SWAP_KEY & "\TargetDrive", "Drive Letter", volume)
-        Seed(PROGRAM_KEY, "Initialization", "Valid")
-        Seed(PROGRAM_KEY, "Schedule.Image", "Weekly Every Sunday at 5:00 PM")
-        Seed(PROGRAM_KEY, "Schedule.Snapshot", "Every 1 Hour")
-        Seed(PROGRAM_KEY, "Next.Image.Run", "")
-        Seed(PROGRAM_KEY, "Next.Snapshot.Run", "")
+        seeded.Seed(SWAP_KEY & "\SourceDrive", "OsIndex", CStr(mySysInfo.Devices(source).OsIndex))
+        seeded.Seed(SWAP_KEY & "\TargetDrive", "Drive Letter", volume)
+        seeded.Seed(PROGRAM_KEY, "Initialization", "Valid")
+        seeded.Seed(PROGRAM_KEY, "Schedule.Image", "Weekly Every Sunday at 5:00 PM")
+        seeded.Seed(PROGRAM_KEY, "Schedule.Snapshot", "Every 1 Hour")
+        seeded.Seed(PROGRAM_KEY, "Next.Image.Run", "")
+        seeded.Seed(PROGRAM_KEY, "Next.Snapshot.Run", "")
         Return source
     End Function
 
     <Fact>
     Public Sub QuickBackupWritesAnImageOfTheSwapSourceAndTheNextRunTimes()
         Dim source As Integer = Install()
-        Dim contents As Byte() = File.ReadAllBytes(Path.Combine(Directory.GetDirectories(Environment.GetEnvironmentVariable("DD4_DATA"), source & "-*").Single(), "disk.img"))
+        Dim contents As Byte() = File.ReadAllBytes(TestApp.DeviceFile(source, "disk.img"))
         Dim before As Integer = TestApp.Messages.Count
         Dim started As Date = Now
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
@@ -86,7 +75,7 @@ Public Class QuickBackupTests
     <Fact>
     Public Sub NextRunTimesAreNoneUntilTheSwapDrivesAreSetUp()
         Install()
-        Seed(PROGRAM_KEY, "Initialization", "InValid")
+        seeded.Seed(PROGRAM_KEY, "Initialization", "InValid")
 
         Backup.RegisterNextSnapShotTime()
         Backup.RegisterNextImageTime()

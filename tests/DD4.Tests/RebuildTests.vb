@@ -8,13 +8,7 @@ Public Class RebuildTests
 
     Public Sub New()
         TestApp.Start()
-        ' The tabs and the progress screen show help text read from BarMenuDD4.rtf beside the
-        ' started exe: under the test runner that is the runner's folder, where there is none.
-        For Each help As System.Windows.Forms.RichTextBox() In {ConfigurationTabs, RebuildHelp}
-            For i As Integer = 0 To help.Length - 1
-                If help(i) Is Nothing Then help(i) = New System.Windows.Forms.RichTextBox()
-            Next
-        Next
+        TestApp.NoHelpFile(ConfigurationTabs, RebuildHelp)
         ' The device stand-in runs each rebuild or duplication this long (units.txt says 20 s).
         Environment.SetEnvironmentVariable("DD4_REBUILD_SECONDS", "6")
         TestApp.Main.LoadHomePanel()
@@ -23,7 +17,7 @@ Public Class RebuildTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Environment.SetEnvironmentVariable("DD4_REBUILD_SECONDS", Nothing)
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.OK
-        For Each device As Integer In {Unit("Raid-1"), Unit("Duplicator")}
+        For Each device As Integer In {Units.Of("Raid-1"), Units.Of("Duplicator")}
             If mySysInfo.Devices(device).DupliInfo.RebuildIsInProgress Then
                 ActiveDupliDisk = device
                 TestApp.Main.CancelRebuild()
@@ -32,41 +26,11 @@ Public Class RebuildTests
         TestApp.Main.LoadHomePanel()
     End Sub
 
-    Private Shared Function Unit(ByVal productType As String) As Integer
-        Return Array.FindIndex(mySysInfo.Devices, Function(d) d.DupliInfo.ProductType = productType)
-    End Function
-
-    ' The file that holds a unit channel's disk (device stand-in: <data>/<index>-<name>/channelN.img).
-    Private Shared Function ChannelFile(ByVal device As Integer, ByVal channel As Integer) As String
-        Return Path.Combine(Directory.GetDirectories(Environment.GetEnvironmentVariable("DD4_DATA"), device & "-*").Single(), "channel" & channel & ".img")
-    End Function
-
-    Private Shared Sub Blank(ByVal file As String)
-        IO.File.WriteAllBytes(file, New Byte(CInt(New FileInfo(file).Length) - 1) {})
-    End Sub
-
-    Private Shared Sub Click(ByVal control As System.Windows.Forms.Control)
-        GetType(System.Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
-    End Sub
-
     ' A left click on the unit's picture on the home panel, then a click on the Rebuild group.
     Private Shared Sub OpenRebuildGroup(ByVal device As Integer)
-        Dim picture As System.Windows.Forms.PictureBox = mySysInfo.Devices(device).DupliInfo.DupliDisk.Dupli
-        GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picture, New Object() {New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 10, 10, 0)})
+        Units.ClickPicture(device)
         TestApp.Main.uxplbarNavigationBar.ActiveGroup = TestApp.Main.uxplbarNavigationBar.Groups("Rebuild")
     End Sub
-
-    ' On its way to the duplication screen the program shows a plain MsgBox; this closes it.
-    Private Shared Function CloseMsgBoxes() As System.Windows.Forms.Timer
-        Dim closer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler closer.Tick, Sub()
-                                    For Each box As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                                        box.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Return closer
-    End Function
 
     Private Shared Function Shown(ByVal before As Integer, ByVal text As String) As Boolean
         SyncLock TestApp.Messages
@@ -82,14 +46,14 @@ Public Class RebuildTests
 
     <Fact>
     Public Sub RebuildRunsWithProgressAndEndsWithItsMessageAndTheErrorList()
-        Dim raid As Integer = Unit("Raid-1")
-        Blank(ChannelFile(raid, 1))
+        Dim raid As Integer = Units.Of("Raid-1")
+        TestApp.Blank(TestApp.DeviceFile(raid, "channel1.img"))
         Dim before As Integer = TestApp.Messages.Count
         Dim progress As Integer = 0
 
         OpenRebuildGroup(raid)
         Assert.Equal("Rebuild Conformation", RequestedFunction)
-        Click(TestApp.Main.PicNext)
+        TestApp.Click(TestApp.Main.PicNext)
         Assert.True(TestApp.Pump(30, Function()
                                          progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
                                          Return Shown(before, "Rebuild process completed succesfully.")
@@ -97,7 +61,7 @@ Public Class RebuildTests
 
         Assert.InRange(progress, 1, 99)
         Assert.False(mySysInfo.Devices(raid).DupliInfo.RebuildIsInProgress)
-        Assert.Equal(IO.File.ReadAllBytes(ChannelFile(raid, 0)), IO.File.ReadAllBytes(ChannelFile(raid, 1)))
+        Assert.Equal(IO.File.ReadAllBytes(TestApp.DeviceFile(raid, "channel0.img")), IO.File.ReadAllBytes(TestApp.DeviceFile(raid, "channel1.img")))
         ' The unit (units.txt: errors=2) reports a read error on the source and a write error on
         ' the mirror.
         Dim log As String = LastRun(raid, "Starting Rebuild")
@@ -109,17 +73,17 @@ Public Class RebuildTests
 
     <Fact>
     Public Sub CancelStopsARunningRebuild()
-        Dim raid As Integer = Unit("Raid-1")
+        Dim raid As Integer = Units.Of("Raid-1")
         Environment.SetEnvironmentVariable("DD4_REBUILD_SECONDS", "60")
-        Blank(ChannelFile(raid, 1))
+        TestApp.Blank(TestApp.DeviceFile(raid, "channel1.img"))
         Dim before As Integer = TestApp.Messages.Count
 
         OpenRebuildGroup(raid)
-        Click(TestApp.Main.PicNext)
+        TestApp.Click(TestApp.Main.PicNext)
         Assert.True(TestApp.Pump(10, Function() mySysInfo.Devices(raid).DupliInfo.RebuildIsInProgress))
         Assert.Equal("Rebuilding", RequestedFunction)
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
-        Click(TestApp.Main.PicCancel)
+        TestApp.Click(TestApp.Main.PicCancel)
 
         Assert.True(Shown(before, "Cancel Rebuilding?"))
         Assert.False(mySysInfo.Devices(raid).DupliInfo.RebuildIsInProgress)
@@ -128,68 +92,71 @@ Public Class RebuildTests
         ' The unit stopped: standby, ended by abort, the end of the mirror never written.
         Assert.True(TestApp.Pump(10, Function() mySysInfo.Devices(raid).DupliInfo.RaidArray.RebuildUnitSubStatus = ReBuildSubStatus.Aborted))
         Assert.Equal(0, CInt(mySysInfo.Devices(raid).DupliInfo.RaidArray.RebuildUnitStatus))
-        Dim mirror As Byte() = IO.File.ReadAllBytes(ChannelFile(raid, 1))
+        Dim mirror As Byte() = IO.File.ReadAllBytes(TestApp.DeviceFile(raid, "channel1.img"))
         Assert.True(mirror.Skip(mirror.Length - 4096).All(Function(b) b = 0))
         Assert.False(Shown(before, "Rebuild process completed succesfully."))
     End Sub
 
     <Fact>
     Public Sub DuplicateCopiesTheSourceOntoBothTargets()
-        Dim dup As Integer = Unit("Duplicator")
+        Dim dup As Integer = Units.Of("Duplicator")
         Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
-        Blank(ChannelFile(dup, 1))
-        Blank(ChannelFile(dup, 2))
+        TestApp.Blank(TestApp.DeviceFile(dup, "channel1.img"))
+        TestApp.Blank(TestApp.DeviceFile(dup, "channel2.img"))
         Dim before As Integer = TestApp.Messages.Count
         Dim progress As Integer = 0
-        Dim closer As System.Windows.Forms.Timer = CloseMsgBoxes()
         Try
-            ' The first duplicator style: one source onto the other two channels.
-            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
-            OpenRebuildGroup(dup)
-            Assert.Equal("Duplicate", TestApp.Main.uxplbarNavigationBar.Groups("Rebuild").Text)
-            Assert.Equal("Duplicator_2", RequestedFunction)
-            Click(TestApp.Main.PicNext)
-            Assert.True(TestApp.Pump(30, Function()
-                                             progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
-                                             Return Shown(before, "Rebuild process completed succesfully.")
-                                         End Function))
+            ' On its way to the duplication screen the program shows a plain MsgBox: it is closed.
+            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
+                                     Sub()
+                                         ' The first duplicator style: one source onto the other two channels.
+                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
+                                         OpenRebuildGroup(dup)
+                                         Assert.Equal("Duplicate", TestApp.Main.uxplbarNavigationBar.Groups("Rebuild").Text)
+                                         Assert.Equal("Duplicator_2", RequestedFunction)
+                                         TestApp.Click(TestApp.Main.PicNext)
+                                         Assert.True(TestApp.Pump(30, Function()
+                                                                          progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
+                                                                          Return Shown(before, "Rebuild process completed succesfully.")
+                                                                      End Function))
+                                     End Sub)
         Finally
-            closer.Dispose()
             mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
         End Try
 
         Assert.InRange(progress, 1, 99)
-        Dim source As Byte() = IO.File.ReadAllBytes(ChannelFile(dup, 0)).Take(4096).ToArray()
-        Assert.Equal(source, IO.File.ReadAllBytes(ChannelFile(dup, 1)).Take(4096))
-        Assert.Equal(source, IO.File.ReadAllBytes(ChannelFile(dup, 2)).Take(4096))
+        Dim source As Byte() = IO.File.ReadAllBytes(TestApp.DeviceFile(dup, "channel0.img")).Take(4096).ToArray()
+        Assert.Equal(source, IO.File.ReadAllBytes(TestApp.DeviceFile(dup, "channel1.img")).Take(4096))
+        Assert.Equal(source, IO.File.ReadAllBytes(TestApp.DeviceFile(dup, "channel2.img")).Take(4096))
         Assert.Contains("Target Chanle(s) are - Channel - 2Channel - 3", LastRun(dup, "Starting Duplication"))
     End Sub
 
     <Fact>
     Public Sub CancelStopsARunningDuplication()
-        Dim dup As Integer = Unit("Duplicator")
+        Dim dup As Integer = Units.Of("Duplicator")
         Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
         Environment.SetEnvironmentVariable("DD4_REBUILD_SECONDS", "60")
-        Blank(ChannelFile(dup, 2))
+        TestApp.Blank(TestApp.DeviceFile(dup, "channel2.img"))
         Dim before As Integer = TestApp.Messages.Count
-        Dim closer As System.Windows.Forms.Timer = CloseMsgBoxes()
         Try
-            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
-            OpenRebuildGroup(dup)
+            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
+                                     Sub()
+                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
+                                         OpenRebuildGroup(dup)
+                                     End Sub)
         Finally
-            closer.Dispose()
             mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
         End Try
-        Click(TestApp.Main.PicNext)
+        TestApp.Click(TestApp.Main.PicNext)
         Assert.True(TestApp.Pump(10, Function() mySysInfo.Devices(dup).DupliInfo.RebuildIsInProgress))
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
-        Click(TestApp.Main.PicCancel)
+        TestApp.Click(TestApp.Main.PicCancel)
 
         Assert.True(Shown(before, "Cancel Duplicating?"))
         Assert.False(mySysInfo.Devices(dup).DupliInfo.RebuildIsInProgress)
         Assert.EndsWith("Rebuild canceled by user", LastRun(dup, "Starting Duplication").TrimEnd())
         Assert.True(TestApp.Pump(10, Function() mySysInfo.Devices(dup).DupliInfo.RaidArray.RebuildUnitSubStatus = ReBuildSubStatus.Aborted))
-        Dim target As Byte() = IO.File.ReadAllBytes(ChannelFile(dup, 2))
+        Dim target As Byte() = IO.File.ReadAllBytes(TestApp.DeviceFile(dup, "channel2.img"))
         Assert.True(target.Skip(target.Length - 4096).All(Function(b) b = 0))
     End Sub
 
@@ -198,8 +165,8 @@ Public Class RebuildTests
     ' unit.
     <Fact>
     Public Sub ToolsRebuildDriveAfterTheDuplicatorWasSelectedRebuildsTheRaidUnit()
-        Dim raid As Integer = Unit("Raid-1"), dup As Integer = Unit("Duplicator")
-        GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mySysInfo.Devices(dup).DupliInfo.DupliDisk.Dupli, New Object() {New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 10, 10, 0)})
+        Dim raid As Integer = Units.Of("Raid-1"), dup As Integer = Units.Of("Duplicator")
+        Units.ClickPicture(dup)
         Assert.Equal("Duplicate", TestApp.Main.uxplbarNavigationBar.Groups("Rebuild").Text)
         TestApp.Main.LoadHomePanel()
 
@@ -216,7 +183,7 @@ Public Class RebuildTests
     ' The status block is read only when it starts with the whole eight-character signature.
     <Fact>
     Public Sub OnlyAStatusBlockSignedBRIRELIAIsDecoded()
-        Dim raid As Integer = Unit("Raid-1")
+        Dim raid As Integer = Units.Of("Raid-1")
         Dim savedBuffer As Byte() = mySysInfo.Devices(raid).DupliInfo.RebuildBuffer
         Dim savedTask = mySysInfo.Devices(raid).DupliInfo.Rebuild
         Try

@@ -44,7 +44,7 @@ Public Class UnitLogTests
         Dim retrieved As String = File.ReadAllText(log)
         Units.ToolsItem(raid, "View", "Logs").PerformClick()
         Dim opened As Boolean = OpenedInNotePad(before, log, 2)
-        Dim asked As String = HostPrograms.AnswerMessageBox(System.Windows.Forms.DialogResult.OK, Sub() Units.ToolsItem(raid, "Clear", "Logs").PerformClick())
+        Dim asked As String = TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK, Sub() Units.ToolsItem(raid, "Clear", "Logs").PerformClick())
 
         Assert.Equal(HostPrograms.NativePath(Path.Combine(System.Windows.Forms.Application.StartupPath, "Reports", "0123456789ABCD01", "Rebuild.log")), HostPrograms.NativePath(log))
         Assert.Contains(vbTab & "Retriving logs from Device - " & raid & Environment.NewLine, retrieved)

@@ -27,26 +27,14 @@ Public Class UpdatesTests
 
     ' Runs the action and answers the upgrade dialog (UpgradeForm) that it shows.
     Private Shared Sub AnswerUpgrade(ByVal answer As System.Windows.Forms.DialogResult, ByVal action As Action)
-        Dim answerer As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler answerer.Tick, Sub()
-                                      For Each dlg As UpgradeForm In System.Windows.Forms.Application.OpenForms.OfType(Of UpgradeForm).Where(Function(f) f.Visible).ToList()
-                                          dlg.DialogResult = answer
-                                      Next
-                                  End Sub
-        answerer.Start()
-        Try
-            action()
-        Finally
-            answerer.Dispose()
-        End Try
+        TestApp.AnswerDialogs(Function(f) TypeOf f Is UpgradeForm, answer, action)
     End Sub
 
     <Fact>
     Public Sub CheckForUpdatesOpensTheUpgradePageAndDownloadsTheOfferedUpdate()
         Dim downloaded As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ReleaseNotes.txt")
         Using servers As New ServiceStandIns()
-            Dim record As String = Environment.GetEnvironmentVariable("DD4_OPENED")
-            Dim opened As Integer = If(File.Exists(record), File.ReadAllLines(record).Length, 0)
+            Dim opened As Integer = HostPrograms.Recorded().Count
             TestApp.Messages.Clear()
             TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
 
@@ -132,26 +120,10 @@ Friend Class ServiceStandIns
             iso.SetLength(8 * 1024 * 1024)
         End Using
 
-        Start("mono", """" & Path.Combine(root, "stubs", "server", "bin", "Debug", "net48", "StubServer.exe") & """ 18080 """ & Folder & """", 18080)
+        servers.Add(TestApp.StartServer("mono", """" & Path.Combine(root, "stubs", "server", "bin", "Debug", "net48", "StubServer.exe") & """ 18080 """ & Folder & """", "127.0.0.1", 18080, 10))
         If logSupportFtp Then
-            Start("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p 18022 -w -u webservices -P ""<FTP_PASSWORD>"" -d """ & Path.Combine(Folder, "logsupport") & """", 18022)
+            servers.Add(TestApp.StartServer("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p 18022 -w -u webservices -P ""<FTP_PASSWORD>"" -d """ & Path.Combine(Folder, "logsupport") & """", "127.0.0.1", 18022, 10))
         End If
-    End Sub
-
-    Private Sub Start(ByVal program As String, ByVal arguments As String, ByVal port As Integer)
-        Dim server As Process = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})
-        server.BeginErrorReadLine()
-        server.BeginOutputReadLine()
-        servers.Add(server)
-        For i As Integer = 1 To 100
-            Try
-                Using probe As New System.Net.Sockets.TcpClient("127.0.0.1", port)
-                End Using
-                Exit For
-            Catch ex As System.Net.Sockets.SocketException
-                System.Threading.Thread.Sleep(100)
-            End Try
-        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
