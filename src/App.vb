@@ -60,6 +60,7 @@ Module App
         ' Devices must be enumerated first, because the DupliDisk and EzRaid loaders below read
         ' mySysInfo.Devices.
         Dim b As Boolean
+        ProgramLoggingOptions()
         WriteToLog("**************************Starting Application at ************************ - " & Now)
 
         SetArrows(False, False, False, "")
@@ -635,7 +636,7 @@ Module App
         If mySysInfo.SwapDevice = "YES" Then
             HardwareProperty.ActivationStatus = "EzBackup-Swap (Active)"
         Else
-            HardwareProperty.ActivationStatus = mySysInfo.LicenseType
+            HardwareProperty.ActivationStatus = GetLicenseType()
         End If
     End Sub
 
@@ -1101,6 +1102,7 @@ Module App
             mySysInfo.Logging.Application = "Yes"
 
         End If
+        m_DisableAllLogging = (mySysInfo.Logging.Application <> "Yes")
         If GetSwapRegistryValue("Prefernces", "Log Monitor Data") = "Yes" Then
             mySysInfo.Logging.MonitorProgram = "Yes"
 

@@ -354,7 +354,7 @@ Partial Public Class MainForm
 
     Private Sub mnuHelpTopics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpTopics.Click
         If ReaderIsInstalled() Then
-            System.Diagnostics.Process.Start(m_AppPath & "EzRAID_Manual.pdf")
+            Help.ShowHelp(Me, m_AppPath & "EzRAID_Manual.pdf")
         Else
             Dim ans As DialogResult = MessageBox.Show(AppResources.Messages.AdobeReaderRequired, _
                                                       "Acrobat Reader Required", _

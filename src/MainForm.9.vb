@@ -401,13 +401,12 @@ Partial Public Class MainForm
         ' Scan is offered for channel 0 only when it is not the active channel and is not in
         ' service mode.
         If ((mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel <> 0) AndAlso (mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(0).Service = False)) Then
-            mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0).ContextMenuStrip.Items.Add("Scan", Nothing, AddressOf Me.mnuScanChannel_Click).Tag = "Primary"
+            mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0).ContextMenuStrip.Items.Add("Scan", Nothing, AddressOf Me.mnuScanChannel_Click).Tag = Device & " " & "Primary"
             mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0).ContextMenuStrip.Items.Add("-")
         End If
         LogsOption = mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0).ContextMenuStrip.Items.Add("Logs")
-        ' The log tags use the form "<device> <channel>", for example "0 Primary".
-        ' mnuViewChannelLogs_Click splits this on the space. The Scan tag carries only the channel
-        ' name.
+        ' The tags use the form "<device> <channel>", for example "0 Primary".
+        ' mnuViewChannelLogs_Click splits this on the space.
         LogsOption.DropDownItems.Add("View", Nothing, AddressOf Me.mnuViewChannelLogs_Click).Tag = Device & " " & "Primary"
         LogsOption.DropDownItems.Add("-")
         LogsOption.DropDownItems.Add("Clear", Nothing, AddressOf Me.mnuClearChannelLogs_Click).Tag = Device & " " & "Primary"
@@ -430,7 +429,7 @@ Partial Public Class MainForm
         If ((mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel <> 1) AndAlso _
               (mySysInfo.Devices(Device).DupliInfo.RaidArray.Mirror <> True)) Then
 
-            mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(1).ContextMenuStrip.Items.Add("Scan", Nothing, AddressOf Me.mnuScanChannel_Click).Tag = "Mirrored"
+            mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(1).ContextMenuStrip.Items.Add("Scan", Nothing, AddressOf Me.mnuScanChannel_Click).Tag = Device & " " & "Mirrored"
             mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(1).ContextMenuStrip.Items.Add("-")
 
         End If
@@ -464,13 +463,14 @@ Partial Public Class MainForm
         Channel = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
-        ' "Primary" sends subcommand 0 and "Mirrored" sends subcommand 1 of command 20. Both are
-        ' always addressed to device 0, whatever device the menu belonged to.
-        Select Case Item.Tag
+        ' "Primary" sends subcommand 0 and "Mirrored" sends subcommand 1 of command 20 to the
+        ' device named in the Tag "<device> <channel>".
+        Dim Splits() As String = Item.Tag.ToString().Split(" "c)
+        Select Case Splits(1)
             Case "Primary"
-                Result = SendDD4Command(Channel, 0, 20, 0, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), 20, 0, Buffer(0))
             Case "Mirrored"
-                Result = SendDD4Command(Channel, 0, 20, 1, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), 20, 1, Buffer(0))
         End Select
         If (Result <> 0) Then
         End If

@@ -269,7 +269,6 @@ Partial Module VhdFileFunction
                 MainForm.PictureBoxFrom.Image = My.Resources.computer
                 MainForm.PictureBoxTo.Image = MainForm.GetDupliDiskImage(Globals.ActiveDupliDisk)
             Case "Duplicator"
-                MsgBox(6)
                 Select Case mySysInfo.Devices(Device).DupliInfo.Configuration.Startup.DuplicatorType
                     Case 0
                         MainForm.PicEzDuplicator1to2.BringToFront()

@@ -82,10 +82,15 @@ Module WinAPI
     End Sub
 
     ''' <summary>
-    ''' csidl is a CSIDL number; Environment.SpecialFolder carries the same numbers. "" when the
-    ''' folder does not exist here.
+    ''' csidl is a CSIDL number; Environment.SpecialFolder carries the same numbers. The all-users
+    ''' start-up folder (24) is this desktop's autostart folder under the first of XDG_CONFIG_DIRS.
+    ''' "" when the folder does not exist here.
     ''' </summary>
     Public Function GetFolderPath(ByVal csidl As Integer) As String
+        If csidl = 24 Then
+            Dim folder As String = IO.Path.Combine((Environment.GetEnvironmentVariable("XDG_CONFIG_DIRS") & ":/etc/xdg").TrimStart(":"c).Split(":"c)(0), "autostart")
+            Return If(IO.Directory.Exists(folder), folder, "")
+        End If
         Return Environment.GetFolderPath(CType(csidl, Environment.SpecialFolder))
     End Function
 

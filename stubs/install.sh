@@ -64,6 +64,11 @@ mkdir -p "$reg/LocalMachine/software/solrotia/duplidisk-4"
 # is switched on in the Preferences.
 regval 'Software\DPS\EzBackup' 'InstallDir' "$(cd "$(dirname "$0")/../bin" && pwd)/"
 
+# The program's shortcut in the install folder's Links folder, which the "Load at startup"
+# preference copies into the all-users start-up folder: here a desktop entry that starts it.
+mkdir -p "$(dirname "$0")/../bin/Links"
+printf '[Desktop Entry]\nType=Application\nName=DupliDisk-4 Application\nExec="%s"\n' "$(cd "$(dirname "$0")/.." && pwd)/start.sh" > "$(dirname "$0")/../bin/Links/DupliDisk-4 Application.lnk"
+
 # The drives registered at setup as source (the system disk) and target (the next plain disk), as
 # the program registers a drive (Configuration.vb RegisterDevice): model, capacity and status.
 awk '$1 == "disk" { m = ""; c = ""; for (i = 2; i <= NF; i++) { if ($i ~ /^model=/) m = substr($i, 7); if ($i ~ /^capacity=/) c = substr($i, 10) }

@@ -1,7 +1,8 @@
 ' J18, View > Hardware Properties: the source and target drives that the program registered (their
-' status, ID and capacity in the registry) with the serial numbers of the discovered disks; "N\A"
-' for a drive not registered. (Tools > Swap Drive > Properties is offered only with a swap device,
-' which the default units leave out, as it would count as a licensed unit.)
+' status, ID and capacity in the registry) with the serial numbers of the discovered disks (devices
+' 0 and 1: the default units list the system and backup disks first), "N\A" for a drive not
+' registered, and the activation status. (Tools > Swap Drive > Properties is offered only with a
+' swap device, which the default units leave out, as it would count as a licensed unit.)
 Public Class HardwarePropertiesTests
     Implements IDisposable
 
@@ -40,8 +41,8 @@ Public Class HardwarePropertiesTests
         form.MenuHardwareProperties.PerformClick()
 
         Assert.True(InFront(form.PanelHardwareProperties))
-        Assert.Equal({"ST3160815AS ATA  (160 GB)", mySysInfo.Devices(0).SerialId, "160 GB", "HDS721616PLA380 USB  (160 GB)", mySysInfo.Devices(1).SerialId, "160 GB"},
-                     {form.lblSourceID.Text, form.lblSourceDriveSerial.Text, form.lblSourceDriveCapacity.Text, form.lblDestDriveID.Text, form.lblDestDriveSerial.Text, form.lblDestDriveCapacity.Text})
+        Assert.Equal({"ST3160815AS ATA  (160 GB)", "5RA1B2C3", "160 GB", "HDS721616PLA380 USB  (160 GB)", "PVF904Z2ABCD", "160 GB", "Temporery set for DEMO"},
+                     {form.lblSourceID.Text, form.lblSourceDriveSerial.Text, form.lblSourceDriveCapacity.Text, form.lblDestDriveID.Text, form.lblDestDriveSerial.Text, form.lblDestDriveCapacity.Text, form.lblActivationStatus.Text})
     End Sub
 
     <Fact>
@@ -53,7 +54,7 @@ Public Class HardwarePropertiesTests
 
         form.MenuHardwareProperties.PerformClick()
 
-        Assert.Equal({"N\A", mySysInfo.Devices(0).SerialId, "N\A", "N\A", "N\A", "N\A"},
+        Assert.Equal({"N\A", "5RA1B2C3", "N\A", "N\A", "N\A", "N\A"},
                      {form.lblSourceID.Text, form.lblSourceDriveSerial.Text, form.lblSourceDriveCapacity.Text, form.lblDestDriveID.Text, form.lblDestDriveSerial.Text, form.lblDestDriveCapacity.Text})
     End Sub
 

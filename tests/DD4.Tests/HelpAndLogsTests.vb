@@ -1,9 +1,9 @@
-' J15, help: Help Topics with no PDF reader registered shows the program's message and opens the
-' reader's page; the tab help icons open the HTML manual beside the program; the home page,
-' register and support links open their pages. J19, application logs (Tools > Logs): a log opens in
-' NotePad, clearing asks first and empties it, a missing log is reported, the mount driver log is
-' deleted. The host programs are the stand-ins in stubs/bin, which record what they were asked to
-' open.
+' J15, help: Help Topics opens the PDF manual where a reader is registered, else shows the
+' program's message and opens the reader's page; the tab help icons open the HTML manual beside the
+' program; the home page, register and support links open their pages. J19, application logs
+' (Tools > Logs): a log opens in NotePad, clearing asks first and empties it, a missing log is
+' reported, the mount driver log is deleted. The host programs are the stand-ins in stubs/bin,
+' which record what they were asked to open.
 Public Class HelpAndLogsTests
     Implements IDisposable
 
@@ -17,14 +17,17 @@ Public Class HelpAndLogsTests
     End Sub
 
     <Fact>
-    Public Sub HelpTopicsWithNoReaderShowsTheMessageAndOpensTheReadersPage()
-        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Adobe\Acrobat Reader", False)
+    Public Sub HelpTopicsOpensTheManualWithAReaderElseShowsTheMessageAndOpensTheReadersPage()
+        Dim manual As String = New Uri(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EzRAID_Manual.pdf")).AbsoluteUri
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Adobe\Acrobat Reader").Close()
         Dim before As Integer = HostPrograms.Opened.Count
 
+        TestApp.Main.mnuHelpTopics.PerformClick()
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Adobe\Acrobat Reader", False)
         Dim shown As String = TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.Yes, Sub() TestApp.Main.mnuHelpTopics.PerformClick())
 
         Assert.Equal(AppResources.Messages.AdobeReaderRequired, shown)
-        Assert.Equal({"IExplore http://www.adobe.com/products/acrobat/readstep2.html"}, HostPrograms.Opened(before + 1).Skip(before))
+        Assert.Equal({"xdg-open " & manual, "IExplore http://www.adobe.com/products/acrobat/readstep2.html"}, HostPrograms.Opened(before + 2).Skip(before))
     End Sub
 
     <Fact>

@@ -1,13 +1,16 @@
 ' J17, preferences (Edit > Preferences, then Next): the choices are written to the registry, shown
-' again when the page is reopened, and the device library's logging is set from them (the device
-' stand-in keeps what it was told in library-settings.txt in its data folder). The library log is
-' switched off with the choice, and on only where the installer named a folder.
+' again when the page is reopened, the program's shortcut is put in the all-users autostart folder
+' or taken out, the application log is written or not, and the device library's logging is set
+' from them (the device stand-in keeps what it was told in library-settings.txt in its data
+' folder). The library log is switched off with the choice, and on only where the installer named
+' a folder.
 Public Class PreferencesTests
     Implements IDisposable
 
     Private Const PREFERENCES_KEY As String = "Software\DPS\DupliDisk-4\Prefernces"
     Private ReadOnly installFolder As String = Path.Combine(Path.GetTempPath(), "dd4-install-" & Process.GetCurrentProcess.Id)
     Private ReadOnly seeded As New SeededRegistry
+    Private ReadOnly autostart As String = Path.Combine(Path.GetTempPath(), "dd4-xdg-" & Process.GetCurrentProcess.Id, "autostart")
 
     Public Sub New()
         TestApp.Start()
@@ -19,6 +22,11 @@ Public Class PreferencesTests
         ' What the product's installer leaves: the program's key and its install folder.
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\DPS\DupliDisk-4").Close()
         seeded.Seed("Software\DPS\EzBackup", "InstallDir", installFolder & "\")
+        Directory.CreateDirectory(Path.Combine(System.Windows.Forms.Application.StartupPath, "Links"))
+        File.WriteAllText(Path.Combine(System.Windows.Forms.Application.StartupPath, "Links", "DupliDisk-4 Application.lnk"), "[Desktop Entry]")
+        ' The desktop's all-users autostart folder.
+        Directory.CreateDirectory(autostart)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_DIRS", Path.GetDirectoryName(autostart))
         For Each name As String In {"Load At Startup", "Log Application Data", "Log EzImage Dll Data", "Serial Ports Search", "Serial Port Baud Rate"}
             seeded.Seed(PREFERENCES_KEY, name, Nothing)
         Next
@@ -56,7 +64,7 @@ Public Class PreferencesTests
     End Sub
 
     <Fact>
-    Public Sub SavedPreferencesShowAgainAndSetTheLibraryLogging()
+    Public Sub SavedPreferencesShowAgainAndSetTheShortcutAndTheLibraryLogging()
         Dim form As MainForm = TestApp.Main
         ' As the installer leaves it: no preferences saved yet.
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(PREFERENCES_KEY, False)
@@ -65,6 +73,7 @@ Public Class PreferencesTests
 
         Assert.Equal({"Yes", "Yes", "Yes", "Yes", "9600"}, {"Load At Startup", "Log Application Data", "Log EzImage Dll Data", "Serial Ports Search", "Serial Port Baud Rate"}.Select(AddressOf Preference))
         Assert.Equal({"LogData=1", "LogErrors=1", "LogFilePath=" & installFolder}, LibrarySettings().Take(3))
+        Assert.True(File.Exists(Path.Combine(autostart, "DupliDisk-4 Application.lnk")))
         For Each box As System.Windows.Forms.CheckBox In {form.CheckBoxLoadAtStartup, form.ChBEnableApplicationLogs, form.ChBEnableEzImageDllLogs, form.CBSearchSerailPort}
             box.Checked = False
         Next
@@ -75,13 +84,16 @@ Public Class PreferencesTests
     End Sub
 
     <Fact>
-    Public Sub TurningTheLibraryLogOffSwitchesTheLibraryOff()
-        SavePreferences(False, False, True, False, False)
+    Public Sub TurningTheChoicesOffRemovesTheShortcutAndStopsTheLogs()
+        SavePreferences(True, True, True, False, False)
 
         SavePreferences(False, False, False, False, False)
+        WriteToLog("an entry with the application log off")
 
         Assert.Equal({"No", "38400"}, {"Log EzImage Dll Data", "Serial Port Baud Rate"}.Select(AddressOf Preference))
         Assert.Equal({"LogData=0", "LogErrors=0"}, LibrarySettings().Take(2))
+        Assert.False(File.Exists(Path.Combine(autostart, "DupliDisk-4 Application.lnk")))
+        Assert.DoesNotContain("an entry with the application log off", File.ReadAllText(m_LogFile))
     End Sub
 
     <Fact>

@@ -106,8 +106,8 @@ Public Class RebuildTests
         Dim before As Integer = TestApp.Messages.Count
         Dim progress As Integer = 0
         Try
-            ' On its way to the duplication screen the program shows a plain MsgBox: it is closed.
-            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
+            ' No plain message box shows on the way to the duplication screen.
+            Assert.Null(TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
                                      Sub()
                                          ' The first duplicator style: one source onto the other two channels.
                                          mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
@@ -119,7 +119,7 @@ Public Class RebuildTests
                                                                           progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
                                                                           Return Shown(before, "Rebuild process completed succesfully.")
                                                                       End Function))
-                                     End Sub)
+                                     End Sub))
         Finally
             mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
         End Try

@@ -24,6 +24,8 @@ Friend Module TestApp
         Directory.CreateDirectory(data)
         Environment.SetEnvironmentVariable("DD4_DATA", data)
         answerer = New System.Threading.Timer(AddressOf AnswerBoxes, Nothing, 100, 100)
+        ' The application log is on, as the Preferences leave it with "Enable application logs".
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\DPS\DupliDisk-4\Prefernces").SetValue("Log Application Data", "Yes")
         App.Initalize()
     End Sub
 

@@ -82,13 +82,14 @@ Public Class UnitLogTests
         Assert.True(OpenedInNotePad(before, log, 1))
     End Sub
 
-    ' Scan sends (20, channel): the unit logs the drive it finds on that channel.
+    ' Scan sends (20, channel) to the unit and channel that its Tag names: the unit logs the drive
+    ' it finds on that channel.
     <Fact>
     Public Sub ScanScansTheChannelOfItsItem()
         Dim raid As Integer = Units.Of("Raid-1")
         Dim primary As Integer = ChannelRecords(raid, 0), mirrored As Integer = ChannelRecords(raid, 1)
 
-        TestApp.Main.mnuScanChannel_Click(Item("Mirrored"), EventArgs.Empty)
+        TestApp.Main.mnuScanChannel_Click(Item(raid & " Mirrored"), EventArgs.Empty)
 
         Assert.Equal(primary, ChannelRecords(raid, 0))
         Assert.Equal(mirrored + 1, ChannelRecords(raid, 1))
@@ -98,8 +99,8 @@ Public Class UnitLogTests
     <Fact>
     Public Sub ClearEmptiesTheLogOfTheChannelItsTagNames()
         Dim raid As Integer = Units.Of("Raid-1")
-        TestApp.Main.mnuScanChannel_Click(Item("Primary"), EventArgs.Empty)
-        TestApp.Main.mnuScanChannel_Click(Item("Mirrored"), EventArgs.Empty)
+        TestApp.Main.mnuScanChannel_Click(Item(raid & " Primary"), EventArgs.Empty)
+        TestApp.Main.mnuScanChannel_Click(Item(raid & " Mirrored"), EventArgs.Empty)
 
         TestApp.Main.mnuClearChannelLogs_Click(Item(raid & " Mirrored"), EventArgs.Empty)
 
