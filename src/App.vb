@@ -34,6 +34,8 @@ Module App
     ''' splash must be visible before the long Initalize call.
     ''' </summary>
     Private Sub SubMain()
+        ' The saved logging preferences hold from the first line that this start logs.
+        ProgramLoggingOptions()
         ' if other instance is running, switch to it and exit 
         CheckForOtherInstance()
 
@@ -60,7 +62,6 @@ Module App
         ' Devices must be enumerated first, because the DupliDisk and EzRaid loaders below read
         ' mySysInfo.Devices.
         Dim b As Boolean
-        ProgramLoggingOptions()
         WriteToLog("**************************Starting Application at ************************ - " & Now)
 
         SetArrows(False, False, False, "")
