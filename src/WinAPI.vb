@@ -88,7 +88,9 @@ Module WinAPI
     ''' </summary>
     Public Function GetFolderPath(ByVal csidl As Integer) As String
         If csidl = 24 Then
-            Dim folder As String = IO.Path.Combine((Environment.GetEnvironmentVariable("XDG_CONFIG_DIRS") & ":/etc/xdg").TrimStart(":"c).Split(":"c)(0), "autostart")
+            Dim dirs As String = Environment.GetEnvironmentVariable("XDG_CONFIG_DIRS")
+            If String.IsNullOrEmpty(dirs) Then dirs = "/etc/xdg"
+            Dim folder As String = IO.Path.Combine(dirs.Split(":"c)(0), "autostart")
             Return If(IO.Directory.Exists(folder), folder, "")
         End If
         Return Environment.GetFolderPath(CType(csidl, Environment.SpecialFolder))
