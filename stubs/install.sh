@@ -62,12 +62,13 @@ mkdir -p "$reg/LocalMachine/software/solrotia/duplidisk-4"
 
 # The program's install folder: the device library keeps its log in <folder>EzImage\ when logging
 # is switched on in the Preferences.
-regval 'Software\DPS\EzBackup' 'InstallDir' "$(cd "$(dirname "$0")/../bin" && pwd)/"
+bin="$(cd "$(dirname "$0")/../bin" && pwd)"
+regval 'Software\DPS\EzBackup' 'InstallDir' "$bin/"
 
 # The program's shortcut in the install folder's Links folder, which the "Load at startup"
 # preference copies into the all-users start-up folder: here a desktop entry that starts it.
-mkdir -p "$(dirname "$0")/../bin/Links"
-printf '[Desktop Entry]\nType=Application\nName=DupliDisk-4 Application\nExec="%s"\n' "$(cd "$(dirname "$0")/.." && pwd)/start.sh" > "$(dirname "$0")/../bin/Links/DupliDisk-4 Application.lnk"
+mkdir -p "$bin/Links"
+printf '[Desktop Entry]\nType=Application\nName=DupliDisk-4 Application\nExec="%s"\n' "$(dirname "$bin")/start.sh" > "$bin/Links/DupliDisk-4 Application.lnk"
 
 # The drives registered at setup as source (the system disk) and target (the next plain disk), as
 # the program registers a drive (Configuration.vb RegisterDevice): model, capacity and status.
