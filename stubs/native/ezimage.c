@@ -7,7 +7,8 @@
  * saved setting is what the next read returns), and the library builds its array, rebuild status,
  * rebuild error log and channel logs from the unit's state. A rebuild or duplication runs by the
  * wall clock (each unit's rebuild_seconds, or $DD4_REBUILD_SECONDS when set) and really copies the
- * channel files; disk copy and image backup really copy files.
+ * channel files; disk copy and image backup really copy files. A unit refuses the command named in
+ * $DD4_REFUSE.
  *
  * The member offsets handed out by the Get*MemberOffset functions are this stand-in's own layout,
  * chosen so that what the program decodes is what it saves (see the layout notes below).
@@ -1022,9 +1023,14 @@ EXPORT int SendNew_DD4Command(char volume, unsigned char device, unsigned char c
                               dd4_progress cb, unsigned char *buffer)
 {
     (void)volume;
+    /* $DD4_REFUSE "cmd,sub": the unit answers that command with a failure and fills nothing (tests). */
+    char refused[16];
+    snprintf(refused, sizeof refused, "%d,%d", cmd, sub);
+    const char *e = getenv("DD4_REFUSE");
     pthread_mutex_lock(&lock);
     Dev *d = dev_at(device);
-    int rc = d && is_unit(d) ? unit_command(d, cmd, sub, cb, buffer) : ERR_UTIL_COMM_FAILUE;
+    int rc = e && !strcmp(e, refused) ? ERR_UTIL_CMD_FAILED
+           : d && is_unit(d) ? unit_command(d, cmd, sub, cb, buffer) : ERR_UTIL_COMM_FAILUE;
     pthread_mutex_unlock(&lock);
     lib_log(rc != 0, "Device %d command (%d,%d) status %d", device, cmd, sub, rc);
     return rc;
