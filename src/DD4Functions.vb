@@ -188,7 +188,11 @@ Module DD4Functions
             MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
             System.Windows.Forms.Application.DoEvents()
         End While
-        mySysInfo.Devices(ActiveDevice).DupliInfo.DupliDisk.DupliTimer.Enabled = True
+        For i = 1 To mySysInfo.TotalDevices
+            If mySysInfo.Devices(i - 1).DD4Device = "YES" Then
+                mySysInfo.Devices(i - 1).DupliInfo.DupliDisk.DupliTimer.Enabled = True
+            End If
+        Next
 
     End Sub
 
@@ -288,6 +292,7 @@ Module DD4Functions
             End While
         Else
             MainForm.LoadHomePanel()
+            Return ""
         End If
 
         Return DD4LatestFirmwarePath
@@ -331,6 +336,11 @@ Module DD4Functions
 
         e.Result = localFileName
 
+    End Sub
+
+    Private Sub DownLoadWebLatestFirmWare_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles DownLoadWebLatestFirmWare.RunWorkerCompleted
+        ' A transfer that threw or left no file leaves no path to flash.
+        If e.Error Is Nothing Then DD4LatestFirmwarePath = e.Result Else DD4LatestFirmwarePath = ""
     End Sub
 
 

@@ -31,6 +31,8 @@ Public Class FirmwareTests
             DD4Functions.StartFirmwareUpgrade()
             Assert.True(TestApp.Pump(20, Function() TestApp.Messages.Exists(Function(m) m.Contains("Shut down now?"))), String.Join(" | ", TestApp.Messages))
             TestApp.Pump(1)
+            ' Every unit polls again, not only the upgraded one.
+            Assert.True(mySysInfo.Devices(Units.Of("Duplicator")).DupliInfo.DupliDisk.DupliTimer.Enabled)
         Finally
             TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.OK
             For Each unit As Device In mySysInfo.Devices
@@ -91,7 +93,13 @@ Public Class FirmwareTests
         TestApp.Main.RbUpgrateFromSolrotiaWebSite.Checked = True
         Try
             RunUpgrade()
+            ' Declining the next download flashes nothing, not the file downloaded before.
+            TestApp.Messages.Clear()
+            TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.No
+            DD4Functions.StartFirmwareUpgrade()
+            Assert.DoesNotContain(TestApp.Messages, Function(m) m.StartsWith("Are you sure you want to upgrade"))
         Finally
+            TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.OK
             Global.DD4.My.MySettings.Default("InternetProbeURL") = probe
             TestApp.Main.RbUpgradeFromLocalVolume.Checked = True
             If Not ftp.HasExited Then ftp.Kill()
