@@ -73,13 +73,15 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.ArrayBuffer = New Byte(512) {}
         Result = SendDD4Command(DeviceType, Device, &H4, 0, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
         ' The signature check only runs when the command returns 0; with any other result the
-        ' check is skipped and decoding continues with whatever the buffer holds.
+        ' buffer is not decoded either.
         If Result = 0 Then
             If Not IsConfigurationBufferValid(Device) Then
                 ' Leaving here skips the array read, the channel count, the navigation label and
                 ' the rebuild buffer, so those keep any values from an earlier load.
                 Exit Sub
             End If
+        Else
+            Exit Sub
         End If
 
         UpdateStartupOptions(Device)
@@ -90,6 +92,8 @@ Partial Public Class MainForm
             If Not IsArrayBufferValid(Device) Then
                 Exit Sub
             End If
+        Else
+            Exit Sub
         End If
 
         ' The type byte sits one past the start of member 0 of array 0. &H14 marks a duplicator

@@ -229,6 +229,20 @@ Public Class ConfigurationTests
         Assert.Equal(0, TestApp.Main.CBDuplicatorStyle.SelectedIndex)
     End Sub
 
+    ' A unit that fails the configuration read: nothing is decoded, the settings read before stay.
+    <Fact>
+    Public Sub AFailedConfigurationReadKeepsTheSettingsReadBefore()
+        Dim raid As Integer = Units.Of("Raid-1")
+        Environment.SetEnvironmentVariable("DD4_REFUSE", "4,0")
+        Try
+            TestApp.Main.LoadDupliDiskProperties(CByte(raid))
+        Finally
+            Environment.SetEnvironmentVariable("DD4_REFUSE", Nothing)
+        End Try
+        Assert.Equal("0123456789ABCD01", mySysInfo.Devices(raid).DupliInfo.Serial_Number)
+        Assert.Equal(5, mySysInfo.Devices(raid).DupliInfo.Configuration.GeneralInfo.RejectLevel)
+    End Sub
+
 End Class
 
 ' The simulated units as the program found them, and what a user does with them.
