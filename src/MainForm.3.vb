@@ -176,7 +176,8 @@ Partial Public Class MainForm
         ' New DupliDiskDrives(2) creates three entries, indices 0 to 2, and replaces the previous
         ' array on every call. Model_Number and Serial_Number are built with +=, so this keeps
         ' text from an earlier call from piling up. MaxChennels must not exceed 3, or the loop
-        ' indexes past this array and ChanelsInfo.
+        ' indexes past this array and ChanelsInfo. Each channel's Valid is carried over below.
+        Dim LastChannels() As DupliDiskDrives = mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels
         mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels = New DupliDiskDrives(2) {}
 
         'Get Subarray Members Info
@@ -221,8 +222,8 @@ Partial Public Class MainForm
 
             For j As Integer = 1 To 10
                 ' Same pair order as the model number, over 10 pairs (20 bytes).
-                mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Serial_Number += mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i + ((j - 1) * 2) + 1).ToString
-                mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Serial_Number += mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i + ((j - 1) * 2)).ToString
+                mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Serial_Number += Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i + ((j - 1) * 2) + 1))
+                mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Serial_Number += Convert.ToChar(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i + ((j - 1) * 2)))
 
             Next
 
@@ -261,6 +262,7 @@ Partial Public Class MainForm
             ' is supose to be updated for that channel because initially  mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Valid and mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Service
             ' is 1 which is like channel has been disabled so there for the UI is not updated
 
+            If LastChannels IsNot Nothing Then mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Valid = LastChannels(ch - 1).Valid
             If mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Valid <> mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Service Then
 
                 ' The tooltip text is built before Valid is updated on the next line.

@@ -32,4 +32,9 @@ Public Class HomePanelTests
         Assert.Contains("Identical Data", Tip(mySysInfo.Devices(raid).DupliInfo.DupliDisk.Dupli))
     End Sub
 
+    <Fact>
+    Public Sub EachChannelsDriveSerialNumberIsReadAsText()
+        Assert.Equal("WD-WCASY7654321", mySysInfo.Devices(Units.Of("Raid-1")).DupliInfo.RaidArray.Channels(1).Serial_Number.TrimEnd())
+    End Sub
+
 End Class
