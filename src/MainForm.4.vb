@@ -80,9 +80,9 @@ Partial Public Class MainForm
             myButton1.BackColor = Color.Transparent
             myButton1.Appearance.Image = My.Resources.copy_disk64x53
             myButton1.Font = New Font("Verdana", 10, FontStyle.Bold, GraphicsUnit.Point, CType(0, Byte))
-            ' This text is computed before the button is stored in Channels(0). When FormIsLoaded
-            ' is "YES", GetChannelState sets the image on whatever Channels(0) holds at that
-            ' moment, not on this button.
+            ' Store the button before calling GetChannelState, because when FormIsLoaded is
+            ' "YES" that call sets the image on whatever Channels(0) holds.
+            Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0) = myButton1
             myButton1.Text = Me.GetChannelState(Device, CByte(0))
             myButton1.Cursor = System.Windows.Forms.Cursors.Hand
             myButton1.ImageSize = AppResources.Images.SystemDrive.Size
@@ -95,7 +95,6 @@ Partial Public Class MainForm
             ' Set Tip impo For Primary Drive
             myToolTip = SetDriveTipInfo(Device, 0)
             SetToolTip(myButton1, myToolTip)
-            Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(0) = myButton1
             ' Mirror Channel
             myButton2.Appearance = btnSourceDisk.Appearance.Clone
             myButton2.Size = New Size(60, 70)
@@ -105,6 +104,7 @@ Partial Public Class MainForm
             myButton2.BackColor = Color.Transparent
             myButton2.Appearance.Image = My.Resources.copy_disk64x53
             myButton2.Font = New Font("Verdana", 10, FontStyle.Bold, GraphicsUnit.Point, CType(0, Byte))
+            Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(1) = myButton2
             myButton2.Text = Me.GetChannelState(Device, CByte(1))
             myButton2.ContextMenuStrip = New ContextMenuStrip
             myButton2.ContextMenuStrip.Tag = Device
@@ -115,7 +115,6 @@ Partial Public Class MainForm
             ' Set Tip impo For Mirror Drive
             myToolTip = SetDriveTipInfo(Device, 1)
             SetToolTip(myButton2, myToolTip)
-            Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(1) = myButton2
             ' Primary Channel Led
             myChannel1Led.Size = Channel1Led.Size
             myChannel1Led.Location = Channel1Led.Location
@@ -375,7 +374,7 @@ Partial Public Class MainForm
                 GetLedStatus = My.Resources.GreenLed
             Case 2
                 GetLedStatus = My.Resources.RedLed
-            Case 51
+            Case 3
                 GetLedStatus = My.Resources.Flashing_yellow
             Case 4
                 GetLedStatus = My.Resources.YellowLed
