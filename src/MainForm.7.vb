@@ -117,13 +117,13 @@ Partial Public Class MainForm
 
         resp = SendDD4Command(vbNullChar, CByte(Device), 21, 0, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
 
-        ' After the error message and the home panel, execution still continues to the lines
-        ' below.
+        ' After the error message the home panel is shown and nothing below runs.
         If resp <> 0 Then
 
             EzbMsgBox(GetDD4ErrorType(resp), frmEzbMsgBox.EzbMsgBoxButtons.OK, "Duplication Process")
 
             LoadHomePanel()
+            Exit Sub
 
         End If
 
@@ -175,9 +175,9 @@ Partial Public Class MainForm
         CB2Percent.Items.Add("Disable")
         CB2Percent.Items.Add("Enable")
 
-        CB2Percent.SelectedIndex = mySysInfo.Devices(ActiveDevice).DupliInfo.Configuration.Startup.CopyTolerance
-
         If mySysInfo.Devices(ActiveDevice).DupliInfo.Configuration.Startup.CopyTolerance > 1 Then mySysInfo.Devices(ActiveDevice).DupliInfo.Configuration.Startup.CopyTolerance = 0
+
+        CB2Percent.SelectedIndex = mySysInfo.Devices(ActiveDevice).DupliInfo.Configuration.Startup.CopyTolerance
 
         ' The stored value is a percentage and must lie within the control's Minimum..Maximum, or
         ' setting Value throws.

@@ -243,6 +243,21 @@ Public Class ConfigurationTests
         Assert.Equal(5, mySysInfo.Devices(raid).DupliInfo.Configuration.GeneralInfo.RejectLevel)
     End Sub
 
+    ' A stored copy tolerance above 1 (the list has two entries) shows as Disable.
+    <Fact>
+    Public Sub ACopyToleranceAboveOneShowsAsDisableOnTheDuplicatorTab()
+        Dim duplicator As Integer = Units.Of("Duplicator")
+        Dim buffer As Byte() = Units.Stored(duplicator)
+        buffer(EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.CopyTolerance)) = 2
+        Assert.Equal(0, TestApp.Main.SendDD4Command(Chr(0), CByte(duplicator), 5, 0, buffer(0)))
+        Units.ReadAtStart(duplicator)
+
+        Units.Click(duplicator)
+        Units.ShowTab("Duplicator")
+
+        Assert.Equal(0, TestApp.Main.CB2Percent.SelectedIndex)
+    End Sub
+
 End Class
 
 ' The simulated units as the program found them, and what a user does with them.

@@ -160,6 +160,30 @@ Public Class RebuildTests
         Assert.True(target.Skip(target.Length - 4096).All(Function(b) b = 0))
     End Sub
 
+    ' A unit that refuses the duplication: its error is shown and nothing of a run is started.
+    <Fact>
+    Public Sub ARefusedDuplicationShowsTheErrorAndStartsNothing()
+        Dim dup As Integer = Units.Of("Duplicator")
+        Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
+        Dim before As Integer = TestApp.Messages.Count
+        Environment.SetEnvironmentVariable("DD4_REFUSE", "21,0")
+        Try
+            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
+                                     Sub()
+                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
+                                         OpenRebuildGroup(dup)
+                                     End Sub)
+            Assert.True(TestApp.Pump(10, Function() TestApp.Main.CBCopyTolerance.Enabled))
+            TestApp.Click(TestApp.Main.PicNext)
+        Finally
+            Environment.SetEnvironmentVariable("DD4_REFUSE", Nothing)
+            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
+        End Try
+
+        Assert.True(Shown(before, TestApp.Main.GetDD4ErrorType(3)))
+        Assert.True(TestApp.Main.CBCopyTolerance.Enabled)
+    End Sub
+
     ' The Rebuild group serves the unit that is selected: after the Duplicator was clicked (the
     ' group then reads "Duplicate"), Tools > DupliDisk (n) > Rebuild Drive still rebuilds the RAID-1
     ' unit.
