@@ -297,6 +297,7 @@ Partial Public Class MainForm
                 mySysInfo.Devices(Device).DupliInfo.Rebuild.CancelRequest = "YES"
                 LoadHomePanel()
             Else
+                mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
                 Exit Function
             End If
         End If
