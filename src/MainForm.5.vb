@@ -502,6 +502,7 @@ Partial Public Class MainForm
         ctrl.DrawToBitmap(bmp, New Rectangle(0, 0, ctrl.Width, ctrl.Height))
         _DragControlCopy.AllowDrop = True
         _DragControlCopy.BackColor = Color.White
+        If _DragControlCopy.Image IsNot Nothing Then _DragControlCopy.Image.Dispose()
         _DragControlCopy.Image = bmp
         _DragControlCopy.Size = bmp.Size
         _DragControlCopy.Tag = ctrl

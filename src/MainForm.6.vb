@@ -312,13 +312,14 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        ' Only a zero result is checked for a valid buffer. Any other result still goes on to read
-        ' the buffer below.
+        ' Only a zero result with a valid buffer goes on to read the buffer below.
         Select Case CommandState
             Case 0
                 If Not IsArrayBufferValid(Device) Then
                     Exit Sub
                 End If
+            Case Else
+                Exit Sub
         End Select
 
         UpdateGeneralArrayData(Device)
