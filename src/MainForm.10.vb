@@ -75,10 +75,12 @@ Partial Public Class MainForm
         Application.DoEvents()
         Me.LabelProgressScreeenFooter.Text = "Programming Flash Memory...."
         ' One segment is 128 blocks of 512 bytes, which fills the 65536-byte HexBuffer. Two
-        ' segments give 256 blocks for the progress percentage.
-        MyHexRecord.TotalSectors = MyHexRecord.TotalSegments * 128
+        ' segments give 256 blocks for the progress percentage. A file without segment records
+        ' holds one segment, the first, at address 0.
+        MyHexRecord.TotalSectors = Math.Max(MyHexRecord.TotalSegments, 1) * 128
         input = System.IO.File.OpenText(flashname)
-        MyHexRecord.Segment = 0
+        MyHexRecord.Segment = If(MyHexRecord.TotalSegments = 0, 1, 0)
+        MyHexRecord.LiniarAddress = 0
         LineCount = 0
 
         While (Not input.Peek() = -1) And continueUpgrade2
@@ -148,6 +150,7 @@ Partial Public Class MainForm
 
         ' An empty file, or one without a Last Record, ends here. Flash has already been erased,
         ' the buffered segment is not written, and 0 is returned.
+        input.Close()
         Return 0
 
     End Function

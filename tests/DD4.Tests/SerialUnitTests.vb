@@ -1,7 +1,8 @@
 ' J10, a unit on a serial port: with Preferences set to search the serial ports, the start's search
 ' finds the serial stand-in unit (stubs/serial/start-serial.sh, on "COM1" in the working directory)
-' and reads its configuration over the serial protocol; the Intel HEX record checks that the
-' serial firmware upgrade runs on every line first, and the checks of a unit's reply.
+' and reads its configuration over the serial protocol; a hex file without segment records is
+' flashed to it; the Intel HEX record checks that the serial firmware upgrade runs on every line
+' first, and the checks of a unit's reply.
 ' Opening a pseudo-terminal as a port needs bin/libptymodem.so in LD_PRELOAD (build.sh sets it).
 Public Class SerialUnitTests
 
@@ -13,6 +14,35 @@ Public Class SerialUnitTests
 
     <Fact>
     Public Sub SearchFindsTheUnitOnASerialPortAndReadsItsConfiguration()
+        WithSerialUnit(Sub(slot)
+                           Assert.Equal("COM1", TestApp.Main.MSComm1.PortName)
+                           Assert.True(TestApp.Main.MSComm1.IsOpen)
+                           With mySysInfo.Devices(slot)
+                               Assert.Equal("YES", .DD4Device)
+                               Assert.Equal(DD4ProtocolTransfer.Serial_Port, .DD4TransferProtocol)
+                               Assert.Equal("0123456789ABCD10", .DupliInfo.Serial_Number)
+                               Assert.Equal("1.2.04", .DupliInfo.BaseBiosRev)
+                               Assert.Equal(15, .DupliInfo.RaidArray.SubArrayType)
+                           End With
+                       End Sub)
+    End Sub
+
+    ' A hex file of data records and the end record, with no segment record: its data is the
+    ' first segment, flashed whole.
+    <Fact>
+    Public Sub AHexFileWithoutASegmentRecordIsFlashedAsTheFirstSegment()
+        Dim hexFile As String = Path.Combine(Path.GetTempPath(), "dd4-flat-" & Guid.NewGuid.ToString("N") & "_U.hex")
+        File.WriteAllLines(hexFile, {":10000000457A52616964206669726D776172652014", ":00000001FF"})
+        Try
+            WithSerialUnit(Sub(slot) Assert.Equal(0, TestApp.Main.ProcessFlashFileDD4(CByte(slot), hexFile)))
+        Finally
+            File.Delete(hexFile)
+        End Try
+    End Sub
+
+    ' Starts the serial stand-in unit and lets the start's search find it (Preferences: search the
+    ' serial ports); hands the unit's slot to use, then closes the port and ends the unit.
+    Private Shared Sub WithSerialUnit(ByVal use As Action(Of Integer))
         Assert.Contains("libptymodem.so", Environment.GetEnvironmentVariable("LD_PRELOAD") & "")
         Dim folder As String = Path.Combine(Path.GetTempPath(), "dd4-serial-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(folder)
@@ -30,15 +60,7 @@ Public Class SerialUnitTests
         Try
             Environment.CurrentDirectory = folder
             TestApp.Main.AnyDupliDiskConnectedToSerialPort()
-            Assert.Equal("COM1", TestApp.Main.MSComm1.PortName)
-            Assert.True(TestApp.Main.MSComm1.IsOpen)
-            With mySysInfo.Devices(slot)
-                Assert.Equal("YES", .DD4Device)
-                Assert.Equal(DD4ProtocolTransfer.Serial_Port, .DD4TransferProtocol)
-                Assert.Equal("0123456789ABCD10", .DupliInfo.Serial_Number)
-                Assert.Equal("1.2.04", .DupliInfo.BaseBiosRev)
-                Assert.Equal(15, .DupliInfo.RaidArray.SubArrayType)
-            End With
+            use(slot)
         Finally
             preferences.DeleteValue("Serial Ports Search", False)
             preferences.Close()
