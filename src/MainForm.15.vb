@@ -142,6 +142,10 @@ Partial Public Class MainForm
         ' ElementFromPoint takes grid client coordinates, so the screen mouse position is
         ' converted first.
         elem = Me.ugrdImageSnapHistory.DisplayLayout.UIElement.ElementFromPoint(New Point(pointInControl.X, pointInControl.Y))
+        If elem Is Nothing Then
+            e.Cancel = True
+            Exit Sub
+        End If
 
         Dim selectedRow As UltraGridRow
         selectedRow = CType(elem.GetContext(GetType(UltraGridRow)), UltraGridRow)
@@ -674,7 +678,7 @@ Partial Public Class MainForm
                 Case "Every 6 Hour" : nextTime = CurrentTime.AddHours(6)
                 Case "Every 12 Hour" : nextTime = CurrentTime.AddHours(12)
                 Case "Daily" : nextTime = CurrentTime.AddDays(1)
-                Case "Weekly" : nextTime = CurrentTime.AddDays(7) : MsgBox(nextTime)
+                Case "Weekly" : nextTime = CurrentTime.AddDays(7)
 
 
             End Select

@@ -91,6 +91,18 @@ Public Class EmailNotificationTests
         Assert.Equal(due, TestApp.Main.IsThatTimeToSendEmail("Failure"))
     End Sub
 
+    ' Weekly: once a mail has gone, the next one is due a week on, with no box shown.
+    <Fact>
+    Public Sub AWeeklyNotificationIsNextDueAWeekOnWithoutABox()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(NOTIFICATION_KEY).SetValue("Next.Notify.After.Drive.Failure", "Any Time")
+        mySysInfo.Email.Frequency = "Weekly"
+
+        Dim shown As String = TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK, Sub() TestApp.Main.RegisterNextEmailTime("Failure"))
+
+        Assert.Null(shown)
+        Assert.True(CDate(Microsoft.Win32.Registry.LocalMachine.OpenSubKey(NOTIFICATION_KEY).GetValue("Next.Notify.After.Drive.Failure")) > Now.AddDays(6))
+    End Sub
+
     <Fact>
     Public Sub NoMailIsDueForANotificationTheUserDidNotChoose()
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(NOTIFICATION_KEY).SetValue("Next.Notify.If.Running.Single.Mode", "Any Time")
