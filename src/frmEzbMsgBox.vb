@@ -119,9 +119,9 @@ Public Class frmEzbMsgBox
     msgBox.UpdateMessage(Prompt)
     msgBox.UpdateButtons(Buttons)
     retVal = msgBox.ShowDialog()
-    ' Replaces the value ShowDialog returned with the base form's result, so the custom choices
-    ' reach the caller as their mapped standard values, e.g. Never as Abort and NoToAll as Cancel.
-    retVal = msgBox.DialogResult
+    ' The button's own result, custom choices included (Never, NoToAll, ...); the base form's
+    ' result only when the box closed without one.
+    If retVal = EzbMsgBoxResult.None Then retVal = msgBox.DialogResult
     msgBox.Close()
     Return retVal
   End Function
@@ -347,7 +347,8 @@ Public Class frmEzbMsgBox
     ' False skips restoring the main window and re-centring, as the box was placed above. With no
     ' main form it is still centred on the screen.
     retVal = msgBox.ShowDialog(False)
-    retVal = msgBox.DialogResult
+    msgBox.msgBoxTimer.Dispose()
+    If retVal = EzbMsgBoxResult.None Then retVal = msgBox.DialogResult
     msgBox.Close()
     Return retVal
   End Function

@@ -61,6 +61,24 @@ Public Class QuickBackupTests
         Assert.InRange(CDate(Configuration.GetNextRunValue("SnopShot")), started.AddHours(1).AddSeconds(-1), Now.AddHours(1))
     End Sub
 
+    ' The box that ends the backup counts down from 10 seconds; answered, it counts no further.
+    <Fact>
+    Public Sub TheAnsweredEndOfBackupBoxStopsCountingDown()
+        Install()
+        TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
+        Dim box As frmEzbMsgBox = Nothing
+        Dim look As New System.Windows.Forms.Timer With {.Interval = 20}
+        AddHandler look.Tick, Sub() box = If(System.Windows.Forms.Application.OpenForms.OfType(Of frmEzbMsgBox).FirstOrDefault(Function(b) b.lblCountdown.Visible), box)
+        look.Start()
+        TestApp.Main.MenuItemQuickBackup.PerformClick()
+        look.Dispose()
+        Dim shown As String = box.lblCountdown.Text
+
+        TestApp.Pump(2.5)
+
+        Assert.Equal(shown, box.lblCountdown.Text)
+    End Sub
+
     <Fact>
     Public Sub AnsweringNoStartsNoBackup()
         Install()
