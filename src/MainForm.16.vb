@@ -600,7 +600,6 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub SordListByTimeAndDate()
-        Dim NotDone As String = Nothing
         Dim index As Integer
         ' A working copy is needed because ListBoxImagesTime is cleared and then refilled from
         ' this copy.
@@ -613,29 +612,22 @@ Partial Public Class MainForm
         Next
 
         ListBoxImagesTime.Items.Clear()
-        ' Each outer pass adds exactly one entry to ListBoxImagesTime, either inside the inner
-        ' loop before Exit For or through the NotDone branch. So the refilled list always has as
-        ' many entries as the copy.
+        ' Each outer pass adds exactly one entry to ListBoxImagesTime, the earliest time left in
+        ' the copy. So the refilled list always has as many entries as the copy.
         For index1 = 1 To NewListBox.Items.Count
-            NotDone = "No"
             MaxDateTime = NewListBox.Items(index1 - 1)
+            index = index1
             For index2 = 1 To NewListBox.Items.Count
                 If MaxDateTime > NewListBox.Items(index2 - 1) Then
                     MaxDateTime = NewListBox.Items(index2 - 1)
-                    ' An entry already moved to the output is overwritten with Now. Later passes
-                    ' then treat it as the latest value and never pick it again. This holds only
-                    ' while every listed time is earlier than Now.
-                    NewListBox.Items(index2 - 1) = Now
-                    ListBoxImagesTime.Items.Add(MaxDateTime)
-                    NotDone = "Yes"
-
-                    Exit For
+                    index = index2
                 End If
             Next
-            If NotDone = "No" Then
-                NewListBox.Items(index1 - 1) = Now
-                ListBoxImagesTime.Items.Add(MaxDateTime)
-            End If
+            ' An entry already moved to the output is overwritten with Now. Later passes then
+            ' treat it as the latest value and never pick it again. This holds only while every
+            ' listed time is earlier than Now.
+            NewListBox.Items(index - 1) = Now
+            ListBoxImagesTime.Items.Add(MaxDateTime)
 
         Next
 
