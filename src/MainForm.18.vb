@@ -202,7 +202,8 @@ Partial Public Class MainForm
         If node.NodeStyleResolved <> Infragistics.Win.UltraWinTree.NodeStyle.Standard OrElse _
             node.CheckedState = CheckState.Indeterminate Then
 
-            For Each childNode In node.Nodes
+            ' A copy of the children is walked, as an unchecked child removes itself.
+            For Each childNode In node.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode).ToArray()
                 RemoveNodesNotSelected(childNode)
             Next
         Else
@@ -316,7 +317,7 @@ Partial Public Class MainForm
         End If
         Dim childNode As Infragistics.Win.UltraWinTree.UltraTreeNode
         For Each childNode In node.Nodes
-            Me.ClearTreeNode(childNode)
+            Me.ClearTreeNode(childNode, skipNode)
         Next
     End Sub
 
@@ -429,7 +430,7 @@ Partial Public Class MainForm
                 rect.X = rect.X - System.Windows.Forms.SystemInformation.DragSize.Width / 2
                 rect.Y = rect.Y - System.Windows.Forms.SystemInformation.DragSize.Height / 2
 
-                If rect.Contains(ms) Then
+                If Not rect.Contains(ms) Then
                     ' The drag carries the active node's key, not the node under the pointer. That
                     ' key is the same path passed to PopulateFileTreeNode, wrapped as a one-item
                     ' FileDrop list, and only Copy is offered.
