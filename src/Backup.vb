@@ -87,8 +87,8 @@ Module Backup
     End Sub
 
     ''' <summary>
-    ''' Runs on a pool thread. If the target drive is not ready, no backup runs and e.Result stays
-    ''' Nothing. An exception here, including one from DriveInfo for an unusable drive letter,
+    ''' Runs on a pool thread. If the target drive is not ready, no backup runs and e.Result is
+    ''' FAILURE. An exception here, including one from DriveInfo for an unusable drive letter,
     ''' reaches the completed handler as e.Error.
     ''' </summary>
     Public Sub BackupImageFile_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackupImageFile.DoWork
@@ -124,6 +124,8 @@ Module Backup
            myParam, AddressOf Restore.GetProgressDelegate, _
                 Letter, 1, 0)
             e.Result = returncode
+        Else
+            e.Result = ReturnCodes.FAILURE
         End If
 
     End Sub
@@ -132,7 +134,7 @@ Module Backup
 
         Application.DoEvents() 'To update all the form just at the begininin
 
-        ' When the worker threw, e.Error is set and no message is shown; reading e.Result in that
+        ' When the worker threw, e.Error is set and its message is shown; reading e.Result in that
         ' case would rethrow the error.
         If e.Error Is Nothing Then
 
@@ -146,6 +148,8 @@ Module Backup
                 NotefyUserWithTypeOfError("Image Backup", e.Result)
             End If
 
+        Else
+            EzbMsgBox("Image Backup Failed" & vbCrLf & e.Error.Message, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Imageing Process")
         End If
 
     End Sub
@@ -163,7 +167,9 @@ Module Backup
 
         '== Do not write any scanning time, if not initialize yes
         If GetSwapRegValue("Initialization") <> "Valid" Then
-            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            Using check As Microsoft.Win32.RegistryKey = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False)
+                If check Is Nothing Then Exit Sub '// No such key
+            End Using
             rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Snapshot.Run", "None")
             rregistry.Close()
@@ -185,7 +191,9 @@ Module Backup
             scanres = current.AddHours(refreq)
 
             '===== 1. Write new date for next time run
-            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            Using check As Microsoft.Win32.RegistryKey = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False)
+                If check Is Nothing Then Exit Sub '// No such key
+            End Using
             rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             ' FormatDateTime uses the general date format of the current culture, so whatever
             ' reads this value must parse it with the same culture.
@@ -214,7 +222,9 @@ Module Backup
 
         '== Do not write any scanning time, if not initialize yes
         If GetSwapRegValue("Initialization") <> "Valid" Then
-            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            Using check As Microsoft.Win32.RegistryKey = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False)
+                If check Is Nothing Then Exit Sub '// No such key
+            End Using
             rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Image.Run", "None")
             rregistry.Close()
@@ -243,7 +253,9 @@ Module Backup
             End Select
 
             '===== 1. Write new date for next time run
-            If rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+            Using check As Microsoft.Win32.RegistryKey = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", False)
+                If check Is Nothing Then Exit Sub '// No such key
+            End Using
             rregistry = rregistry.OpenSubKey("Software\DPS\DupliDisk-4\", True)
             rregistry.SetValue("Next.Image.Run", FormatDateTime(scanres))
             rregistry.Close()
@@ -258,7 +270,9 @@ Module Backup
     ''' </summary>
     Public Sub SetCurrentImageStatus(ByVal ImageStaus As String)
         Dim rregistry As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine
-        If rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False) Is Nothing Then Exit Sub '// No such key
+        Using check As Microsoft.Win32.RegistryKey = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", False)
+            If check Is Nothing Then Exit Sub '// No such key
+        End Using
         rregistry = rregistry.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
         rregistry.SetValue("Image Process", ImageStaus)
         rregistry.Close()
@@ -330,7 +344,7 @@ Module Backup
     End Sub
 
     ''' <summary>
-    ''' Same rules as the image worker: no run and no result when the target drive is not ready. The
+    ''' Same rules as the image worker: no run and FAILURE when the target drive is not ready. The
     ''' parameter block is 27 bytes, all zero.
     ''' </summary>
     Public Sub BackupSnapShotFile_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackupSnapShotFile.DoWork
@@ -349,12 +363,14 @@ Module Backup
 
             e.Result = returncode
 
+        Else
+            e.Result = ReturnCodes.FAILURE
         End If
 
     End Sub
 
     ''' <summary>
-    ''' Errors raised by the worker likewise produce no message here.
+    ''' Errors raised by the worker likewise show their message here.
     ''' </summary>
     Private Sub BackupSnapShotFile_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupSnapShotFile.RunWorkerCompleted
 
@@ -368,6 +384,8 @@ Module Backup
                 NotefyUserWithTypeOfError("Snapshot Backup", e.Result)
             End If
 
+        Else
+            EzbMsgBox("Snapshot Backup Failed" & vbCrLf & e.Error.Message, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Snapshot Process")
         End If
 
     End Sub

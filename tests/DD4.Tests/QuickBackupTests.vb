@@ -91,6 +91,19 @@ Public Class QuickBackupTests
     End Sub
 
     <Fact>
+    Public Sub ABackupThatCannotUseTheTargetDriveIsReported()
+        Install()
+        seeded.Seed(SWAP_KEY & "\TargetDrive", "Drive Letter", "Q:\")
+        Dim before As Integer = TestApp.Messages.Count
+        TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
+
+        TestApp.Main.MenuItemQuickBackup.PerformClick()
+
+        Assert.Equal(2, TestApp.Messages.Count - before)
+        Assert.StartsWith("Image Backup Failed", TestApp.Messages.Last())
+    End Sub
+
+    <Fact>
     Public Sub NextRunTimesAreNoneUntilTheSwapDrivesAreSetUp()
         Install()
         seeded.Seed(PROGRAM_KEY, "Initialization", "InValid")
