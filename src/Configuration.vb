@@ -160,11 +160,10 @@ Module Configuration
                 If MainForm.cmbSourceDrive.Text = mySysInfo.Devices(I - 1).DriveLatter & "\" & mySysInfo.Devices(I - 1).productid Then
                     SourceDevice = I - 1
                     Exit For
-                ElseIf MainForm.cmbSourceDrive.Text = mySysInfo.Devices(I - 1).productid Then
-                    SourceDevice = I - 1
-                    Exit For
                 End If
-
+            ElseIf MainForm.cmbSourceDrive.Text = mySysInfo.Devices(I - 1).productid Then
+                SourceDevice = I - 1
+                Exit For
             End If
         Next
         For I = 1 To mySysInfo.TotalDevices
@@ -245,8 +244,8 @@ Module Configuration
             End If
         End If
 
-        ' 0 leads on to the backup. A declined format in FormatTheTagetDrive also returns 0, so
-        ' the backup still starts.
+        ' 0 leads on to the backup. A declined format of a single-volume target in
+        ' FormatTheTagetDrive also returns 0, so the backup still starts.
         If retVal2 = 0 Then
             StartQuickBackup("Configuration")
         Else
@@ -441,6 +440,7 @@ Module Configuration
 
             MyKey.SetValue("Initialization", value)
             ConfigurationState = value
+            MyKey.Close()
 
         End If
     End Sub
@@ -465,6 +465,7 @@ Module Configuration
                 Case Else
                     GetFrequncyValue = "click on modify to reconfigure"
             End Select
+            MyKey.Close()
 
 
         Else
@@ -488,6 +489,7 @@ Module Configuration
                 Case Else
                     GetNextRunValue = "not valid"
             End Select
+            MyKey.Close()
 
 
         Else
@@ -616,7 +618,8 @@ Module Configuration
 
     ''' <summary>
     ''' Asks before erasing the target volume. Returns the FormatVolume code when formatting runs,
-    ''' otherwise the default 0. vol needs at least two characters; "E:\" is shown as "E:".
+    ''' FAILURE when a target with several volumes may not be formatted, otherwise the default 0.
+    ''' vol needs at least two characters; "E:\" is shown as "E:".
     ''' </summary>
     Public Function FormatTheTagetDrive(ByVal vol As String) As Integer
 
@@ -632,10 +635,11 @@ Module Configuration
             If mySysInfo.Devices(DestDevice).DiskLayout.Units > 1 Then
                 result = EzbMsgBox("The Target Drive has more then one volume. Drive must be formatted" & vbCrLf & "Do You like to continue ?", frmEzbMsgBox.EzbMsgBoxButtons.YesNo, "Preparing Disk Process")
                 If result = Windows.Forms.DialogResult.No Then
-
+                    Return Module1.ReturnCodes.FAILURE
                 End If
             End If
-        Else
+        End If
+        If result <> Windows.Forms.DialogResult.No Then
             MainForm.LabelProgressScreeenFooter.Text = "Formatting....."
             mySysInfo.ProgressBarInfo.Header = "Preparing Your Backup Drive"
             mySysInfo.ProgressBarInfo.User = "Volume Format"
