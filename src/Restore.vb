@@ -95,14 +95,15 @@ Partial Module Restore
             MainForm.LoadHistoryPanel()
         End If
 
-        If MainForm.CbSnapShotDate.Text <> "None" Then
+        If MainForm.CbSnapShotDate.Text <> "None" And mySysInfo.ResetoreRequest.Result = 0 Then
 
             Dim xx, yy, zz As Integer
             Dim Ans As DialogResult
             xx = MainForm.CbDriveToRestoreFrom.SelectedIndex
             yy = MainForm.CbRestoreUserId.SelectedIndex
             zz = MainForm.CbRestoreImageDate.SelectedIndex
-            mySysInfo.ResetoreRequest.SnapFileIndex = MainForm.CbSnapShotDate.SelectedIndex - 1
+            ' The list holds only the closed snapshots, so the chosen date gives the file index.
+            mySysInfo.ResetoreRequest.SnapFileIndex = Array.IndexOf(RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).Volume(0).SnapFilesDate, MainForm.CbSnapShotDate.Text)
 
             For i As Integer = 1 To RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).TotalVolumes
                 mySysInfo.ResetoreRequest.TxtFile = RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).Volume(i - 1).VolumeTxtFilePath
@@ -115,6 +116,7 @@ Partial Module Restore
                 If mySysInfo.ResetoreRequest.Result <> 0 Then
                     Ans = EzbMsgBox("Image Failed To Completed Succesfful" & vbCrLf & "Error - " & mySysInfo.ResetoreRequest.Result, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Restore Process")
                     MainForm.LoadHistoryPanel()
+                    Exit For
                 End If
             Next
         End If
@@ -124,7 +126,7 @@ Partial Module Restore
         Application.DoEvents()
 
         If RefreshDisk(mySysInfo.ResetoreRequest.TargetIndex) Then
-        Else
+        ElseIf mySysInfo.ResetoreRequest.Result = 0 Then
             EzbMsgBox("Image Rstore Completed Succesfful", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Restore Process")
             MainForm.LoadHistoryPanel()
         End If
@@ -259,7 +261,8 @@ Partial Module Restore
 
     Public Function UnmountImageFile(ByVal imgFile As EzImage.ImageFile) As Module1.ReturnCodes
         Try
-            UnmountImageFile(imgFile)
+            Dim result As Integer = EzImage.UnMountVhd(CChar(imgFile.MountPoint))
+            If result <> 0 Then Throw New Win32Exception(result)
 
         Catch winEx As System.ComponentModel.Win32Exception When winEx.NativeErrorCode = 2404
             Return HandleUnmountImageFileError(winEx, imgFile)
