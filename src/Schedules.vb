@@ -150,17 +150,21 @@ Module Schedules
 
                 Case "Daily"
                     MainForm.RbtDaily.Checked = True
-                    ' The next run counts from the moment of saving. Saving at 15:20 gives
-                    ' tomorrow 15:20, not the picker time.
-                    NextScheduleValue = Now.AddDays(1)
+                    ' The next run is the next time the clock reaches the picker time.
+                    NextScheduleValue = Today.Add(MainForm.dtBackupTime.Value.TimeOfDay)
+                    If NextScheduleValue <= Now Then NextScheduleValue = NextScheduleValue.AddDays(1)
 
                 Case "Weekly"
                     MainForm.RdbWeekly.Checked = True
-                    NextScheduleValue = Now.AddDays(7)
+                    ' The day word as SaveNewImageSchdule writes it; its position is the DayOfWeek.
+                    NextScheduleValue = Today.Add(MainForm.dtBackupTime.Value.TimeOfDay)
+                    NextScheduleValue = NextScheduleValue.AddDays((Array.IndexOf(New String() {"Sunday", "Mondy", "Tuseday", "Wednesday", "Thurday", "Friday", "Sutarday"}, VSplitedFrquncy(2)) - NextScheduleValue.DayOfWeek + 7) Mod 7)
+                    If NextScheduleValue <= Now Then NextScheduleValue = NextScheduleValue.AddDays(7)
 
                 Case "Monthly"
                     MainForm.RdbMontly.Checked = True
-                    NextScheduleValue = Now.AddMonths(1)
+                    NextScheduleValue = MainForm.dtBackupDate.Value.Date.Add(MainForm.dtBackupTime.Value.TimeOfDay)
+                    If NextScheduleValue <= Now Then NextScheduleValue = NextScheduleValue.AddMonths(1)
 
             End Select
         End If
