@@ -129,7 +129,8 @@ Partial Module VhdFileFunction
         End If
 
         mResult = EzbMsgBox("Start Creating image from selected snapshot file?", MessageBoxButtons.OKCancel, Nothing)
-        If mResult = Windows.Forms.DialogResult.OK Then
+        If mResult <> Windows.Forms.DialogResult.OK Then
+            Exit Sub
         End If
 
         mySysInfo.ProgressBarInfo.User = "Creating Disk"
@@ -376,12 +377,15 @@ Partial Module VhdFileFunction
     Private Sub CreateVhdFile_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CreateVhdFile.RunWorkerCompleted
         System.Windows.Forms.Application.DoEvents()
 
-        ' When the worker threw, e.Error is set and no message is shown here.
+        ' When the worker threw, e.Error is set: no new file is offered and its message is shown.
         If e.Error Is Nothing Then
             ' Late-bound comparison of the boxed return code. Only a non-success code reaches the
             ' error notice.
             If e.Result = Module1.ReturnCodes.SUCCESS Then Exit Sub
             NotefyUserWithTypeOfError("Creating Disk", e.Result)
+        Else
+            Task_CreateDisk.NewCreatedFile = ""
+            EzbMsgBox("Error creating image file: " & e.Error.Message, MessageBoxButtons.OK, Nothing)
         End If
     End Sub
 
