@@ -77,6 +77,7 @@ Module Consolidation
     Private Sub ConsolidateSnap_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ConsolidateSnap.RunWorkerCompleted
         Application.DoEvents()
         If Not (e.Error Is Nothing) Then
+            EzbMsgBox("Error consolidating snap files: " & e.Error.Message, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Snapshot Consolidation Wizard")
         ElseIf e.Result = ReturnCodes.SUCCESS Then
             EzbMsgBox("Consolidation Completed Succesfful", "This window closes automatically in {0} seconds...", 10, frmEzbMsgBox.EzbMsgBoxResult.OK, frmEzbMsgBox.EzbMsgBoxButtons.OK, Nothing)
         Else

@@ -510,10 +510,10 @@ Module ModuleFuncs
         Dim DiskDrive As String
         For Each DiskDrive In System.IO.Directory.GetLogicalDrives
 
-            ' Drives for which this call returns True are skipped. sSerialNumber starts as "Z:"
+            ' Drives for which this call returns 0 are skipped. sSerialNumber starts as "Z:"
             ' with room for 260 characters, and its contents after the call become the listed
             ' drive's FullPath.
-            If EzImage.IsThatVolumeMountedByEzMount(Convert.ToChar(DiskDrive.Substring(0, 1)), sSerialNumber) Then Continue For
+            If EzImage.IsThatVolumeMountedByEzMount(Convert.ToChar(DiskDrive.Substring(0, 1)), sSerialNumber) = 0 Then Continue For
             ImageFile.MountPoint = DiskDrive
             ImageFile.FullPath = Convert.ToString(sSerialNumber)
             mountedImages.Add(ImageFile)
@@ -531,7 +531,7 @@ Module ModuleFuncs
 
     Public Sub NotefyUserWithTypeOfError(ByVal SourceOfError As String, ByVal ErrorCode As Integer)
 
-        ' Sources other than these three show no message.
+        ' Sources other than these show no message.
         Select Case SourceOfError
 
             Case "Image Backup"
@@ -541,7 +541,7 @@ Module ModuleFuncs
                 EzbMsgBox(GetErrorMessage(ErrorCode))
 
 
-            Case "Disk Copy"
+            Case "Disk Copy", "Snapshot Backup", "Consolidate Snap Files"
                 EzbMsgBox(GetErrorMessage(ErrorCode))
         End Select
     End Sub
