@@ -441,7 +441,7 @@ Namespace Utilities
                 ' Zero bytes are skipped rather than ending the name. Trailing spaces are trimmed,
                 ' then the bus type and capacity are appended, giving "MODEL ATA (160 GB)". With
                 ' an unknown bus this becomes "MODEL  (160 GB)", with two spaces.
-                diskInfo.Disks(device).ProductID = diskInfo.Disks(device).ProductID.TrimEnd(" ".ToCharArray) & " " & diskInfo.Disks(device).BusType
+                diskInfo.Disks(device).ProductID = (diskInfo.Disks(device).ProductID & "").TrimEnd(" ".ToCharArray) & " " & diskInfo.Disks(device).BusType
 
                 offset = Interop.GetDeviceMemberOffset(DeviceInfo.VendorID) - 4
                 For vendorIndex As Integer = 1 To 40
@@ -534,7 +534,7 @@ Namespace Utilities
                         diskInfo.Disks(device).ProductID &= Convert.ToChar(_Buffer(offset + productIndex - 1))
                     End If
                 Next
-                diskInfo.Disks(device).ProductID = diskInfo.Disks(device).ProductID.TrimEnd(" ".ToCharArray) & " " & diskInfo.Disks(device).BusType
+                diskInfo.Disks(device).ProductID = (diskInfo.Disks(device).ProductID & "").TrimEnd(" ".ToCharArray) & " " & diskInfo.Disks(device).BusType
 
                 offset = Interop.GetDeviceMemberOffset(DeviceInfo.VendorID) - 4
                 For vendorIndex As Integer = 1 To 40
@@ -730,7 +730,7 @@ Namespace Utilities
                     Case 4
                         Return "FAT16"
                     Case 6
-                        Return "Unformatted"
+                        Return "FAT16"
                     Case 14
                         Return "FAT16"
                     Case 7
