@@ -163,6 +163,7 @@ Module App
         If (key1.OpenSubKey("Software\DPS\DupliDisk-4\", False) Is Nothing) Then
         Else
 
+            key2 = key2.OpenSubKey("Software\DPS\DupliDisk-4\" & Device, True)
             key2.SetValue("OsIndex", Globals.mySysInfo.Devices(DriveIndex).OsIndex)
             key2.SetValue("Index", DriveIndex)
             key2.Close()
@@ -250,7 +251,7 @@ Module App
             RegisteredSwap()
 
         End If
-        k = k.OpenSubKey(subkeyName, True)
+        k = k.CreateSubKey(subkeyName)
         If k.GetValue("Initialization") = "Valid" Then
             k.Close()
             Return True
@@ -282,8 +283,8 @@ Module App
 
     ''' <summary>
     ''' The Swap subkey under EzBackup marks that the defaults were already written, so they are
-    ''' created once only. OpenSubKey does not create keys, so Software\DPS\EzBackup and
-    ''' Software\DPS\DupliDisk-4 must already exist.
+    ''' created once only. OpenSubKey does not create keys, so Software\DPS\EzBackup must already
+    ''' exist; Software\DPS\DupliDisk-4 is created when missing.
     ''' </summary>
     Private Function RegisteredSwap() As Boolean
         Dim key As RegistryKey = Registry.LocalMachine
@@ -297,7 +298,7 @@ Module App
         key = key.OpenSubKey(subKey, True)
         If key.OpenSubKey("Swap") Is Nothing Then
             key.CreateSubKey("Swap")
-            key1 = key1.OpenSubKey("Software\DPS\DupliDisk-4\", True)
+            key1 = key1.CreateSubKey("Software\DPS\DupliDisk-4\")
 
             ' "Prefernces" is spelled this way in every reader, such as ProgramLoggingOptions.
             ' Renaming it here alone would make every logging preference read as empty.
@@ -1094,6 +1095,7 @@ Module App
         mySysInfo.Logging.MonitorProgram = "No"
         mySysInfo.Logging.SnapDriver = "No"
         mySysInfo.Logging.MountDriver = "No"
+        mySysInfo.Logging.EzImageDll = "No"
 
 
         SetSnapDriverLogService(False)
@@ -1129,8 +1131,8 @@ Module App
                 ' The DLL log is switched on only when InstallDir is non-empty.
                 Call EzImage.SetLoggingOptions(On_, On_)
                 Call EzImage.SetLogFilePath(GetInsatllPath)
+                mySysInfo.Logging.EzImageDll = "Yes"
             End If
-            mySysInfo.Logging.EzImageDll = "Yes"
 
         Else
             Call EzImage.SetLoggingOptions(Off_, Off_)

@@ -92,6 +92,7 @@ Public Class PreferencesTests
 
         Assert.Equal({"No", "38400"}, {"Log EzImage Dll Data", "Serial Port Baud Rate"}.Select(AddressOf Preference))
         Assert.Equal({"LogData=0", "LogErrors=0"}, LibrarySettings().Take(2))
+        Assert.Equal("No", mySysInfo.Logging.EzImageDll)
         Assert.False(File.Exists(Path.Combine(autostart, "DupliDisk-4 Application.lnk")))
         Assert.DoesNotContain("an entry with the application log off", File.ReadAllText(m_LogFile))
     End Sub
@@ -105,6 +106,7 @@ Public Class PreferencesTests
 
         Assert.Equal("Yes", Preference("Log EzImage Dll Data"))
         Assert.Equal({"LogData=0", "LogErrors=0"}, LibrarySettings().Take(2))
+        Assert.Equal("No", mySysInfo.Logging.EzImageDll)
     End Sub
 
 End Class
