@@ -48,9 +48,10 @@ Module Registrry
         installDirectory = Registry.LocalMachine
         Dim key As RegistryKey
 
-        ' Opening an HKLM key for writing needs administrator rights; otherwise OpenSubKey throws.
-        ' If the key is absent, OpenSubKey returns Nothing and the next line throws.
-        key = installDirectory.OpenSubKey("Software\SOLROTIA\EzBackup\", True)
+        ' Opened for reading only: opening an HKLM key for writing needs administrator rights.
+        ' An absent key gives an empty path.
+        key = installDirectory.OpenSubKey("Software\SOLROTIA\EzBackup\", False)
+        If key Is Nothing Then Return ""
 
         ' GetValue returns Nothing when InstallDir is not set.
         GetInstalledPath = CStr(key.GetValue("InstallDir"))
@@ -69,7 +70,7 @@ Module Registrry
         key = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\", True)
 
         Dim subKey As RegistryKey
-        subKey = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
+        subKey = key.OpenSubKey("User.Information", False)
 
         If subKey Is Nothing Then
             key.CreateSubKey("User.Information")
@@ -103,7 +104,7 @@ Module Registrry
         If subKey Is Nothing Then
             Exit Sub
         Else
-            installDirectory = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", True)
+            installDirectory = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
             ' A missing value gives Nothing, which the TextBox shows as empty text.
             SupportForm.txtFirstName.Text = CStr(installDirectory.GetValue("First.Name"))
             SupportForm.txtLastName.Text = CStr(installDirectory.GetValue("Last.Name"))
