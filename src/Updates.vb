@@ -124,9 +124,10 @@ Module Updates
 
   Private Sub BeginCheckForUpdates()
     Dim dlgate As New CheckForAppUpdatesDelegate(AddressOf CheckForAppUpdates)
-    ' This runs CheckForAppUpdates on a thread-pool thread with upgrades on and forced
-    ' notification off, so CheckForUpdatesOnceAMonth returns before the check ends.
-    Dim ar As IAsyncResult = dlgate.BeginInvoke(True, False, AddressOf EndCheckForUpdates, dlgate)
+    ' This queues CheckForAppUpdates on the main window's thread (its forms, boxes and the shared
+    ' manager belong there) with upgrades on and forced notification off, so
+    ' CheckForUpdatesOnceAMonth returns before the check ends.
+    Dim ar As IAsyncResult = MainForm.BeginInvoke(dlgate, True, False)
   End Sub
 
   Private Delegate Sub CheckForAppUpdatesDelegate(ByVal checkForUpgrades As Boolean, ByVal notifyUser As Boolean)
@@ -464,8 +465,8 @@ Module Updates
       Return
     End If
 
-    ' RECOVERY_CD_VERSION_FILE and the other relative recovery paths resolve against the current
-    ' directory, so this makes them point into the application folder.
+    ' Relative recovery paths resolve against the current directory, so this makes them point
+    ' into the application folder.
     If Environment.CurrentDirectory <> Application.StartupPath Then
       WriteToLog("--> Current Directory is " & Environment.CurrentDirectory & vbCrLf & _
                  "changing to " & Application.StartupPath)
@@ -514,10 +515,14 @@ Module Updates
         EnableDisableMainMenu(True)
       Else
         WriteToLog("There was an error downloading Recovery Disc data: " + updManager.Status)
+        CloseStatusWindow()
+        EnableDisableMainMenu(True)
         EzbMsgBox(updManager.Status, MessageBoxButtons.OK, "Updates")
       End If
     Catch ex As Exception
       WriteToLog("There was an error downloading Recovery Disc data:" & ex.ToString)
+      CloseStatusWindow()
+      EnableDisableMainMenu(True)
       EzbMsgBox("Error downloading Recovery Disc data: " & ex.Message & vbCrLf & "Please contact SOLROTIA for Technical Support.", MessageBoxButtons.OK, "Updates")
     End Try
   End Sub
@@ -567,7 +572,6 @@ Module Updates
       statusWin.Hide()
       statusWin.Close()
       statusWin = Nothing
-      DownloadComplete()
       EnableDisableMainMenu(True)
 
       Return ReturnCodes.FAILURE
@@ -688,9 +692,9 @@ Module Updates
     Dim CurrentVersion As String
 
     Try
-      ' This is a relative path, so it resolves against Environment.CurrentDirectory, not
-      ' Application.StartupPath.
-      Dim sr As IO.StreamReader = IO.File.OpenText(RECOVERY_CD_VERSION_FILE)
+      ' Read from the startup folder, as HaveRecoveryCDIso looks for the image, whatever the
+      ' current directory.
+      Dim sr As IO.StreamReader = IO.File.OpenText(Application.StartupPath & "\" & RECOVERY_CD_VERSION_FILE)
       CurrentVersion = sr.ReadLine()
       sr.Close()
     Catch ex As IO.IOException
@@ -735,7 +739,7 @@ Module Updates
       ' An empty version means the first line of the recovery disc version file is stored. An
       ' explicit value such as "0.0" is stored as given.
       If version = "" Then
-        Dim sr As IO.StreamReader = IO.File.OpenText(RECOVERY_CD_VERSION_FILE)
+        Dim sr As IO.StreamReader = IO.File.OpenText(Application.StartupPath & "\" & RECOVERY_CD_VERSION_FILE)
         version = sr.ReadLine()
         sr.Close()
       End If

@@ -96,6 +96,46 @@ Public Class UpdatesTests
         Directory.Delete(folder, True)
     End Sub
 
+    <Fact>
+    Public Sub AFailedRecoveryCDDownloadClosesTheStatusWindowAndGivesTheMenusBack()
+        ' The download cannot be written: a file stands where its folder goes.
+        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RecoveryCD")
+        If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        File.WriteAllText(folder, "")
+        Dim current As String = Environment.CurrentDirectory
+        Using servers As New ServiceStandIns()
+            TestApp.Messages.Clear()
+            Try
+                TestApp.Main.mnuCreateRecoveryCD.PerformClick()
+            Finally
+                Environment.CurrentDirectory = current
+                File.Delete(folder)
+            End Try
+
+            Assert.StartsWith("Download failed", TestApp.Messages(1))
+            Assert.Empty(System.Windows.Forms.Application.OpenForms.OfType(Of frmUpdateStatus)())
+            Assert.True(TestApp.Main.MenuTools.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WhenTheRecoveryCDCheckFailsNoSuccessIsReported()
+        Dim current As String = Environment.CurrentDirectory
+        Using servers As New ServiceStandIns()
+            ' The server cannot describe the disc image, so it answers the check with an error.
+            File.Delete(Path.Combine(servers.Folder, "updates", "RecoveryCD", "EzBackupRecoveryCD.iso"))
+            TestApp.Messages.Clear()
+            Try
+                TestApp.Main.mnuCreateRecoveryCD.PerformClick()
+            Finally
+                Environment.CurrentDirectory = current
+            End Try
+
+            Assert.True(TestApp.Messages.Count = 2, String.Join(" | ", TestApp.Messages))
+            Assert.StartsWith("Error retrieving Recovery Disc data:", TestApp.Messages(1))
+        End Using
+    End Sub
+
 End Class
 
 ' The stand-in servers of the services jobs, as start.sh starts them on the ports the settings
