@@ -179,11 +179,17 @@ Public Class EmailManager
 
         Public Sub Send()
             ' An empty host fails here with a clear message before any network attempt.
-            If String.IsNullOrEmpty(_SmtpClient.Host) Then
-                Throw New InvalidOperationException("SMTP hostname not specified.")
-            End If
+            Try
+                If String.IsNullOrEmpty(_SmtpClient.Host) Then
+                    Throw New InvalidOperationException("SMTP hostname not specified.")
+                End If
 
-            _SmtpClient.Send(_Message)
+                _SmtpClient.Send(_Message)
+            Finally
+                ' Releases the attachments' files, which stay open until the message is disposed.
+                _Message.Dispose()
+                _SmtpClient.Dispose()
+            End Try
         End Sub
 
         ' Strips HTML markup from string.
@@ -250,6 +256,7 @@ Public Class EmailManager
 
         Public Sub RemoveAt(ByVal index As Integer)
             _EmailConfigurationRecords.RemoveAt(index)
+            Save(_ActiveFile)
         End Sub
 
         Public Function Item(ByVal index As Integer) As EmailConfiguration
@@ -266,13 +273,14 @@ Public Class EmailManager
             ' exists replaces the list wholesale with its contents.
             If System.IO.File.Exists(filePath) Then
                 ' Preced to deserialize previous records.
-                Dim fs As New FileStream(filePath, FileMode.Open, FileAccess.ReadWrite)
+                Using fs As New FileStream(filePath, FileMode.Open, FileAccess.ReadWrite)
 
-                ' Deserialize data.
-                _EmailConfigurationRecords = serialFormatter.Deserialize(fs)
+                    ' Deserialize data.
+                    _EmailConfigurationRecords = serialFormatter.Deserialize(fs)
 
-                ' Close file stream.
-                fs.Close()
+                    ' Close file stream.
+                    fs.Close()
+                End Using
             End If
 
             ' Save this as the active file.
