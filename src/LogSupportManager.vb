@@ -38,7 +38,7 @@ Partial Public Class LogSupportManager
     'Reports
     Private ReadOnly MSINFO32_REPORT As String = AppDataPath & "SystemInformationReport.txt"
     Private Const MSINFO32_PROCESS As String = Chr(34) & "C:\Program Files\Common Files\Microsoft Shared\MSInfo\MSINFO32.EXE" & Chr(34)
-    Private ReadOnly MSINFO32_ARGUMENTS As String = "/report " & MSINFO32_REPORT & " /categories +SystemSummary-all+ComponentsStorage"
+    Private ReadOnly MSINFO32_ARGUMENTS As String = "/report " & Chr(34) & MSINFO32_REPORT & Chr(34) & " /categories +SystemSummary-all+ComponentsStorage"
     Private ReadOnly USERLICENSE_REPORT As String = AppDataPath & "UserLicenseInformation.txt"
     Private ReadOnly DupliDiskInfo_REPORT As String = AppDataPath & "DupliDiskInfo.txt"
     Private Const EZIMAGE_LOG As String = "EzImage.log"
@@ -200,7 +200,7 @@ Partial Public Class LogSupportManager
 
                     If Directory.Exists(dupliFolder) Then
                         For Each logFile As String In Directory.GetFiles(dupliFolder)
-                            zip.AddFiles(Path.GetFileName(logFile))
+                            zip.AddFiles(logFile)
                         Next
                     End If
                 End If
@@ -384,9 +384,10 @@ Partial Public Class LogSupportManager
 
         SiRText = m_SiRReader.ReadToEnd
         m_SiRReader.Close()
-        SiRText = SiRText.Remove(SiRText.IndexOf("[Hardware Resources]"), SiRText.IndexOf("[Components]") - SiRText.IndexOf("[Hardware Resources]"))
-        SiRText = SiRText.Remove(SiRText.IndexOf("[Multimedia]"), SiRText.IndexOf("[Storage]") - SiRText.IndexOf("[Multimedia]"))
-        SiRText = SiRText.Remove(SiRText.IndexOf("[Printing]"), SiRText.Length - SiRText.IndexOf("[Printing]"))
+        ' Each part is cut only where the report holds its headers (the category set may leave them out).
+        If SiRText.Contains("[Hardware Resources]") AndAlso SiRText.Contains("[Components]") Then SiRText = SiRText.Remove(SiRText.IndexOf("[Hardware Resources]"), SiRText.IndexOf("[Components]") - SiRText.IndexOf("[Hardware Resources]"))
+        If SiRText.Contains("[Multimedia]") AndAlso SiRText.Contains("[Storage]") Then SiRText = SiRText.Remove(SiRText.IndexOf("[Multimedia]"), SiRText.IndexOf("[Storage]") - SiRText.IndexOf("[Multimedia]"))
+        If SiRText.Contains("[Printing]") Then SiRText = SiRText.Remove(SiRText.IndexOf("[Printing]"), SiRText.Length - SiRText.IndexOf("[Printing]"))
 
         m_SystemInformationReport = New FileStream(MSINFO32_REPORT, FileMode.Create)
         Dim m_SiRWriter As New StreamWriter(m_SystemInformationReport)

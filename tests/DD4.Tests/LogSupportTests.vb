@@ -86,6 +86,9 @@ Public Class LogSupportTests
         Dim logs As String = HostPrograms.NativePath(BackupLogs.BACKUP_LOGS_FOLDER)
         Dim unit As Device = mySysInfo.Devices.First(Function(d) d.DD4Device = "YES")
         Dim reports As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Reports", unit.DupliInfo.Serial_Number)
+        ' MSINFO32's report for the program's category set, which has no [Hardware Resources] part.
+        Dim systemReport As String = HostPrograms.NativePath(APPDATAPATH & "SystemInformationReport.txt")
+        File.WriteAllText(systemReport, "[System Summary]" & vbCrLf & "[Storage]" & vbCrLf)
         Directory.CreateDirectory(logs)
         Directory.CreateDirectory(reports)
         File.WriteAllText(Path.Combine(logs, "2026-01-02 03-04-05.log"), "a backup run")
@@ -114,9 +117,11 @@ Public Class LogSupportTests
             File.Delete(Path.Combine(logs, "2026-01-02 03-04-05.log"))
             File.Delete(Path.Combine(logs, "notes.txt"))
             File.Delete(Path.Combine(reports, "Support-Test.log"))
+            File.Delete(systemReport)
         End Try
 
         Assert.Contains("Serial number: " & unit.DupliInfo.Serial_Number, entries("DupliDiskInfo.txt"))
+        Assert.Equal("[System Summary]" & vbCrLf & "[Storage]" & vbCrLf, entries("SystemInformationReport.txt"))
         Assert.Equal("a unit report", entries("Reports/" & unit.DupliInfo.Serial_Number & "/Support-Test.log"))
         Assert.Contains("an entry for support", entries(Path.GetFileName(HostPrograms.NativePath(m_LogFile))))
         Assert.Equal("a backup run", entries("2026-01-02 03-04-05.log"))
