@@ -33,6 +33,9 @@ Public Class EzMessageQueueForm
         If url = String.Empty Then
             lblMoreInformation.Visible = False
             lnkMoreInformation.Visible = False
+        Else
+            lblMoreInformation.Visible = True
+            lnkMoreInformation.Visible = True
         End If
 
         ' Fade in

@@ -71,6 +71,7 @@ Friend Module MessageQueue
                     Return True
                 End If
             End If
+            Key.Close()
         End If
 
         Return False
@@ -79,21 +80,27 @@ Friend Module MessageQueue
     Private Sub MarkMessageAsReceived(ByVal message As Message)
         Dim Key As RegistryKey = Registry.LocalMachine
         Key = Key.OpenSubKey("Software\DPS\EzBackup\", True)
+        Dim ParentKey As RegistryKey = Key
+        Dim ProbeKey As RegistryKey = Key.OpenSubKey(MESSAGE_QUEUE_SUBKEY)
 
-        If Key.OpenSubKey(MESSAGE_QUEUE_SUBKEY) Is Nothing Then
+        If ProbeKey Is Nothing Then
             Key = Key.CreateSubKey(MESSAGE_QUEUE_SUBKEY)
         Else
+            ProbeKey.Close()
             Key = Key.OpenSubKey(MESSAGE_QUEUE_SUBKEY, True)
         End If
 
         Key.SetValue(LAST_MESSAGE, message.ID.ToString)
         Key.Close()
+        ParentKey.Close()
     End Sub
 
     Private Sub MessageQueueChecker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _MessageQueueChecker.DoWork
-        m_DisplayMessage = True
+        Do While Not _MessageQueueChecker.CancellationPending
+            m_DisplayMessage = True
 
-        ' Sleep for 8 hours
-        Thread.Sleep(8 * ONE_HOUR)
+            ' Sleep for 8 hours
+            Thread.Sleep(8 * ONE_HOUR)
+        Loop
     End Sub
 End Module

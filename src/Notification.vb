@@ -171,7 +171,8 @@ ShowDialog:
         ' exist, and the process needs write access to HKEY_LOCAL_MACHINE.
         If hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", False) Is Nothing Then
             hklmRegKey = hklmRegKey.OpenSubKey("Software\DPS\DupliDisk-4\", True)
-            hklmRegKey.CreateSubKey("Email.Notification")
+            hklmRegKey.CreateSubKey("Email.Notification").Close()
+            hklmRegKey.Close()
         End If
 
         emailRegistryKey = emailRegistryKey.OpenSubKey("Software\DPS\DupliDisk-4\Email.Notification", True)
@@ -211,6 +212,7 @@ ShowDialog:
         Else
             emailRegistryKey.SetValue("Notify.If.Running.Single.Mode", "NO")
         End If
+        emailRegistryKey.Close()
 
 
     End Sub
