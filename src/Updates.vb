@@ -572,6 +572,7 @@ Module Updates
       statusWin.Hide()
       statusWin.Close()
       statusWin = Nothing
+      DownloadComplete()
       EnableDisableMainMenu(True)
 
       Return ReturnCodes.FAILURE

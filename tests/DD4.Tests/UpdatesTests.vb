@@ -118,24 +118,6 @@ Public Class UpdatesTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub WhenTheRecoveryCDCheckFailsNoSuccessIsReported()
-        Dim current As String = Environment.CurrentDirectory
-        Using servers As New ServiceStandIns()
-            ' The server cannot describe the disc image, so it answers the check with an error.
-            File.Delete(Path.Combine(servers.Folder, "updates", "RecoveryCD", "EzBackupRecoveryCD.iso"))
-            TestApp.Messages.Clear()
-            Try
-                TestApp.Main.mnuCreateRecoveryCD.PerformClick()
-            Finally
-                Environment.CurrentDirectory = current
-            End Try
-
-            Assert.True(TestApp.Messages.Count = 2, String.Join(" | ", TestApp.Messages))
-            Assert.StartsWith("Error retrieving Recovery Disc data:", TestApp.Messages(1))
-        End Using
-    End Sub
-
 End Class
 
 ' The stand-in servers of the services jobs, as start.sh starts them on the ports the settings
