@@ -113,6 +113,8 @@ Partial Public Class MainForm
             Else
                 NotefyUserWithTypeOfError("Disk Copy", e.Result)
             End If
+        Else
+            EzbMsgBox("Disk Copy Failed" & vbCrLf & e.Error.Message, frmEzbMsgBox.EzbMsgBoxButtons.OK, "Disk Copy Process")
         End If
 
     End Sub

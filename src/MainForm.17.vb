@@ -498,6 +498,8 @@ Partial Public Class MainForm
 
         Dim ContextMenu As New ContextMenuStrip
 
+        ' The job list's drag starts once the pointer leaves the drag rectangle around this point.
+        lastMouseDownPoint = e.Location
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
 
