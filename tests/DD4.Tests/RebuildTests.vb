@@ -32,6 +32,21 @@ Public Class RebuildTests
         TestApp.Main.uxplbarNavigationBar.ActiveGroup = TestApp.Main.uxplbarNavigationBar.Groups("Rebuild")
     End Sub
 
+    ' The Duplicator's Rebuild group in the first duplicator style, the unit's own style given back
+    ' once the group is open.
+    Private Shared Sub OpenDuplication(ByVal dup As Integer)
+        Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
+        Try
+            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
+                                     Sub()
+                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
+                                         OpenRebuildGroup(dup)
+                                     End Sub)
+        Finally
+            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
+        End Try
+    End Sub
+
     Private Shared Function Shown(ByVal before As Integer, ByVal text As String) As Boolean
         SyncLock TestApp.Messages
             Return TestApp.Messages.Skip(before).Contains(text)
@@ -134,19 +149,10 @@ Public Class RebuildTests
     <Fact>
     Public Sub CancelStopsARunningDuplication()
         Dim dup As Integer = Units.Of("Duplicator")
-        Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
         Environment.SetEnvironmentVariable("DD4_REBUILD_SECONDS", "60")
         TestApp.Blank(TestApp.DeviceFile(dup, "channel2.img"))
         Dim before As Integer = TestApp.Messages.Count
-        Try
-            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
-                                     Sub()
-                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
-                                         OpenRebuildGroup(dup)
-                                     End Sub)
-        Finally
-            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
-        End Try
+        OpenDuplication(dup)
         TestApp.Click(TestApp.Main.PicNext)
         Assert.True(TestApp.Pump(10, Function() mySysInfo.Devices(dup).DupliInfo.RebuildIsInProgress))
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.Yes
@@ -164,20 +170,14 @@ Public Class RebuildTests
     <Fact>
     Public Sub ARefusedDuplicationShowsTheErrorAndStartsNothing()
         Dim dup As Integer = Units.Of("Duplicator")
-        Dim style As Byte = mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType
         Dim before As Integer = TestApp.Messages.Count
         Environment.SetEnvironmentVariable("DD4_REFUSE", "21,0")
         Try
-            TestApp.AnswerMessageBox(System.Windows.Forms.DialogResult.OK,
-                                     Sub()
-                                         mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = 0
-                                         OpenRebuildGroup(dup)
-                                     End Sub)
+            OpenDuplication(dup)
             Assert.True(TestApp.Pump(10, Function() TestApp.Main.CBCopyTolerance.Enabled))
             TestApp.Click(TestApp.Main.PicNext)
         Finally
             Environment.SetEnvironmentVariable("DD4_REFUSE", Nothing)
-            mySysInfo.Devices(dup).DupliInfo.Configuration.Startup.DuplicatorType = style
         End Try
 
         Assert.True(Shown(before, TestApp.Main.GetDD4ErrorType(3)))

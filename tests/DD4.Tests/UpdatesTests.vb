@@ -25,6 +25,18 @@ Public Class UpdatesTests
         TestApp.Answer = frmEzbMsgBox.EzbMsgBoxResult.OK
     End Sub
 
+    ' Tools > Create Recovery CD, with the messages cleared first. The download makes the program's
+    ' folder the current one; the test's own is given back.
+    Private Shared Sub CreateRecoveryCD()
+        Dim current As String = Environment.CurrentDirectory
+        TestApp.Messages.Clear()
+        Try
+            TestApp.Main.mnuCreateRecoveryCD.PerformClick()
+        Finally
+            Environment.CurrentDirectory = current
+        End Try
+    End Sub
+
     ' Runs the action and answers the upgrade dialog (UpgradeForm) that it shows.
     Private Shared Sub AnswerUpgrade(ByVal answer As System.Windows.Forms.DialogResult, ByVal action As Action)
         TestApp.AnswerDialogs(Function(f) TypeOf f Is UpgradeForm, answer, action)
@@ -76,15 +88,8 @@ Public Class UpdatesTests
         Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RecoveryCD")
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
         SaveSettingFile("RecoveryCDVersion", "-1")
-        ' The download makes the program's folder the current one.
-        Dim current As String = Environment.CurrentDirectory
         Using servers As New ServiceStandIns()
-            TestApp.Messages.Clear()
-            Try
-                TestApp.Main.mnuCreateRecoveryCD.PerformClick()
-            Finally
-                Environment.CurrentDirectory = current
-            End Try
+            CreateRecoveryCD()
 
             Assert.Equal("EzRaid first needs to download the Recovery Disc data from the web. Get it now?", TestApp.Messages(0))
             Assert.StartsWith("Recovery Disc data was successfully downloaded.", TestApp.Messages(1))
@@ -102,13 +107,10 @@ Public Class UpdatesTests
         Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RecoveryCD")
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
         File.WriteAllText(folder, "")
-        Dim current As String = Environment.CurrentDirectory
         Using servers As New ServiceStandIns()
-            TestApp.Messages.Clear()
             Try
-                TestApp.Main.mnuCreateRecoveryCD.PerformClick()
+                CreateRecoveryCD()
             Finally
-                Environment.CurrentDirectory = current
                 File.Delete(folder)
             End Try
 
