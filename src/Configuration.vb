@@ -149,7 +149,7 @@ Module Configuration
         Dim DestDevice As Byte
         Dim I As Integer
         Dim result As DialogResult
-        Dim retVal2 As Integer
+        Dim FormatResult As Integer
         Dim DestDrive As String
 
 
@@ -204,24 +204,24 @@ Module Configuration
         End If
         ' DriveFormat throws when the volume has no recognised file system or is not ready; the
         ' empty result then stops the setup here.
-        Dim VhdFileSystemInfo As New System.IO.DriveInfo(DestDrive)
-        Dim SrourceFileFormat As String = ""
+        Dim TargetDriveInfo As New System.IO.DriveInfo(DestDrive)
+        Dim TargetFileFormat As String = ""
         Try
-            SrourceFileFormat = VhdFileSystemInfo.DriveFormat
+            TargetFileFormat = TargetDriveInfo.DriveFormat
         Catch ex As Exception
 
         End Try
-        If SrourceFileFormat = "" Then
+        If TargetFileFormat = "" Then
             result = EzbMsgBox("No Volumes are avalible on target Drive  " & vbCrLf & "Please run Disk Manager to create a valid volume", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Preparing Disk Process")
             LoadConfigurationPanl()
             Exit Sub
         End If
 
-        ' Formatting runs when the user asked for it or the volume is not ready. retVal2 stays 0
+        ' Formatting runs when the user asked for it or the volume is not ready. FormatResult stays 0
         ' when no format runs.
-        If MainForm.chkReformatSwapBeforeImageBackup.Checked = True Or VhdFileSystemInfo.IsReady = False Then
+        If MainForm.chkReformatSwapBeforeImageBackup.Checked = True Or TargetDriveInfo.IsReady = False Then
             If DestDrive <> "" Then
-                retVal2 = FormatTheTagetDrive(DestDrive)
+                FormatResult = FormatTheTagetDrive(DestDrive)
 
             Else
                 EzbMsgBox("Invalid Target drive. Please run Disk management to create a valid volume", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Preparing Disk Process")
@@ -230,12 +230,12 @@ Module Configuration
                 Exit Sub
             End If
         End If
-        If SrourceFileFormat = "" Then
+        If TargetFileFormat = "" Then
             result = EzbMsgBox("Target Drive " & DestDrive.Substring(0, 2) & "must be formatted." & vbCrLf & "Do You like to continue ?", frmEzbMsgBox.EzbMsgBoxButtons.YesNo, "Preparing Disk Process")
             If result = Windows.Forms.DialogResult.No Then
 
                 If DestDrive <> "" Then
-                    retVal2 = FormatTheTagetDrive(DestDrive)
+                    FormatResult = FormatTheTagetDrive(DestDrive)
                 Else
                     LoadConfigurationPanl()
 
@@ -246,7 +246,7 @@ Module Configuration
 
         ' 0 leads on to the backup. A declined format of a single-volume target in
         ' FormatTheTagetDrive also returns 0, so the backup still starts.
-        If retVal2 = 0 Then
+        If FormatResult = 0 Then
             StartQuickBackup("Configuration")
         Else
             EzbMsgBox("Formtting " & DestDrive & "completed with error.", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Preparing Disk Process")
