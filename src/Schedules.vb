@@ -8,14 +8,12 @@ Module Schedules
 
     End Sub
     Sub FillImageScheduleInfo()
-        Dim Frequncy As String
         Dim VSplitedFrquncy() As String
         Dim FrequncyValue As String = GetFrequncyValue("Image")
         Dim FirstRunTyem As String = GetNextRunValue("Image")
 
         If FrequncyValue <> "" Then
-            Frequncy = FrequncyValue
-            VSplitedFrquncy = Frequncy.Split(" ")
+            VSplitedFrquncy = FrequncyValue.Split(" ")
             Select Case VSplitedFrquncy(0)
 
                 Case "Daily"
@@ -64,13 +62,11 @@ Module Schedules
     End Sub
 
     Sub FillSnapshotScheduleInfo()
-        Dim SnapShotFrequncy As String
         Dim VSplitedSnapShotFrquncy() As String
         Dim SnapShotFrequncyValue As String = GetFrequncyValue("SnopShot")
 
         If SnapShotFrequncyValue <> "" Then
-            SnapShotFrequncy = SnapShotFrequncyValue
-            VSplitedSnapShotFrquncy = SnapShotFrequncy.Split(" ")
+            VSplitedSnapShotFrquncy = SnapShotFrequncyValue.Split(" ")
             ' The second word is the hour count, e.g. "Every 4 Hours" gives index 3. The item at
             ' index n-1 must be the one whose second word is n.
             MainForm.CbSnapShotFrequncy.SelectedIndex() = VSplitedSnapShotFrquncy(1) - 1
@@ -133,19 +129,15 @@ Module Schedules
     End Sub
 
     Sub SaveNewSnopShotSchdule()
-        Dim NewFrequncy As String = ""
-        NewFrequncy = MainForm.CbSnapShotFrequncy.Text
-        SetFrequncyValue("SnopShot", NewFrequncy)
+        SetFrequncyValue("SnopShot", MainForm.CbSnapShotFrequncy.Text)
     End Sub
     Sub SetNextImageSchedule()
         Dim NextScheduleValue As DateTime
-        Dim Frequncy As String
         Dim VSplitedFrquncy() As String
         Dim FrequncyValue As String = GetFrequncyValue("Image")
 
         If FrequncyValue <> "" Then
-            Frequncy = FrequncyValue
-            VSplitedFrquncy = Frequncy.Split(" ")
+            VSplitedFrquncy = FrequncyValue.Split(" ")
             Select Case VSplitedFrquncy(0)
 
                 Case "Daily"
@@ -176,13 +168,11 @@ Module Schedules
     End Sub
     Sub SetNextSnapShotSchedule()
         Dim NextScheduleValue As DateTime
-        Dim SnapShotFrequncy As String
         Dim VSplitedSnapShotFrquncy() As String
         Dim SnapShotFrequncyValue As String = GetFrequncyValue("SnopShot")
 
         If SnapShotFrequncyValue <> "" Then
-            SnapShotFrequncy = SnapShotFrequncyValue
-            VSplitedSnapShotFrquncy = SnapShotFrequncy.Split(" ")
+            VSplitedSnapShotFrquncy = SnapShotFrequncyValue.Split(" ")
             ' For example, "Every 6 Hours" saved at 10:00 gives 16:00.
             NextScheduleValue = Now().AddHours(VSplitedSnapShotFrquncy(1))
             SetNextScheduleTime("Snapshot", Convert.ToString(NextScheduleValue))
