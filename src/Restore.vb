@@ -97,16 +97,16 @@ Partial Module Restore
 
         If MainForm.CbSnapShotDate.Text <> "None" And mySysInfo.ResetoreRequest.Result = 0 Then
 
-            Dim xx, yy, zz As Integer
+            Dim driveIndex, userIndex, imageIndex As Integer
             Dim Ans As DialogResult
-            xx = MainForm.CbDriveToRestoreFrom.SelectedIndex
-            yy = MainForm.CbRestoreUserId.SelectedIndex
-            zz = MainForm.CbRestoreImageDate.SelectedIndex
+            driveIndex = MainForm.CbDriveToRestoreFrom.SelectedIndex
+            userIndex = MainForm.CbRestoreUserId.SelectedIndex
+            imageIndex = MainForm.CbRestoreImageDate.SelectedIndex
             ' The list holds only the closed snapshots, so the chosen date gives the file index.
-            mySysInfo.ResetoreRequest.SnapFileIndex = Array.IndexOf(RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).Volume(0).SnapFilesDate, MainForm.CbSnapShotDate.Text)
+            mySysInfo.ResetoreRequest.SnapFileIndex = Array.IndexOf(RestorePoints.Devices(driveIndex).UserID(userIndex).UserRestorePoints(imageIndex).Volume(0).SnapFilesDate, MainForm.CbSnapShotDate.Text)
 
-            For i As Integer = 1 To RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).TotalVolumes
-                mySysInfo.ResetoreRequest.TxtFile = RestorePoints.Devices(xx).UserID(yy).UserRestorePoints(zz).Volume(i - 1).VolumeTxtFilePath
+            For i As Integer = 1 To RestorePoints.Devices(driveIndex).UserID(userIndex).UserRestorePoints(imageIndex).TotalVolumes
+                mySysInfo.ResetoreRequest.TxtFile = RestorePoints.Devices(driveIndex).UserID(userIndex).UserRestorePoints(imageIndex).Volume(i - 1).VolumeTxtFilePath
                 RestoreSnapFiles.RunWorkerAsync(mySysInfo.ResetoreRequest.FilePath)
                 Do Until RestoreSnapFiles.IsBusy = False
                     MainForm.UltraProgressBar1.Value = CInt(mySysInfo.ProgressBarInfo.Percent)
