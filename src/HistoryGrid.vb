@@ -133,7 +133,7 @@ Module HistoryGrid
             GetSizeToString = CStr(size) + " Bytes"
         Else
             ' "/" is floating-point division in VB, so fractions survive into the formatting.
-            Dim Temp As Double = CDbl(size / 1024)
+            Dim Temp As Double = size / 1024
 
             If Temp < 1024 Then
                 GetSizeToString = Format(Temp, "0") + " KB"
@@ -439,7 +439,7 @@ Module HistoryGrid
         ' The date comes from the file's last write time, not from its name. Only the date part is
         ' used for the calendar bolding.
         _RestorePoint.ImageDate = System.IO.File.GetLastWriteTime(RestorePoint).Date
-        Dates = System.IO.File.GetLastWriteTime(RestorePoint).ToString
+        Dates = System.IO.File.GetLastWriteTime(RestorePoint)
         _RestorePoint.ImageTime = Dates.ToString("M") & Dates.ToString(", yyyy ") & Dates.ToShortTimeString
 
         MainForm.MonthCalendar2.AddBoldedDate(_RestorePoint.ImageDate)

@@ -72,8 +72,8 @@ Partial Module Restore
         mySysInfo.ProgressBarInfo.User = "Image Restore"
         mySysInfo.ProgressBarInfo.Header = "Image Restore in progress...."
         mySysInfo.ProgressBarInfo.Picture = MainForm.PicRestoreAnimation
-        mySysInfo.ResetoreRequest.TargetIndex = CInt(MainForm.lblTargetDriveIndex.TabIndex)
-        mySysInfo.ResetoreRequest.TragetOsIndex = CInt(mySysInfo.Devices(mySysInfo.ResetoreRequest.TargetIndex).OsIndex)
+        mySysInfo.ResetoreRequest.TargetIndex = MainForm.lblTargetDriveIndex.TabIndex
+        mySysInfo.ResetoreRequest.TragetOsIndex = mySysInfo.Devices(mySysInfo.ResetoreRequest.TargetIndex).OsIndex
         drive = MainForm.CbDriveToRestoreFrom.SelectedIndex
         UserIdIndex = MainForm.CbRestoreUserId.SelectedIndex
         RestorePointsIndex = MainForm.CbRestoreImageDate.SelectedIndex
@@ -85,7 +85,7 @@ Partial Module Restore
 
         RestoreImageFile.RunWorkerAsync(mySysInfo.ResetoreRequest.FilePath)
         Do Until RestoreImageFile.IsBusy = False
-            MainForm.UltraProgressBar1.Value = CInt(mySysInfo.ProgressBarInfo.Percent)
+            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             Application.DoEvents()
         Loop
@@ -109,7 +109,7 @@ Partial Module Restore
                 mySysInfo.ResetoreRequest.TxtFile = RestorePoints.Devices(driveIndex).UserID(userIndex).UserRestorePoints(imageIndex).Volume(i - 1).VolumeTxtFilePath
                 RestoreSnapFiles.RunWorkerAsync(mySysInfo.ResetoreRequest.FilePath)
                 Do Until RestoreSnapFiles.IsBusy = False
-                    MainForm.UltraProgressBar1.Value = CInt(mySysInfo.ProgressBarInfo.Percent)
+                    MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
                     MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
                     Application.DoEvents()
                 Loop
