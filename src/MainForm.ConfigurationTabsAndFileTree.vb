@@ -83,11 +83,11 @@ Partial Public Class MainForm
 
 #Region "FUNC to get access to settings"
 
-    Private Sub MenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuQuickSnapshot.Click
+    Private Sub MnuQuickSnapshot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuQuickSnapshot.Click
         Configuration.SetSwapRegValue("Take.Quick.Snapshot", "Yes")
     End Sub
 
-    Private Sub MenuItem1_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDiskCopy.Click
+    Private Sub MnuDiskCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuDiskCopy.Click
         LoadPanelCopyDrive()
     End Sub
 
@@ -119,7 +119,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub mnuViewApplicationLog_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewApplicationLog.Click
+    Private Sub mnuViewApplicationLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewApplicationLog.Click
         ' A missing log is created with a header line so Notepad always has an existing file to
         ' open.
         If Not IO.File.Exists(m_LogFile) Then
@@ -491,7 +491,7 @@ Partial Public Class MainForm
     End Function
 
 
-    Public Sub tree_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvJobListFiles.MouseDown
+    Public Sub tvJobListFiles_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tvJobListFiles.MouseDown
 
         Dim msub As ToolStripMenuItem
         Dim subtext As String = ""

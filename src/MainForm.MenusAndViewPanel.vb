@@ -95,7 +95,7 @@ Partial Public Class MainForm
     Private Sub lblChoosePhysicalDrives1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemQuickBackup.Click
+    Private Sub MenuItemQuickBackup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemQuickBackup.Click
         Backup.StartQuickBackup("Tools Bar")
     End Sub
 
@@ -560,7 +560,7 @@ Partial Public Class MainForm
     End Sub
 
 
-    Private Sub ListBox1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListBoxImagesTime.MouseDown
+    Private Sub ListBoxImagesTime_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListBoxImagesTime.MouseDown
 
         Dim targetItem As String = Me.ListBoxImagesTime.GetItemText(Me.ListBoxImagesTime.SelectedItem)
     End Sub
@@ -654,7 +654,7 @@ Partial Public Class MainForm
         ListBoxImagesTime.Visible = False
     End Sub
 
-    Private Sub ContextMenuRestorePoints_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ImageMenuTools.Opening
+    Private Sub ImageMenuTools_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ImageMenuTools.Opening
         Dim CurrentImageFile As Object = Nothing
         Dim mnuItem As ToolStripMenuItem
         Dim SelectedImageTime As Date
