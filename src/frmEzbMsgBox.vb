@@ -484,7 +484,7 @@ Public Class frmEzbMsgBox
     Me.ButtonCancel_Click(sender, e)
   End Sub
 
-  Private Sub frmEzbMsgBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMsgBoxTitle.MouseDown, lblTitle.MouseDown
+  Private Sub Title_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMsgBoxTitle.MouseDown, lblTitle.MouseDown
     If e.Button = Windows.Forms.MouseButtons.Left Then
       Dim p As New Point(e.X, e.Y)
       Dim ctl As Windows.Forms.Control = CType(sender, System.Windows.Forms.Control)
@@ -494,7 +494,7 @@ Public Class frmEzbMsgBox
     End If
   End Sub
 
-  Private Sub frmEzbMsgBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMsgBoxTitle.MouseMove, lblTitle.MouseMove
+  Private Sub Title_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMsgBoxTitle.MouseMove, lblTitle.MouseMove
     If e.Button = Windows.Forms.MouseButtons.Left Then
       Dim p As Point = MousePosition
       p.Offset(-mouse_offset.X, -mouse_offset.Y)
