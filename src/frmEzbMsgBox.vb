@@ -59,7 +59,7 @@ Public Class frmEzbMsgBox
     InitializeComponent()
 
     ' Add any initialization after the InitializeComponent() call.
-    qcapMsgId = RegisterWindowMessage(CStr("QueryCancelAutoPlay"))
+    qcapMsgId = RegisterWindowMessage("QueryCancelAutoPlay")
   End Sub
 
   Public Property EzbMsgBoxDlgResult() As EzbMsgBoxResult
@@ -78,7 +78,7 @@ Public Class frmEzbMsgBox
     Get
       ' Reads the base form's value, so Never, Later and Now read back as Abort, Retry and Ignore.
       ' EzbMsgBoxDlgResult keeps the unmapped choice.
-      DialogResult = CType(MyBase.DialogResult, System.Windows.Forms.DialogResult)
+      DialogResult = MyBase.DialogResult
     End Get
     Set(ByVal Value As EzbMsgBoxResult)
       Try
