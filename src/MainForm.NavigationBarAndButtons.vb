@@ -186,30 +186,30 @@ Partial Public Class MainForm
             ' Duplicating is stopped through CancelRebuild, the same call as Rebuilding, not
             ' through CancelBackup_Restore.
             Case "Duplicating" 'Duplicating
-                Dim resultDUP As DialogResult = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, "Duplication"), DialogResult)
-                If resultDUP = DialogResult.Yes Then
+                result = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, "Duplication"), DialogResult)
+                If result = DialogResult.Yes Then
                     CancelRebuild()
                 End If
             ' Image Backup, Disk Copy, Creating Disk and Programming Firmware all stop through
             ' CancelBackup_Restore and pass Nothing as the dialog title.
             Case "Image Backup"
-                Dim bac As DialogResult = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
-                If bac = DialogResult.Yes Then
+                result = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
+                If result = DialogResult.Yes Then
                     CancelBackup_Restore()
                 End If
             Case "Disk Copy"
-                Dim sbgIP1 As DialogResult = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
-                If sbgIP1 = DialogResult.Yes Then
+                result = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
+                If result = DialogResult.Yes Then
                     CancelBackup_Restore()
                 End If
             Case "Creating Disk"
-                Dim sbgIP As DialogResult = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
-                If sbgIP = DialogResult.Yes Then
+                result = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
+                If result = DialogResult.Yes Then
                     CancelBackup_Restore()
                 End If
             Case "Programming Firmware"
-                Dim pe As DialogResult = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
-                If pe = DialogResult.Yes Then
+                result = CType(EzbMsgBox("Cancel " & RequestedFunction & "?", MessageBoxButtons.YesNo, Nothing), DialogResult)
+                If result = DialogResult.Yes Then
                     CancelBackup_Restore()
                 End If
             Case Else
