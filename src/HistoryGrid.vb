@@ -170,7 +170,7 @@ Module HistoryGrid
     End Sub
 
     Private Sub cmuUgrdImageSnapHistory_ImageRowPopup(ByVal row As UltraGridRow)
-        Dim d As UltraDataRow
+        Dim selectedDataRow As UltraDataRow
         Dim imageFilePath As Object = Nothing
         Dim mnuItem As ToolStripMenuItem
 
@@ -179,10 +179,10 @@ Module HistoryGrid
         MainForm.cmuUgrdImageSnapHistory.Items.Clear()
 
         ' Get selected UltraDataRow (ListObject)
-        d = CType(row.ListObject, UltraDataRow)
+        selectedDataRow = CType(row.ListObject, UltraDataRow)
 
-        If Not d Is Nothing Then
-            imageFilePath = d.Tag
+        If Not selectedDataRow Is Nothing Then
+            imageFilePath = selectedDataRow.Tag
         End If
 
         ' Mount/Unmount Image
@@ -218,17 +218,17 @@ Module HistoryGrid
 
 
     Private Sub cmuUgrdImageSnapHistory_SnapshotRowPopup(ByVal row As UltraGridRow)
-        Dim d As UltraDataRow
+        Dim selectedDataRow As UltraDataRow
         Dim snapshotFilePath As Object = Nothing
         Dim mnuItem As ToolStripMenuItem
 
         MainForm.cmuUgrdImageSnapHistory.Items.Clear()
 
         ' Get selected UltraDataRow (ListObject)
-        d = CType(row.ListObject, UltraDataRow)
+        selectedDataRow = CType(row.ListObject, UltraDataRow)
 
-        If Not d Is Nothing Then
-            snapshotFilePath = d.Tag
+        If Not selectedDataRow Is Nothing Then
+            snapshotFilePath = selectedDataRow.Tag
         End If
 
         ' Mount/Unmount snapshot
@@ -378,16 +378,16 @@ Module HistoryGrid
     End Sub
 
     Public Sub ReArrageListByDriveLetter(ByVal RestorePointVolumeList As List(Of VolumesList), ByVal Device As Integer, ByVal User As Integer, ByVal RestorePoint As Integer)
-        Dim Array() As String, i As Integer
+        Dim DriveLetters() As String, i As Integer
         Dim _VolumesList As New VolumesList
         Dim AllVolumesList As List(Of VolumesList) = New List(Of VolumesList)
         ' Only the first entry for each letter C to Z is kept, in that order. Entries with A, B,
         ' any other letter or no letter drop out.
-        Array = "C,D,E,F,G,H,I,J,K,L,M,N,O,P,Q,R,S,T,U,V,W,X,Y,Z".Split(",")
+        DriveLetters = "C,D,E,F,G,H,I,J,K,L,M,N,O,P,Q,R,S,T,U,V,W,X,Y,Z".Split(",")
         AllVolumesList.Clear()
-        For i = 1 To Array.Length
+        For i = 1 To DriveLetters.Length
             For Each _VolumesList In RestorePointVolumeList
-                If Array(i - 1) = _VolumesList.DriveLetter Then
+                If DriveLetters(i - 1) = _VolumesList.DriveLetter Then
                     AllVolumesList.Add(_VolumesList)
                     Exit For
                 End If
@@ -412,14 +412,14 @@ Module HistoryGrid
 
 
     Public Function GetTotalSnapFiles(ByVal Snap As String, ByVal MountPoint As String) As Integer
-        Dim TotSnp As String
+        Dim SnapFileName As String
         Dim TotalSnp As Integer = 0
         For Each sFile In Directory.GetFiles(Snap)
             If sFile.Remove(0, Len(sFile) - 4) = ".snp" Then
-                TotSnp = sFile.Remove(0, Len(Snap) + 1)
+                SnapFileName = sFile.Remove(0, Len(Snap) + 1)
                 ' Counts files whose name starts with MountPoint but is not exactly MountPoint +
                 ' ".snp". With "C", "C-2010-08-01 12-49-51.snp" counts and "C.snp" does not.
-                If TotSnp.Substring(0, Len(MountPoint)) = MountPoint AndAlso MountPoint + ".snp" <> TotSnp Then
+                If SnapFileName.Substring(0, Len(MountPoint)) = MountPoint AndAlso MountPoint + ".snp" <> SnapFileName Then
                     TotalSnp += 1
                 End If
             End If
