@@ -238,12 +238,12 @@ Module Mounting
                                          "T:\", "U:\", "V:\", "W:\", "X:\", "Y:\", "Z:\"}
 
         GetNextAvailableDriveLetter = ""
-        Dim t() As String = IO.Directory.GetLogicalDrives
-        For Each tt As String In DefaultDrives
+        Dim UsedDrives() As String = IO.Directory.GetLogicalDrives
+        For Each Drive As String In DefaultDrives
             ' The match is on the exact string form "X:\", the same form GetLogicalDrives returns,
             ' so the entries in DefaultDrives must keep the trailing backslash.
-            If Array.IndexOf(t, tt) < 0 Then
-                GetNextAvailableDriveLetter = tt
+            If Array.IndexOf(UsedDrives, Drive) < 0 Then
+                GetNextAvailableDriveLetter = Drive
                 Exit For
             End If
         Next
