@@ -235,15 +235,13 @@ Module ModuleFuncs
     End Function
 
     Public Function EzbMsgBox(ByVal Prompt As String, ByVal Buttons As frmEzbMsgBox.EzbMsgBoxButtons, ByVal Title As String) As frmEzbMsgBox.EzbMsgBoxResult
-        Dim ReturnValue As frmEzbMsgBox.EzbMsgBoxResult = frmEzbMsgBox.ShowEzbMsgBox(Prompt, Buttons, Title)
-        Return ReturnValue
+        Return frmEzbMsgBox.ShowEzbMsgBox(Prompt, Buttons, Title)
     End Function
 
     Public Function EzbMsgBox(ByVal Prompt As String, Optional ByVal Buttons As MessageBoxButtons = MessageBoxButtons.OK, Optional ByVal Title As String = Nothing) As frmEzbMsgBox.EzbMsgBoxResult
         ' The cast keeps the numeric value, so each MessageBoxButtons value needs an
         ' EzbMsgBoxButtons member with the same number.
-        Dim ReturnValue As frmEzbMsgBox.EzbMsgBoxResult = frmEzbMsgBox.ShowEzbMsgBox(Prompt, CType(Buttons, frmEzbMsgBox.EzbMsgBoxButtons), Title)
-        Return ReturnValue
+        Return frmEzbMsgBox.ShowEzbMsgBox(Prompt, CType(Buttons, frmEzbMsgBox.EzbMsgBoxButtons), Title)
     End Function
 
     Private Delegate Function EzbMsgBoxDlgt(ByVal Prompt As String, ByVal Countdown_Prompt As String, ByVal Time_Till_Close As Integer, ByVal Default_Return_Value As frmEzbMsgBox.EzbMsgBoxResult, ByVal Buttons As frmEzbMsgBox.EzbMsgBoxButtons, ByVal Title As String) As frmEzbMsgBox.EzbMsgBoxResult
