@@ -498,22 +498,20 @@ Module ModuleFuncs
 
 
     Public Sub GetListOfAllMountedVolumes()
-        Dim MountPoint As String
         Dim ImageFile As New EzImage.ImageFile()
-        Dim sSerialNumber As StringBuilder = New StringBuilder
-        sSerialNumber.Capacity = 260
-        MountPoint = "Z:"
-        sSerialNumber.Append(MountPoint)
+        Dim MountedFilePath As StringBuilder = New StringBuilder
+        MountedFilePath.Capacity = 260
+        MountedFilePath.Append("Z:")
         MainForm.MenuUnMount.MenuItems.Clear()
         Dim DiskDrive As String
         For Each DiskDrive In System.IO.Directory.GetLogicalDrives
 
-            ' Drives for which this call returns 0 are skipped. sSerialNumber starts as "Z:"
+            ' Drives for which this call returns 0 are skipped. MountedFilePath starts as "Z:"
             ' with room for 260 characters, and its contents after the call become the listed
             ' drive's FullPath.
-            If EzImage.IsThatVolumeMountedByEzMount(Convert.ToChar(DiskDrive.Substring(0, 1)), sSerialNumber) = 0 Then Continue For
+            If EzImage.IsThatVolumeMountedByEzMount(Convert.ToChar(DiskDrive.Substring(0, 1)), MountedFilePath) = 0 Then Continue For
             ImageFile.MountPoint = DiskDrive
-            ImageFile.FullPath = Convert.ToString(sSerialNumber)
+            ImageFile.FullPath = Convert.ToString(MountedFilePath)
             mountedImages.Add(ImageFile)
             MainForm.MenuUnMount.Visible = True
             MainForm.MenuUnMount.MenuItems.Add(DiskDrive)
