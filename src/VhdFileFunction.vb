@@ -58,9 +58,8 @@ Partial Module VhdFileFunction
     Public Function GetSnapshotStatus(ByVal snapIndexPath As String, ByVal selectedSnapIndex As Integer) As String
 
         Dim snapFilePath As String = VhdFileFunction.GetSnapshotFilePath(snapIndexPath, selectedSnapIndex)
-        Dim snapStatus As String = HistoryGrid.GetImageSnapshotStatus(snapFilePath)
 
-        Return snapStatus
+        Return HistoryGrid.GetImageSnapshotStatus(snapFilePath)
     End Function
 
     ''' <summary>
@@ -350,14 +349,12 @@ Partial Module VhdFileFunction
 
     Private Sub CreateVhdFile_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles CreateVhdFile.DoWork
         Dim lReturn As Integer
-        Dim lpVhdName As String
         Dim VhdName As StringBuilder = New StringBuilder
 
         ' The buffer starts as "Z:" with room for 260 characters. On a return of 0, its contents
         ' are taken as the path of the new file.
-        lpVhdName = "Z:"
         VhdName.Capacity = 260
-        VhdName.Append(lpVhdName)
+        VhdName.Append("Z:")
 
         lReturn = EzImage.CreateNewVhdDisk(VhdName, _
                                       AddressOf Restore.GetProgressDelegate, _
