@@ -60,7 +60,7 @@ Module Consolidation
         MainForm.LoadHistoryPanel()
     End Sub
     Sub ConsolidateSnap_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles ConsolidateSnap.DoWork
-        Dim i, drv, usr, vlm, nrp, sfi As Integer
+        Dim drv, usr, vlm, nrp, sfi As Integer
         drv = mySysInfo.Consolidation.Drive
         usr = mySysInfo.Consolidation.User
         vlm = mySysInfo.Consolidation.Volume
@@ -71,8 +71,7 @@ Module Consolidation
         ' The worker reads the selections saved before RunWorkerAsync, not the combo boxes
         ' themselves.
         Dim path As String = RestorePoints.Devices(drv).UserID(usr).UserRestorePoints(nrp).Volume(vlm).VolumeTxtFilePath
-        i = EzImage.ConsolidateSnapFiles(sfi, AddressOf Restore.GetProgressDelegate, path, 1)
-        e.Result = i
+        e.Result = EzImage.ConsolidateSnapFiles(sfi, AddressOf Restore.GetProgressDelegate, path, 1)
     End Sub
     Private Sub ConsolidateSnap_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ConsolidateSnap.RunWorkerCompleted
         Application.DoEvents()
