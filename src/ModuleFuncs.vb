@@ -87,11 +87,11 @@ Module ModuleFuncs
     ''' </summary>
     Public Sub BuildPanelDescriptionInfo_Table()
         Dim Path As String
-        Dim doc4 As RichTextBox
+        Dim HelpDocument As RichTextBox
         Dim Info As PanelInfo
         Path = System.Windows.Forms.Application.StartupPath() & "\BarMenuDD4.rtf"
-        doc4 = New System.Windows.Forms.RichTextBox ' Help item
-        Dim MyString() As String
+        HelpDocument = New System.Windows.Forms.RichTextBox ' Help item
+        Dim HelpPieces() As String
 
         Dim Help As RichTextBox = New System.Windows.Forms.RichTextBox
         ' These run before the file check, so any earlier help text is cleared every time this is
@@ -104,85 +104,85 @@ Module ModuleFuncs
             ' Any exception stops the remaining lookups and is swallowed, so later slots stay
             ' Nothing.
             Try
-                doc4.LoadFile(Path)
-                doc4.SelectAll()
-                MyString = doc4.SelectedText.Split("<"c)
+                HelpDocument.LoadFile(Path)
+                HelpDocument.SelectAll()
+                HelpPieces = HelpDocument.SelectedText.Split("<"c)
 
                 Info.Panel = MainForm.PanelRaidDevices
                 Info.Name = MainForm.PanelRaidDevices.Name
                 Info.Help = "Home"
-                Info.Text = SetHelpText(Info, doc4, MyString)
+                Info.Text = SetHelpText(Info, HelpDocument, HelpPieces)
                 PanelDescription.Add(Info)
 
                 Info.Panel = MainForm.PanelConfiguration ' Configuration
                 Info.Name = MainForm.PanelConfiguration.Name
                 Info.Help = "Configuration"
-                Info.Text = SetHelpText(Info, doc4, MyString)
+                Info.Text = SetHelpText(Info, HelpDocument, HelpPieces)
                 PanelDescription.Add(Info)
 
                 Info.Panel = MainForm.PanelPreferaces ' Preferences
                 Info.Name = MainForm.PanelPreferaces.Name
                 Info.Help = "Preferences"
-                Info.Text = SetHelpText(Info, doc4, MyString)
+                Info.Text = SetHelpText(Info, HelpDocument, HelpPieces)
                 PanelDescription.Add(Info)
 
                 Info.Panel = MainForm.PanelAboutEzBackup ' About
                 Info.Name = MainForm.PanelAboutEzBackup.Name
                 Info.Help = "About EzRaid"
-                Info.Text = SetHelpText(Info, doc4, MyString)
+                Info.Text = SetHelpText(Info, HelpDocument, HelpPieces)
                 PanelDescription.Add(Info)
 
 
                 ' Info is reused. Panel and Name still hold the About panel values here until they
                 ' are set a few lines below.
                 Info.Help = "Firmware - Location Selector"
-                FirmwareUpgradeHelp(0) = SetHelpText(Info, doc4, MyString)
+                FirmwareUpgradeHelp(0) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "Firmware Download"
-                FirmwareUpgradeHelp(1) = SetHelpText(Info, doc4, MyString)
+                FirmwareUpgradeHelp(1) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Panel = MainForm.PanelFrimWareUpgrade
                 Info.Name = MainForm.PanelFrimWareUpgrade.Name
                 Info.Help = "Firmware Upgrade"
-                FirmwareUpgradeHelp(2) = SetHelpText(Info, doc4, MyString)
+                FirmwareUpgradeHelp(2) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 PanelDescription.Add(Info)
 
                 Info.Help = "Email Notification"
-                EmailHelp = SetHelpText(Info, doc4, MyString)
+                EmailHelp = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "No DupliDisks Found"
-                NoDupliDisk = SetHelpText(Info, doc4, MyString)
-                Info.Help = "Image Backup" : ImageBackupHelp = SetHelpText(Info, doc4, MyString)
-                Info.Help = "Image Restore" : ImageRestoreHelp = SetHelpText(Info, doc4, MyString)
-                Info.Help = "Creating Disk" : CreateDiskHelp = SetHelpText(Info, doc4, MyString)
-                Info.Help = "Volume Format" : FormatingDriveHelp = SetHelpText(Info, doc4, MyString)
+                NoDupliDisk = SetHelpText(Info, HelpDocument, HelpPieces)
+                Info.Help = "Image Backup" : ImageBackupHelp = SetHelpText(Info, HelpDocument, HelpPieces)
+                Info.Help = "Image Restore" : ImageRestoreHelp = SetHelpText(Info, HelpDocument, HelpPieces)
+                Info.Help = "Creating Disk" : CreateDiskHelp = SetHelpText(Info, HelpDocument, HelpPieces)
+                Info.Help = "Volume Format" : FormatingDriveHelp = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "Array Tab"
-                ConfigurationTabs(0) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(0) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "General Tab"
-                ConfigurationTabs(1) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(1) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "StartUp Tab"
-                ConfigurationTabs(2) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(2) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "Buzzer Tab"
-                ConfigurationTabs(3) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(3) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "RaidUnit Tab"
-                ConfigurationTabs(4) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(4) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "HostUnit Tab"
-                ConfigurationTabs(5) = SetHelpText(Info, doc4, MyString)
+                ConfigurationTabs(5) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Help = "Rebuild Conformation"
-                RebuildHelp(0) = SetHelpText(Info, doc4, MyString)
+                RebuildHelp(0) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 Info.Panel = MainForm.PanelProgressBar
                 Info.Name = MainForm.PanelProgressBar.Name
                 Info.Help = "Rebuilding"
-                RebuildHelp(1) = SetHelpText(Info, doc4, MyString)
+                RebuildHelp(1) = SetHelpText(Info, HelpDocument, HelpPieces)
 
                 PanelDescription.Add(Info)
             Catch ex As Exception
@@ -201,36 +201,36 @@ Module ModuleFuncs
     ''' first character dropped, as formatted RTF. If the heading is not found, an empty RichTextBox
     ''' is returned.
     ''' </summary>
-    Public Function SetHelpText(ByVal Info As PanelInfo, ByVal doc As RichTextBox, ByVal MyString() As String) As RichTextBox
+    Public Function SetHelpText(ByVal Info As PanelInfo, ByVal doc As RichTextBox, ByVal HelpPieces() As String) As RichTextBox
         Dim Length As Integer
-        Dim End1 As Integer
+        Dim BodyLength As Integer
         Length = 0
-        End1 = 0
-        Dim Help1 As New RichTextBox
+        BodyLength = 0
+        Dim HelpText As New RichTextBox
 
-        For I = 1 To MyString.Length
+        For I = 1 To HelpPieces.Length
             ' The heading must equal a whole piece exactly, case and spacing included, so the
             ' Info.Help strings in BuildPanelDescriptionInfo_Table must match the help file word
             ' for word.
-            If MyString(I - 1) = Info.Help Then
+            If HelpPieces(I - 1) = Info.Help Then
                 For Z = 1 To I
-                    Length = Length + MyString(Z - 1).Length
+                    Length = Length + HelpPieces(Z - 1).Length
                 Next
                 Length = Length + I
                 For Z = 1 To I - 1
-                    End1 = MyString(I).Length
+                    BodyLength = HelpPieces(I).Length
                 Next
                 ' Starts one character later and takes one character fewer, so the piece loses its
                 ' first character. In the example this is Select(7, 4), which gives "Body".
-                doc.Select(Length + 1, End1 - 1)
-                Help1.Text = doc.SelectedText
+                doc.Select(Length + 1, BodyLength - 1)
+                HelpText.Text = doc.SelectedText
                 ' Assigning Rtf replaces the plain text set just above, so the help text keeps its
                 ' formatting.
-                Help1.Rtf = doc.SelectedRtf
-                Return Help1
+                HelpText.Rtf = doc.SelectedRtf
+                Return HelpText
             End If
         Next
-        Return Help1
+        Return HelpText
 
     End Function
 
