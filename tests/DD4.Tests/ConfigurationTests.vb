@@ -1,5 +1,5 @@
-' J3, unit configuration: a click on a unit shows its decoded settings on the Configuration tabs, a
-' change shows Save, Save sends the edited buffer as (5,0) and the value is read back. J4, factory
+' Unit configuration: a click on a unit shows its decoded settings on the Configuration tabs, a
+' change shows Save, Save sends the edited buffer as (5,0) and the value is read back. Factory
 ' defaults: Tools > DupliDisk (n) > Restore Factory Settings restores the whole unit and the tab
 ' button restores that tab's part ((10,n)); the tabs are reloaded. And the rules these rest on.
 Public Class ConfigurationTests
@@ -56,7 +56,7 @@ Public Class ConfigurationTests
         End With
     End Sub
 
-    ' J3: the RAID-1 unit's tabs show what the unit holds; a change on Startup is saved to the unit.
+    ' The RAID-1 unit's tabs show what the unit holds; a change on Startup is saved to the unit.
     <Fact>
     Public Sub ClickingAUnitShowsItsSettingsAndSaveSendsThemToTheUnit()
         Dim raid As Integer = Units.Of("Raid-1")
@@ -122,7 +122,7 @@ Public Class ConfigurationTests
         Assert.True(TestApp.Main.SaveConfigurationSetting.Visible)
     End Sub
 
-    ' J4: Tools > DupliDisk (n) > Restore Factory Settings asks once, restores the whole unit and
+    ' Tools > DupliDisk (n) > Restore Factory Settings asks once, restores the whole unit and
     ' reloads the tabs.
     <Fact>
     Public Sub ToolsRestoreFactorySettingsRestoresTheUnitAndReloadsItsTabs()

@@ -1,4 +1,4 @@
-' J7, disk copy (Tools > Disk Copy): a disk dragged onto each slot, Next, the copy with its result;
+' Disk copy (Tools > Disk Copy): a disk dragged onto each slot, Next, the copy with its result;
 ' Cancel stops a running copy; Next waits for two different disks and a system disk is never a
 ' target.
 Public Class DiskCopyTests

@@ -1,4 +1,4 @@
-' J11, e-mail notification: what Edit > Email Notification saves is read back by the program,
+' E-mail notification: what Edit > Email Notification saves is read back by the program,
 ' the unit timer's check mails a local SMTP server once per interval; the due-time rule and the
 ' address checks.
 Public Class EmailNotificationTests

@@ -1,4 +1,4 @@
-' J8, firmware upgrade of the RAID-1 unit (Tools > DupliDisk (n) > Upgrade Firmware, then Next on
+' Firmware upgrade of the RAID-1 unit (Tools > DupliDisk (n) > Upgrade Firmware, then Next on
 ' the location panel): from a hex file picked on this computer, and from the firmware FTP site (a
 ' Debian pyftpdlib server on the port of the FirmwareFtpSite setting); afterwards the unit reports
 ' the revision that the file carries.

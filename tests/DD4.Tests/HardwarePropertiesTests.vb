@@ -1,4 +1,4 @@
-' J18, View > Hardware Properties: the source and target drives that the program registered (their
+' View > Hardware Properties: the source and target drives that the program registered (their
 ' status, ID and capacity in the registry) with the serial numbers of the discovered disks (devices
 ' 0 and 1: the default units list the system and backup disks first), "N\A" for a drive not
 ' registered, and the activation status. (Tools > Swap Drive > Properties is offered only with a

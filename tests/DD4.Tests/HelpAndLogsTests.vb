@@ -1,6 +1,6 @@
-' J15, help: Help Topics opens the PDF manual where a reader is registered, else shows the
+' Help: Help Topics opens the PDF manual where a reader is registered, else shows the
 ' program's message and opens the reader's page; the tab help icons open the HTML manual beside the
-' program; the home page, register and support links open their pages. J19, application logs
+' program; the home page, register and support links open their pages. Application logs
 ' (Tools > Logs): a log opens in NotePad, clearing asks first and empties it, a missing log is
 ' reported, the mount driver log is deleted. The host programs are the stand-ins in stubs/bin,
 ' which record what they were asked to open.

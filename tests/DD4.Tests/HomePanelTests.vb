@@ -1,4 +1,4 @@
-' J2, the home panel: each unit's panel holds its channel buttons, LEDs and tips, drawn by the loader
+' The home panel: each unit's panel holds its channel buttons, LEDs and tips, drawn by the loader
 ' of its kind, and the unit's timer keeps them current.
 Public Class HomePanelTests
 

@@ -1,4 +1,4 @@
-' J14, Help > Send Logs to Support: the form shows the user's stored details, refuses an empty
+' Help > Send Logs to Support: the form shows the user's stored details, refuses an empty
 ' field with the program's message, and Send builds the zip of the reports and logs, uploads it to
 ' the log-support FTP server (stubs/bin/ftp, the stand-in of Windows' ftp -s:) and notifies the
 ' LogSupport web service stand-in, which keeps the notice beside the zip; the details are stored.

@@ -1,4 +1,4 @@
-' J17, preferences (Edit > Preferences, then Next): the choices are written to the registry, shown
+' Preferences (Edit > Preferences, then Next): the choices are written to the registry, shown
 ' again when the page is reopened, the program's shortcut is put in the all-users autostart folder
 ' or taken out, the application log is written or not, and the device library's logging is set
 ' from them (the device stand-in keeps what it was told in library-settings.txt in its data

@@ -1,4 +1,4 @@
-' J20, quick image backup to the swap drive (Tools > Quick Backup): asked first, an image of the swap
+' Quick image backup to the swap drive (Tools > Quick Backup): asked first, an image of the swap
 ' source written to the swap drive and the next run times of the schedule updated; No starts
 ' nothing; the times stay "None" until the swap drives are set up.
 Public Class QuickBackupTests

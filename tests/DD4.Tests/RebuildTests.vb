@@ -1,6 +1,6 @@
-' J5, rebuilding a mirror drive (a click on the unit, then the Rebuild group; or Tools > DupliDisk (n)
+' Rebuilding a mirror drive (a click on the unit, then the Rebuild group; or Tools > DupliDisk (n)
 ' > Rebuild Drive): the confirmation, Next, progress from the unit's status, the end message with
-' the error list in Rebuild.log; Cancel stops it. J6, duplicating on a Duplicator unit (the group
+' the error list in Rebuild.log; Cancel stops it. Duplicating on a Duplicator unit (the group
 ' reads "Duplicate" for it): Next sends (21,0), progress, the end; Cancel stops it. And the rules
 ' these rest on: the rebuild status block is decoded only under its signature.
 Public Class RebuildTests

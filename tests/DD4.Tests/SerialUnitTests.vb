@@ -1,4 +1,4 @@
-' J10, a unit on a serial port: with Preferences set to search the serial ports, the start's search
+' A unit on a serial port: with Preferences set to search the serial ports, the start's search
 ' finds the serial stand-in unit (stubs/serial/start-serial.sh, on "COM1" in the working directory)
 ' and reads its configuration over the serial protocol; a hex file without segment records is
 ' flashed to it; the Intel HEX record checks that the serial firmware upgrade runs on every line

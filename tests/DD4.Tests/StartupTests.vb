@@ -1,4 +1,4 @@
-' J1/J2: the start finds the simulated units and shows a panel for each on the home panel.
+' The start finds the simulated units and shows a panel for each on the home panel.
 Public Class StartupTests
 
     <Fact>
@@ -8,7 +8,7 @@ Public Class StartupTests
         Assert.Equal("Valid", mySysInfo.License)
     End Sub
 
-    ' J21: File > Close and closing the window hide it; the tray's first item shows it again.
+    ' File > Close and closing the window hide it; the tray's first item shows it again.
     <Fact>
     Public Sub CloseHidesTheWindowAndTheTrayShowsItAgain()
         TestApp.Start()
@@ -25,7 +25,7 @@ Public Class StartupTests
         TestApp.Main.Show()
     End Sub
 
-    ' J16: Help > About lists the program and the device library's components with their
+    ' Help > About lists the program and the device library's components with their
     ' versions; the tray's About shows the program's version.
     <Fact>
     Public Sub AboutListsTheComponentVersions()

@@ -1,4 +1,4 @@
-' J9, unit logs: Tools > DupliDisk (n) > Logs retrieves the unit's rebuild log into
+' Unit logs: Tools > DupliDisk (n) > Logs retrieves the unit's rebuild log into
 ' Reports\<serial>\Rebuild.log and opens it in NotePad, View opens it, Clear empties it; a channel's
 ' Logs > View and Clear (its button's menu) read and clear the unit's channel log, Scan scans the
 ' channel. The host program NotePad is the stand-in of stubs/bin (HostPrograms).
@@ -33,7 +33,7 @@ Public Class UnitLogTests
         Return New System.Windows.Forms.ToolStripMenuItem() With {.Tag = tag}
     End Function
 
-    ' J9: retrieve, view and clear the unit's log from the Tools menu.
+    ' Retrieve, view and clear the unit's log from the Tools menu.
     <Fact>
     Public Sub TheUnitLogIsRetrievedViewedAndClearedFromTheToolsMenu()
         Dim raid As Integer = Units.Of("Raid-1")

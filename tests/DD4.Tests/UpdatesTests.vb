@@ -1,7 +1,7 @@
-' J12, Help > Check for Updates: the upgrade the update server offers opens the page that the
+' Help > Check for Updates: the upgrade the update server offers opens the page that the
 ' EzUpgrade web service names, the offered update is listed and downloaded into the program's
 ' folder and recorded in the version file; with nothing newer the program says so; with the server
-' down it reports that updates are unavailable. J13, Tools > Create Recovery CD: the recovery disc
+' down it reports that updates are unavailable. Tools > Create Recovery CD: the recovery disc
 ' image is downloaded into RecoveryCD and its version recorded.
 Public Class UpdatesTests
     Implements IDisposable
