@@ -61,7 +61,6 @@ Module App
     Public Sub Initalize()
         ' Devices must be enumerated first, because the DupliDisk and EzRaid loaders below read
         ' mySysInfo.Devices.
-        Dim b As Boolean
         WriteToLog("**************************Starting Application at ************************ - " & Now)
 
         SetArrows(False, False, False, "")
@@ -367,8 +366,7 @@ Module App
         If registkey Is Nothing Then
             Return ""
         Else
-            Dim ret As String = registkey.GetValue(Name)
-            Return ret
+            Return registkey.GetValue(Name)
         End If
 
     End Function
@@ -1076,9 +1074,7 @@ Module App
     ''' separator.
     ''' </summary>
     Public Sub StartLogging()
-        Dim str As String = ""
-        str = Registrry.GetInstalledPath() + "EzMount.log"
-        Call EzImage.MountDriverLogingSupport(2, str)
+        Call EzImage.MountDriverLogingSupport(2, Registrry.GetInstalledPath() + "EzMount.log")
 
     End Sub
 
