@@ -13,8 +13,7 @@ Module Globals
     Public Const EZREGISTRATION_VALUE As String = "EzRegistration"
     Public Const SnapShatSupports As Boolean = False
     ''' <summary>
-    ''' The literal 272 is written again in SerialPort.CommandSize, which does not refer to this
-    ''' constant, so the two must be changed together.
+    ''' SerialPort.CommandSize is this size plus 256.
     ''' </summary>
     Public Const SerailPortCommandBufferSize As Integer = 272
     Public Const SerailPortReciveDataSize As Integer = 768
@@ -39,10 +38,9 @@ Module Globals
         Public Shared ReadTimeout As Integer = 3000
         Public Shared CommandTimeOut As Integer = 30
         ''' <summary>
-        ''' This evaluates to 528, the 272-byte command buffer plus 256. It does not follow later
-        ''' changes to SerailPortCommandBufferSize.
+        ''' This evaluates to 528, the 272-byte command buffer plus 256.
         ''' </summary>
-        Public Shared CommandSize As Integer = 272 + 256
+        Public Shared CommandSize As Integer = SerailPortCommandBufferSize + 256
     End Structure
     ''' <summary>
     ''' Both constants are 0, which is also the default of a new Byte field. A freshly declared
