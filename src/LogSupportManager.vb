@@ -294,7 +294,7 @@ Partial Public Class LogSupportManager
         File.Delete(ftpBatchFile)
 
         Dim sd As New StartSendLogSupportPackageDelegate(AddressOf StartSendLogSupportPackage)
-        Dim AsyncReturnStatus = sd.BeginInvoke(logSupportPackage, zipFileName, AddressOf EndSendLogSupportPackage, sd)
+        sd.BeginInvoke(logSupportPackage, zipFileName, AddressOf EndSendLogSupportPackage, sd)
     End Sub
 
     Private Function StartSendLogSupportPackage(ByVal logSupportPackage As LogSupportPackage, ByVal zipFileName As String) As Boolean
