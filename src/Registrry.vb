@@ -38,8 +38,7 @@ Module Registrry
     Public Sub Remove_NativeProgramFromTargetDrive()
 
         '//remove this from the native Driver
-        Dim bTemp As Long
-        bTemp = EzImage.RemoveNativeProgramFromTargetDrive
+        EzImage.RemoveNativeProgramFromTargetDrive()
 
     End Sub
 
@@ -62,8 +61,8 @@ Module Registrry
     ''' </summary>
     Public Sub SaveUserDataInTheRegistry(ByVal SupportManager As LogSupportManager)
 
-        Dim installDirectory As RegistryKey
-        installDirectory = Registry.LocalMachine
+        Dim userInfoKey As RegistryKey
+        userInfoKey = Registry.LocalMachine
 
         Dim key As RegistryKey
         key = Registry.LocalMachine
@@ -76,24 +75,24 @@ Module Registrry
             key.CreateSubKey("User.Information")
         End If
 
-        installDirectory = installDirectory.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", True)
+        userInfoKey = userInfoKey.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", True)
 
         ' These value names must match the ones GetUserData reads back.
-        installDirectory.SetValue("First.Name", SupportManager.UserInformation.FirstName)
-        installDirectory.SetValue("Last.Name", SupportManager.UserInformation.LastName)
-        installDirectory.SetValue("Email.Address", SupportManager.UserInformation.EmailAddress)
-        installDirectory.SetValue("Phone.Number", SupportManager.UserInformation.PhoneNumber)
+        userInfoKey.SetValue("First.Name", SupportManager.UserInformation.FirstName)
+        userInfoKey.SetValue("Last.Name", SupportManager.UserInformation.LastName)
+        userInfoKey.SetValue("Email.Address", SupportManager.UserInformation.EmailAddress)
+        userInfoKey.SetValue("Phone.Number", SupportManager.UserInformation.PhoneNumber)
 
         'close the registry keys
         key.Close()
-        installDirectory.Close()
+        userInfoKey.Close()
 
     End Sub
 
     Public Sub GetUserData(ByVal SupportForm As LogSupportForm)
 
-        Dim installDirectory As RegistryKey
-        installDirectory = Registry.LocalMachine
+        Dim userInfoKey As RegistryKey
+        userInfoKey = Registry.LocalMachine
 
         Dim key As RegistryKey
         key = Registry.LocalMachine
@@ -104,16 +103,16 @@ Module Registrry
         If subKey Is Nothing Then
             Exit Sub
         Else
-            installDirectory = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
+            userInfoKey = key.OpenSubKey("Software\SOLROTIA\DupliDisk-4\\User.Information", False)
             ' A missing value gives Nothing, which the TextBox shows as empty text.
-            SupportForm.txtFirstName.Text = CStr(installDirectory.GetValue("First.Name"))
-            SupportForm.txtLastName.Text = CStr(installDirectory.GetValue("Last.Name"))
-            SupportForm.txtEmailAddress.Text = CStr(installDirectory.GetValue("Email.Address"))
-            SupportForm.txtPhoneNumber.Text = CStr(installDirectory.GetValue("Phone.Number"))
+            SupportForm.txtFirstName.Text = CStr(userInfoKey.GetValue("First.Name"))
+            SupportForm.txtLastName.Text = CStr(userInfoKey.GetValue("Last.Name"))
+            SupportForm.txtEmailAddress.Text = CStr(userInfoKey.GetValue("Email.Address"))
+            SupportForm.txtPhoneNumber.Text = CStr(userInfoKey.GetValue("Phone.Number"))
         End If
         'close the registry keys
         key.Close()
-        installDirectory.Close()
+        userInfoKey.Close()
 
     End Sub
 
