@@ -127,7 +127,7 @@ Module Updates
     ' This queues CheckForAppUpdates on the main window's thread (its forms, boxes and the shared
     ' manager belong there) with upgrades on and forced notification off, so
     ' CheckForUpdatesOnceAMonth returns before the check ends.
-    Dim ar As IAsyncResult = MainForm.BeginInvoke(dlgate, True, False)
+    MainForm.BeginInvoke(dlgate, True, False)
   End Sub
 
   Private Delegate Sub CheckForAppUpdatesDelegate(ByVal checkForUpgrades As Boolean, ByVal notifyUser As Boolean)
@@ -453,9 +453,7 @@ Module Updates
   ''' This uses the absolute startup folder, so it does not depend on the current directory.
   ''' </summary>
   Public Function HaveRecoveryCDIso() As Boolean
-    Dim startupPath As String = Application.StartupPath
-
-    Return IO.File.Exists(startupPath & "\" & RECOVERY_CD_ISO_FILE)
+    Return IO.File.Exists(Application.StartupPath & "\" & RECOVERY_CD_ISO_FILE)
   End Function
 
   Public Sub BeginCheckForRecoveryCDUpdates()
