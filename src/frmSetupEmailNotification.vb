@@ -84,7 +84,7 @@ WaitAndClose:
 
     End Sub
 
-    Private Sub chkNotifyAfterEachBackup_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDisableDisableNotification.CheckedChanged
+    Private Sub chkDisableDisableNotification_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDisableDisableNotification.CheckedChanged
         ' Checking this forces both triggers on and locks them; unchecking unlocks them but leaves
         ' them checked.
         If chkDisableDisableNotification.Checked = True Then
