@@ -1188,7 +1188,7 @@ Module App
         Try
             ' determine source location of .lnk file in the Links subfolder of Application path
             Dim startupCommon = System.Environment.GetFolderPath(Environment.SpecialFolder.Startup)
-            Dim startupAllUsers = WinAPI.GetFolderPath(24)    ' CSIDL_COMMON_STARTUP
+            Dim startupAllUsers = WinAPI.GetFolderPath(Environment.SpecialFolder.CommonStartup)    ' CSIDL_COMMON_STARTUP
             ' Without an all-users Startup folder, nothing is copied or deleted.
             If startupAllUsers = "" Then Return    ' just return
             Dim linkSourcePath = m_AppPath & "Links\DupliDisk-4 Application.lnk"

@@ -87,7 +87,7 @@ Module WinAPI
     ''' "" when the folder does not exist here.
     ''' </summary>
     Public Function GetFolderPath(ByVal csidl As Integer) As String
-        If csidl = 24 Then
+        If csidl = Environment.SpecialFolder.CommonStartup Then
             Dim dirs As String = Environment.GetEnvironmentVariable("XDG_CONFIG_DIRS")
             If String.IsNullOrEmpty(dirs) Then dirs = "/etc/xdg"
             Dim folder As String = IO.Path.Combine(dirs.Split(":"c)(0), "autostart")
