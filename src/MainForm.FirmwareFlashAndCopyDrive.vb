@@ -277,7 +277,7 @@ Partial Public Class MainForm
                 MyBuffer(j - 1) = Buffer((i * 512) + j - 1)
             Next j
 
-            Status = ProcessDD4SerialCommand(Device, 12, 2, MyBuffer)
+            Status = ProcessDD4SerialCommand(Device, HOST_COMMAND.UtilityFlashUpdate, 2, MyBuffer)
             MyHexRecord.LiniarAddress += 512
             If (Status = 0) Then
                 ' With TotalSectors 256, block 64 of segment 2 shows (128+64)*100/256 = 75.
@@ -318,9 +318,9 @@ Partial Public Class MainForm
         DupliDisk = CByte(ActiveDupliDisk)
         If (Status = 0) Then
             WriteToLog("Successfully completed firmware upgrade at " & Now)
-            ' Transfer protocol 3 asks only for a power cycle, and every other protocol offers a
+            ' The serial port protocol asks only for a power cycle, and every other protocol offers a
             ' full system shutdown.
-            If (mySysInfo.Devices(DupliDisk).DD4TransferProtocol = 3) Then
+            If (mySysInfo.Devices(DupliDisk).DD4TransferProtocol = DD4ProtocolTransfer.Serial_Port) Then
                 EzbMsgBox("Plesae trun the power off/on to your " & mySysInfo.Devices(DupliDisk).DupliInfo.ProductType & " in order for the firmware upgrade to take effect.", MessageBoxButtons.OK, "Firmware Upgrade Completed Successfully")
             Else
                 Dim MyVal As frmEzbMsgBox.EzbMsgBoxResult
