@@ -86,13 +86,11 @@ Partial Public Class MainForm
 
     End Sub
     Public Sub DiskCopy_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles DiskCopy.DoWork
-        Dim StatusCode As Integer
         mySysInfo.BackupRequest.TargetIndex = btnDestinationDisk.Tag
         mySysInfo.BackupRequest.SourceIndex = btnSourceDisk.Tag
 
         ' The status code is passed through e.Result so DiskCopy_Completed can check it.
-        StatusCode = DuplicateDiskData(AddressOf DiskDuplicationProgressDelegate, btnSourceDisk.Tag, btnDestinationDisk.Tag, 0, 100)
-        e.Result = StatusCode
+        e.Result = DuplicateDiskData(AddressOf DiskDuplicationProgressDelegate, btnSourceDisk.Tag, btnDestinationDisk.Tag, 0, 100)
 
     End Sub
     Private Sub DiskCopy_Completed(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles DiskCopy.RunWorkerCompleted
@@ -461,8 +459,7 @@ LoopCleanUp:
             Loop
 
             If (MSComm1.BytesToRead < RiqDataSize) Then
-                Dim response As DialogResult
-                response = CType(EzbMsgBox("Serail port comunication failed", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Serial Port"), DialogResult)
+                EzbMsgBox("Serail port comunication failed", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Serial Port")
 
                 ProcessDD4SerialCommand = DD4SerialPortErrorCodes.CommUnicationFailed
                 Exit Function

@@ -219,8 +219,7 @@ Partial Public Class MainForm
 
         Me.LabelProgressScreeenFooter.Text = "Erasing Flash Memory...."
         Application.DoEvents()
-        Dim retVal As Integer = ProcessDD4SerialCommand(Device, 2, 1, Buffer)
-        Return retVal
+        Return ProcessDD4SerialCommand(Device, 2, 1, Buffer)
     End Function
 
     ''' <summary>
@@ -582,7 +581,6 @@ Partial Public Class MainForm
         If (e.Button() = Windows.Forms.MouseButtons.Right) Then
             Return
         End If
-        Dim objtype As System.Type = sender.GetType()
         pbox = CType(sender, PictureBox)
         ActiveDupliDisk = CType(pbox.Tag, Integer)
         DupliDisk = CType(ActiveDupliDisk, Byte)
