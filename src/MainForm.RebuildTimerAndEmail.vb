@@ -325,7 +325,7 @@ Partial Public Class MainForm
 
     Private Sub DupliTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim DupliDisk As Timer = CType(sender, Timer)
+        Dim DupliTimer As Timer = CType(sender, Timer)
         Dim LastStatus As Char = ChrW(0)
         Dim strMsg As String = ""
         Dim Panel As Panel
@@ -339,7 +339,7 @@ Partial Public Class MainForm
         Dim iMinutes As Integer
 
 
-        Panel = CType(DupliDisk.Tag, Panel)
+        Panel = CType(DupliTimer.Tag, Panel)
         ' The timer's Tag must hold the device panel, and the panel's Tag holds the device index
         ' used throughout.
         Device = Panel.Tag
@@ -347,7 +347,7 @@ Partial Public Class MainForm
 
         Try
             ' Whatever interval the timer started with, ticks after this one come every 5 seconds.
-            DupliDisk.Interval = 5000
+            DupliTimer.Interval = 5000
 
             Dim tPBR As Infragistics.Win.UltraWinProgressBar.UltraProgressBar = _
               mySysInfo.Devices(Device).DupliInfo.DupliDisk.ProgressBar
@@ -364,7 +364,7 @@ Partial Public Class MainForm
             ' fails validation stops polling for this device.
             If ret = 0 Then
                 If Not IsArrayBufferValid(Device) Then
-                    DupliDisk.Enabled = False
+                    DupliTimer.Enabled = False
                     Exit Sub
                 End If
 
@@ -375,7 +375,7 @@ Partial Public Class MainForm
             ' The timer stays off while data is refreshed and emails are checked, so no tick
             ' starts during this work. An exception after this point leaves the timer off, because
             ' the Catch only logs.
-            DupliDisk.Enabled = False
+            DupliTimer.Enabled = False
 
             UpdateGeneralArrayData(Device)
 
@@ -384,13 +384,13 @@ Partial Public Class MainForm
 
             ShouldWeSendAnyEmailNotification(Device)
 
-            DupliDisk.Enabled = True
+            DupliTimer.Enabled = True
 
             If mySysInfo.Devices(Device).DupliInfo.Rebuild.CancelRequest = "YES" Then
 
                 mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = False : tPBR.Visible = False : mySysInfo.Devices(Device).DupliInfo.DupliDisk.Direction.Visible = False
                 mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
-                DupliDisk.Enabled = True
+                DupliTimer.Enabled = True
                 Exit Sub
             End If
 
@@ -398,7 +398,7 @@ Partial Public Class MainForm
                 Case 0
 
                     If mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = False Then
-                        DupliDisk.Enabled = True
+                        DupliTimer.Enabled = True
                         Exit Sub
                     End If
 
@@ -424,7 +424,7 @@ Partial Public Class MainForm
                             ' Turning the timer off and on again restarts its interval count.
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = False
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
-                            DupliDisk.Enabled = True
+                            DupliTimer.Enabled = True
                             LoadHomePanel()
 
                             Exit Sub
@@ -434,7 +434,7 @@ Partial Public Class MainForm
                             tPBR.Visible = mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.Direction.Visible = tPBR.Visible
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
-                            DupliDisk.Enabled = True
+                            DupliTimer.Enabled = True
                             LoadHomePanel()
                             Exit Sub
 
@@ -448,7 +448,7 @@ Partial Public Class MainForm
                             tPBR.Visible = mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.Direction.Visible = tPBR.Visible
                             mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
-                            DupliDisk.Enabled = True
+                            DupliTimer.Enabled = True
                             Exit Sub
 
                         ' + binds tighter than &, so the zero-based channel is shown one-based:
@@ -471,7 +471,7 @@ Partial Public Class MainForm
                     dlgRes = EzbMsgBox(strMsg, MessageBoxButtons.OK, "Rebuild")
                     ret = SendDD4Command(LastStatus, Device, 8, 0, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
                     mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
-                    DupliDisk.Enabled = True
+                    DupliTimer.Enabled = True
                     LoadHomePanel()
                     Exit Sub
 
@@ -493,7 +493,7 @@ Partial Public Class MainForm
 
                         If UpdateRebuildTaskPointers(Device) = False Then
                             WriteToLog("Invalid Rebuild Buffer. Progress Bar Value -> " & mySysInfo.Devices(Device).DupliInfo.Rebuild.Pecent & Now)
-                            DupliDisk.Enabled = True
+                            DupliTimer.Enabled = True
                             Exit Sub
                         End If
 
@@ -543,7 +543,7 @@ Partial Public Class MainForm
                     mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = True
 
             End Select
-            DupliDisk.Enabled = True
+            DupliTimer.Enabled = True
 
         Catch ex As Exception
             WriteToLog("Timer - >" & ex.Message)
