@@ -553,7 +553,7 @@ Partial Public Class MainForm
 
     Sub ShouldWeSendAnyEmailNotification(ByVal Device As Byte)
         Dim i As Integer
-        Dim MessageBox As String
+        Dim MessageText As String
 
         Dim ret As Integer
         Dim dlgRes As DialogResult
@@ -568,8 +568,8 @@ Partial Public Class MainForm
         End If
 
         If IsThatTimeToSendEmail("Single") Then
-            MessageBox = String.Format(Now() & " DupliDisk Serial Number - {0}({1}) is running in single mode", mySysInfo.Devices(Device).DupliInfo.Serial_Number, Device)
-            SendNotificationEmail(MessageBox)
+            MessageText = String.Format(Now() & " DupliDisk Serial Number - {0}({1}) is running in single mode", mySysInfo.Devices(Device).DupliInfo.Serial_Number, Device)
+            SendNotificationEmail(MessageText)
             RegisterNextEmailTime("Single")
         End If
 
@@ -579,8 +579,8 @@ Partial Public Class MainForm
             ' one email even if several channels match.
             For i = 1 To mySysInfo.Devices(Device).DupliInfo.MaxChennels
                 If mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(i - 1).Status = 9 Then
-                    MessageBox = String.Format(Now() & " DupliDisk Serial Number - {0}({1}) reporting drive failure at channel - {2}", mySysInfo.Devices(Device).DupliInfo.Serial_Number, Device, i)
-                    SendNotificationEmail(MessageBox)
+                    MessageText = String.Format(Now() & " DupliDisk Serial Number - {0}({1}) reporting drive failure at channel - {2}", mySysInfo.Devices(Device).DupliInfo.Serial_Number, Device, i)
+                    SendNotificationEmail(MessageText)
                     RegisterNextEmailTime("Failure")
                     Exit Sub
                 End If
