@@ -349,7 +349,7 @@ LoopCleanUp:
             str1 = ""
             str2 = ""
             For j As Integer = 3 To (loginstr.Length) + 2
-                str1 = str1 + Chr(CInt(responcebyte(j - 1).ToString))
+                str1 = str1 + Chr(responcebyte(j - 1))
             Next
             MSComm1.DiscardInBuffer()
             If str1 = "login:" Then
