@@ -282,7 +282,7 @@ Partial Public Class MainForm
 #Region "Restore"
     Private Sub CbRetoreTragetDriveList_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        ' The placeholder text must match the one added in Label8_Click. Closing the list on it
+        ' The placeholder text must match the one added in ListRestoreTargetDrives. Closing the list on it
         ' leaves the arrows unchanged.
         If CbRetoreTragetDriveList.Text = "None are avalible" Then
 
@@ -293,7 +293,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub Label8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListRestoreTargetDrives(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer
 
         SetStorageDevicesStuctures()
