@@ -654,19 +654,15 @@ Module ModuleFuncs
     ''' </summary>
     Public Function AdjustSize(ByVal Size As Long) As String
         Dim dblMathSize As Double
-        Dim strSize As String
         If Size < 100000 Then ' Kbytes (just display exact)
             dblMathSize = Size / 1000 ' Used for 1000 bytes per KB
-            strSize = Format(dblMathSize, "0.000") & " KB"
-            AdjustSize = strSize
+            AdjustSize = Format(dblMathSize, "0.000") & " KB"
         ElseIf Size < 100000000 Then
             dblMathSize = Size / 1000000 ' Used for 1000 bytes per KB
-            strSize = Format(dblMathSize, "0.0") & " MB"
-            AdjustSize = strSize
+            AdjustSize = Format(dblMathSize, "0.0") & " MB"
         Else
             dblMathSize = Size / 1000000000 ' Used for 1000 bytes per KB
-            strSize = Format(dblMathSize, "0.0") & " GB"
-            AdjustSize = strSize
+            AdjustSize = Format(dblMathSize, "0.0") & " GB"
         End If
     End Function
 
