@@ -256,7 +256,7 @@ Partial Public Class MainForm
     ''' This is wired to TextChanged, so the user list reloads on every text change, typing
     ''' included, not only on selection.
     ''' </summary>
-    Private Sub cmbBackupDrive2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbBackupDrive2.TextChanged
+    Private Sub cmbBackupDrive2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbBackupDrive2.TextChanged
 
         UpdateListOfUsers()
 
