@@ -250,8 +250,6 @@ Module Updates
 
         ' If the user wanted to be notified every time, do it
         If notifyUser Then
-          Dim dlgUpgrade As New UpgradeForm()
-
           Debug_WriteLine("--> Notifying user of available upgrade to version " & productString & "...")
           If UpgradeForm.ShowUpgradeDialog(productString) = UpgradeForm.UpgradeOptions.Yes Then
             bGetUpgradeVersion = True
