@@ -66,11 +66,11 @@ Module Backup
         ' the completed handler runs inside one of these DoEvents calls. IsBusy stays True until
         ' then, so the result message comes before the schedule and status below are written.
         While (BackupImageFile.IsBusy)
-            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             Application.DoEvents() 'To update all the form just at the begininin
         End While
-        MainForm.UltraProgressBar1.Value = 0
+        MainForm.UltraProgressScreen.Value = 0
 
 
         '==== Next run of snapshots and Imges
@@ -324,11 +324,11 @@ Module Backup
         BackupSnapShotFile.RunWorkerAsync()
         EnableDisableMainMenu(False)
         While (BackupSnapShotFile.IsBusy)
-            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             Application.DoEvents() 'To update all the form just at the begininin
         End While
-        MainForm.UltraProgressBar1.Value = 0
+        MainForm.UltraProgressScreen.Value = 0
 
         '==== Next run of snapshots and Images
         RegisterNextSnapShotTime()

@@ -713,7 +713,7 @@ Module Configuration
             ' the bar sweeps about every 10 s until the process exits.
             If formatType = "Quick" Then
                 progressCallback(10, CByte(totalPercentage), 0, 0, 0)
-                MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+                MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
                 Application.DoEvents()
                 ' Keeps the value within 0..100 so CByte cannot overflow.
                 If totalPercentage > 99 Then totalPercentage = 0
@@ -728,7 +728,7 @@ Module Configuration
                 strArr = tempLine.Split(" "c)
                 If strArr.Length > 3 AndAlso (strArr(1) = "percent" And strArr(2) = "completed.") Then
                     progressCallback(10, CByte(strArr(0)), 0, 0, 0)
-                    MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+                    MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
                     Application.DoEvents()
                 End If
             End If
@@ -738,7 +738,7 @@ Module Configuration
         Loop
 
         ' Forced to 100 once format.com exits, whatever the outcome.
-        MainForm.UltraProgressBar1.Value = 100
+        MainForm.UltraProgressScreen.Value = 100
         Application.DoEvents()
 
         ' In the quick path all output is read here, after the process has exited.

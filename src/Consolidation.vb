@@ -52,7 +52,7 @@ Module Consolidation
         ConsolidateSnap.RunWorkerAsync()
         Do While ConsolidateSnap.IsBusy
             With MainForm
-                .UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+                .UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
                 .LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             End With
             Application.DoEvents()

@@ -156,7 +156,7 @@ Module DD4Functions
         End If
 
         System.Windows.Forms.Application.DoEvents()
-        MainForm.UltraProgressBar1.Value = 0
+        MainForm.UltraProgressScreen.Value = 0
 
         mySysInfo.ProgressBarInfo.Header = "Firmware Upgrade"
         mySysInfo.ProgressBarInfo.User = "Firmware Upgrade"
@@ -185,7 +185,7 @@ Module DD4Functions
         upgradeFirmware.RunWorkerAsync(UpgradeFileName)
         While upgradeFirmware.IsBusy
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
-            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             System.Windows.Forms.Application.DoEvents()
         End While
         For i = 1 To mySysInfo.TotalDevices
@@ -285,7 +285,7 @@ Module DD4Functions
                 If System.IO.File.Exists(DD4LatestFirmwarePath) Then
                     fi = New System.IO.FileInfo(DD4LatestFirmwarePath)
                     FileSize = fi.Length
-                    MainForm.UltraProgressBar1.Value = Int(FileSize * 100 / latestFirmware.Size)
+                    MainForm.UltraProgressScreen.Value = Int(FileSize * 100 / latestFirmware.Size)
                 End If
                 System.Windows.Forms.Application.DoEvents()
                 System.Threading.Thread.Sleep(50)

@@ -245,7 +245,7 @@ Partial Class MainForm
         Me.PicDownLoadingFrimware = New System.Windows.Forms.Panel()
         Me.PictureBoxFrom = New System.Windows.Forms.PictureBox()
         Me.PictureBoxTo = New System.Windows.Forms.PictureBox()
-        Me.UltraProgressBar1 = New Infragistics.Win.UltraWinProgressBar.UltraProgressBar()
+        Me.UltraProgressScreen = New Infragistics.Win.UltraWinProgressBar.UltraProgressBar()
         Me.LabelProgressScreeenFooter = New System.Windows.Forms.Label()
         Me.LabelTimeLeft = New System.Windows.Forms.Label()
         Me.PanelCopyDrive = New System.Windows.Forms.Panel()
@@ -1695,7 +1695,7 @@ Partial Class MainForm
         Me.PanelProgressBar.Controls.Add(Me.PicConsolidate)
         Me.PanelProgressBar.Controls.Add(Me.PicFormatingVolume)
         Me.PanelProgressBar.Controls.Add(Me.PicDownLoadingFrimware)
-        Me.PanelProgressBar.Controls.Add(Me.UltraProgressBar1)
+        Me.PanelProgressBar.Controls.Add(Me.UltraProgressScreen)
         Me.PanelProgressBar.Controls.Add(Me.LabelProgressScreeenFooter)
         Me.PanelProgressBar.Controls.Add(Me.LabelTimeLeft)
         Me.PanelProgressBar.Location = New System.Drawing.Point(205, 5)
@@ -1874,12 +1874,12 @@ Partial Class MainForm
         Me.PictureBoxTo.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
         Me.PictureBoxTo.TabIndex = 1
         '
-        'UltraProgressBar1
+        'UltraProgressScreen
         '
-        Me.UltraProgressBar1.Location = New System.Drawing.Point(10, 370)
-        Me.UltraProgressBar1.Name = "UltraProgressBar1"
-        Me.UltraProgressBar1.Size = New System.Drawing.Size(630, 24)
-        Me.UltraProgressBar1.TabIndex = 9
+        Me.UltraProgressScreen.Location = New System.Drawing.Point(10, 370)
+        Me.UltraProgressScreen.Name = "UltraProgressScreen"
+        Me.UltraProgressScreen.Size = New System.Drawing.Size(630, 24)
+        Me.UltraProgressScreen.TabIndex = 9
         '
         'LabelProgressScreeenFooter
         '

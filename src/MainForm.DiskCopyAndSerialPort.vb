@@ -68,11 +68,11 @@ Partial Public Class MainForm
         ' worker is no longer busy.
         While DiskCopy.IsBusy = True
 
-            UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             Application.DoEvents()
         End While
-        UltraProgressBar1.Value = 0
+        UltraProgressScreen.Value = 0
         RegisterNextSnapShotTime()
         RegisterNextImageTime()
 
@@ -451,7 +451,7 @@ LoopCleanUp:
                 ' The progress bar tracks the poll count only while the footer shows the flash
                 ' erase text.
                 If LabelProgressScreeenFooter.Text = "Erasing Flash Memory...." Then
-                    UltraProgressBar1.Value = RetryCount
+                    UltraProgressScreen.Value = RetryCount
                     Application.DoEvents()
                 End If
                 RetryCount = RetryCount + 1

@@ -546,7 +546,7 @@ Partial Public Class MainForm
                         ' The form-level bar mirrors only the active device. Other devices update
                         ' only their own panel bar.
                         If Device = ActiveDupliDisk Then
-                            UltraProgressBar1.Value = mySysInfo.Devices(ActiveDupliDisk).DupliInfo.Rebuild.Pecent
+                            UltraProgressScreen.Value = mySysInfo.Devices(ActiveDupliDisk).DupliInfo.Rebuild.Pecent
                             ShowRebuildProgress(Device)
 
                         End If

@@ -305,7 +305,7 @@ Partial Public Class MainForm
 
         LabelProgressBarHeader.BringToFront()
 
-        UltraProgressBar1.Visible = False
+        UltraProgressScreen.Visible = False
 
         LabelProgressScreeenFooter.Visible = False
         LabelTimeLeft.Visible = False

@@ -71,7 +71,7 @@ Partial Public Class MainForm
             Return -1
         End If
 
-        Me.UltraProgressBar1.Value = 100
+        Me.UltraProgressScreen.Value = 100
         Application.DoEvents()
         Me.LabelProgressScreeenFooter.Text = "Programming Flash Memory...."
         ' One segment is 128 blocks of 512 bytes, which fills the 65536-byte HexBuffer. Two
@@ -280,7 +280,7 @@ Partial Public Class MainForm
             MyHexRecord.LiniarAddress += 512
             If (Status = 0) Then
                 ' With TotalSectors 256, block 64 of segment 2 shows (128+64)*100/256 = 75.
-                Me.UltraProgressBar1.Value = ((((MyHexRecord.Segment - 1) * 128) + i) * 100) / MyHexRecord.TotalSectors
+                Me.UltraProgressScreen.Value = ((((MyHexRecord.Segment - 1) * 128) + i) * 100) / MyHexRecord.TotalSectors
                 Application.DoEvents()
             Else
                 Return Status

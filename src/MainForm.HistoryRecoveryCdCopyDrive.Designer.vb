@@ -7,7 +7,7 @@ Partial Class MainForm
     Friend WithEvents RTBoxConfiguration As System.Windows.Forms.RichTextBox
     Friend WithEvents PanelProgressBar As System.Windows.Forms.Panel
     Friend WithEvents LabelProgressScreeenFooter As System.Windows.Forms.Label
-    Friend WithEvents UltraProgressBar1 As Infragistics.Win.UltraWinProgressBar.UltraProgressBar
+    Friend WithEvents UltraProgressScreen As Infragistics.Win.UltraWinProgressBar.UltraProgressBar
     Friend WithEvents RTBoxRebuild As System.Windows.Forms.RichTextBox
     Friend WithEvents PanelHistory2 As System.Windows.Forms.Panel
     Friend WithEvents MonthCalendar2 As System.Windows.Forms.MonthCalendar

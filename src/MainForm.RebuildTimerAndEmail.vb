@@ -529,7 +529,7 @@ Partial Public Class MainForm
                         End If
 
                         If Device = ActiveDupliDisk Then
-                            UltraProgressBar1.Value = mySysInfo.Devices(ActiveDupliDisk).DupliInfo.Rebuild.Pecent
+                            UltraProgressScreen.Value = mySysInfo.Devices(ActiveDupliDisk).DupliInfo.Rebuild.Pecent
 
                             ShowRebuildProgress(Device)
 

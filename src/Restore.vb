@@ -85,7 +85,7 @@ Partial Module Restore
 
         RestoreImageFile.RunWorkerAsync(mySysInfo.ResetoreRequest.FilePath)
         Do Until RestoreImageFile.IsBusy = False
-            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             Application.DoEvents()
         Loop
@@ -109,7 +109,7 @@ Partial Module Restore
                 mySysInfo.ResetoreRequest.TxtFile = RestorePoints.Devices(driveIndex).UserID(userIndex).UserRestorePoints(imageIndex).Volume(i - 1).VolumeTxtFilePath
                 RestoreSnapFiles.RunWorkerAsync(mySysInfo.ResetoreRequest.FilePath)
                 Do Until RestoreSnapFiles.IsBusy = False
-                    MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+                    MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
                     MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
                     Application.DoEvents()
                 Loop
@@ -121,7 +121,7 @@ Partial Module Restore
             Next
         End If
 
-        MainForm.UltraProgressBar1.Visible = False
+        MainForm.UltraProgressScreen.Visible = False
         MainForm.LabelProgressScreeenFooter.Visible = False
         Application.DoEvents()
 

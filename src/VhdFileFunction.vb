@@ -146,7 +146,7 @@ Partial Module VhdFileFunction
         ' Blocks here until the worker finishes while still pumping messages. The progress bar is
         ' fed from the fields written by UpdateCreateImageFileProgress.
         While CreateVhdFile.IsBusy
-            MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+            MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
             MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
             System.Windows.Forms.Application.DoEvents()
         End While
@@ -180,9 +180,9 @@ Partial Module VhdFileFunction
         active_sys_array(0) = mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel
         active_sys_array(1) = mySysInfo.Devices(Device).DupliInfo.RaidArray.NoneActiveChannel
 
-        MainForm.UltraProgressBar1.Visible = True
+        MainForm.UltraProgressScreen.Visible = True
         MainForm.LabelProgressScreeenFooter.Visible = True
-        MainForm.UltraProgressBar1.Value = mySysInfo.ProgressBarInfo.Percent
+        MainForm.UltraProgressScreen.Value = mySysInfo.ProgressBarInfo.Percent
         MainForm.LabelProgressBarHeader.Text = mySysInfo.ProgressBarInfo.Header
 
         Select Case mySysInfo.ProgressBarInfo.User
@@ -192,7 +192,7 @@ Partial Module VhdFileFunction
                 MainForm.LabelProgressBarHeader.Text = "Click Next To Start Rebuilding...."
                 MainForm.LabelProgressBarHeader.Visible = True
                 MainForm.LabelProgressBarHeader.BringToFront()
-                MainForm.UltraProgressBar1.Visible = False
+                MainForm.UltraProgressScreen.Visible = False
                 MainForm.LabelProgressScreeenFooter.Visible = False
                 MainForm.LabelTimeLeft.Visible = False
                 MainForm.LabelProgressScreeenFooter.Text = "Click Next To Start Rebuilding...."
@@ -204,7 +204,7 @@ Partial Module VhdFileFunction
 
                 SetArrows("False", "True", "False", mySysInfo.ProgressBarInfo.User)
             Case "Pennding Rebuild" ' For Rebuild when there is an error - need to give the user to repace the none system drive and try again
-                MainForm.UltraProgressBar1.Visible = False
+                MainForm.UltraProgressScreen.Visible = False
                 MainForm.LabelProgressScreeenFooter.Visible = False
                 MainForm.PicDuplicatorAnimation.BringToFront()
                 SetProgressBarDriveInformation(Device)
@@ -276,7 +276,7 @@ Partial Module VhdFileFunction
                         MainForm.LabelProgressBarHeader.Text = "Click Next To Start Duplication...."
                         MainForm.LabelProgressBarHeader.Visible = True
                         MainForm.LabelProgressBarHeader.BringToFront()
-                        MainForm.UltraProgressBar1.Visible = False
+                        MainForm.UltraProgressScreen.Visible = False
                         MainForm.LabelProgressScreeenFooter.Visible = False
                         MainForm.LabelTimeLeft.Visible = False
                         MainForm.LabelProgressScreeenFooter.Text = "Click Next To Start Rebuilding...."
@@ -296,7 +296,7 @@ Partial Module VhdFileFunction
                 MainForm.SetProgressBarDuplicatorInformation(Device)
                 MainForm.LabelProgressBarHeader.Visible = True
                 MainForm.LabelProgressBarHeader.BringToFront()
-                MainForm.UltraProgressBar1.Visible = True
+                MainForm.UltraProgressScreen.Visible = True
                 MainForm.LabelProgressScreeenFooter.Text = mySysInfo.ProgressBarInfo.Footer
                 MainForm.LabelProgressScreeenFooter.Visible = True
                 MainForm.LabelTimeLeft.Visible = True

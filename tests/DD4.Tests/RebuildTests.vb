@@ -70,7 +70,7 @@ Public Class RebuildTests
         Assert.Equal("Rebuild Conformation", RequestedFunction)
         TestApp.Click(TestApp.Main.PicNext)
         Assert.True(TestApp.Pump(30, Function()
-                                         progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
+                                         progress = Math.Max(progress, TestApp.Main.UltraProgressScreen.Value)
                                          Return Shown(before, "Rebuild process completed succesfully.")
                                      End Function))
 
@@ -131,7 +131,7 @@ Public Class RebuildTests
                                          Assert.Equal("Duplicator_2", RequestedFunction)
                                          TestApp.Click(TestApp.Main.PicNext)
                                          Assert.True(TestApp.Pump(30, Function()
-                                                                          progress = Math.Max(progress, TestApp.Main.UltraProgressBar1.Value)
+                                                                          progress = Math.Max(progress, TestApp.Main.UltraProgressScreen.Value)
                                                                           Return Shown(before, "Rebuild process completed succesfully.")
                                                                       End Function))
                                      End Sub))
