@@ -442,7 +442,7 @@ Module HistoryGrid
         Dates = System.IO.File.GetLastWriteTime(RestorePoint)
         _RestorePoint.ImageTime = Dates.ToString("M") & Dates.ToString(", yyyy ") & Dates.ToShortTimeString
 
-        MainForm.MonthCalendar2.AddBoldedDate(_RestorePoint.ImageDate)
+        MainForm.MonthCalendarRestorePoints.AddBoldedDate(_RestorePoint.ImageDate)
         RestorePointsList.Add(_RestorePoint)
     End Sub
 

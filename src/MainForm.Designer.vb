@@ -349,7 +349,7 @@ Partial Class MainForm
         Me.SwitchToTreeView = New System.Windows.Forms.LinkLabel()
         Me.CBoxHistoryBackupDrive = New System.Windows.Forms.ComboBox()
         Me.CBoxHistroy2UserId = New System.Windows.Forms.ComboBox()
-        Me.MonthCalendar2 = New System.Windows.Forms.MonthCalendar()
+        Me.MonthCalendarRestorePoints = New System.Windows.Forms.MonthCalendar()
         Me.ListBoxImagesTime = New System.Windows.Forms.ListBox()
         Me.PanelConsolidateSnapshots = New System.Windows.Forms.Panel()
         Me.lblBackupDrive2 = New System.Windows.Forms.Label()
@@ -2799,7 +2799,7 @@ Partial Class MainForm
         Me.PanelHistory2.Controls.Add(Me.SwitchToTreeView)
         Me.PanelHistory2.Controls.Add(Me.CBoxHistoryBackupDrive)
         Me.PanelHistory2.Controls.Add(Me.CBoxHistroy2UserId)
-        Me.PanelHistory2.Controls.Add(Me.MonthCalendar2)
+        Me.PanelHistory2.Controls.Add(Me.MonthCalendarRestorePoints)
         Me.PanelHistory2.Controls.Add(Me.ListBoxImagesTime)
         Me.PanelHistory2.Location = New System.Drawing.Point(205, 5)
         Me.PanelHistory2.Name = "PanelHistory2"
@@ -2831,13 +2831,13 @@ Partial Class MainForm
         Me.CBoxHistroy2UserId.Size = New System.Drawing.Size(250, 21)
         Me.CBoxHistroy2UserId.TabIndex = 2
         '
-        'MonthCalendar2
+        'MonthCalendarRestorePoints
         '
-        Me.MonthCalendar2.Location = New System.Drawing.Point(10, 70)
-        Me.MonthCalendar2.MaxSelectionCount = 1
-        Me.MonthCalendar2.Name = "MonthCalendar2"
-        Me.MonthCalendar2.Size = New System.Drawing.Size(230, 160)
-        Me.MonthCalendar2.TabIndex = 3
+        Me.MonthCalendarRestorePoints.Location = New System.Drawing.Point(10, 70)
+        Me.MonthCalendarRestorePoints.MaxSelectionCount = 1
+        Me.MonthCalendarRestorePoints.Name = "MonthCalendarRestorePoints"
+        Me.MonthCalendarRestorePoints.Size = New System.Drawing.Size(230, 160)
+        Me.MonthCalendarRestorePoints.TabIndex = 3
         '
         'ListBoxImagesTime
         '

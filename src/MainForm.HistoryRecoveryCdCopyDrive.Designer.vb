@@ -10,7 +10,7 @@ Partial Class MainForm
     Friend WithEvents UltraProgressScreen As Infragistics.Win.UltraWinProgressBar.UltraProgressBar
     Friend WithEvents RTBoxRebuild As System.Windows.Forms.RichTextBox
     Friend WithEvents PanelHistory2 As System.Windows.Forms.Panel
-    Friend WithEvents MonthCalendar2 As System.Windows.Forms.MonthCalendar
+    Friend WithEvents MonthCalendarRestorePoints As System.Windows.Forms.MonthCalendar
     Friend WithEvents PictureBox8 As System.Windows.Forms.PictureBox
     Friend WithEvents ListBoxImagesTime As System.Windows.Forms.ListBox
     Friend WithEvents CBoxHistroy2UserId As System.Windows.Forms.ComboBox

@@ -565,14 +565,14 @@ Partial Public Class MainForm
         Dim targetItem As String = Me.ListBoxImagesTime.GetItemText(Me.ListBoxImagesTime.SelectedItem)
     End Sub
 
-    Private Sub MonthCalendar2_DateChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles MonthCalendar2.DateChanged
+    Private Sub MonthCalendarRestorePoints_DateChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles MonthCalendarRestorePoints.DateChanged
 
         ' DateChanged also fires while scrolling through months. The time list stays hidden until
         ' a date is actually selected.
         ListBoxImagesTime.Visible = False
     End Sub
 
-    Private Sub MonthCalendar2_DateSelected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles MonthCalendar2.DateSelected
+    Private Sub MonthCalendarRestorePoints_DateSelected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles MonthCalendarRestorePoints.DateSelected
         Dim RestorePoint As RestorePoint = Nothing
         Dim MyDate As Date = Nothing
 
