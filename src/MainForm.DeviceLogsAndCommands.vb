@@ -479,11 +479,11 @@ Partial Public Class MainForm
         IsAnyChannelsValesHasBeenChanged()
     End Sub
 
-    Private Sub TBChannelTimeOut1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericChannelTimeOut1.ValueChanged
+    Private Sub NumericChannelTimeOut1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericChannelTimeOut1.ValueChanged
         IsAnyChannelsValesHasBeenChanged()
     End Sub
 
-    Private Sub TBChannelTimeOut2_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericChannelTimeOut2.ValueChanged
+    Private Sub NumericChannelTimeOut2_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericChannelTimeOut2.ValueChanged
         IsAnyChannelsValesHasBeenChanged()
     End Sub
 
