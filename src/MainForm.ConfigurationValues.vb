@@ -346,7 +346,7 @@ Partial Public Class MainForm
         Dim i As Integer
         'Start Up control
 
-        i = GetDupliDiskConfigurationMemberOffset(2)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.Startup)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBSerialPortOptions.SelectedIndex
         i += 1
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = mySysInfo.Devices(Device).DupliInfo.Configuration.Startup.SerialPortBaud(1)
@@ -354,10 +354,10 @@ Partial Public Class MainForm
         i += 1
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBLazyDriveTypeOptions.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(11)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.Logging)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBImageLoggingOptions.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(25)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.ImageCopyType)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBImageTypeOptions.SelectedIndex
 
     End Sub
@@ -365,7 +365,7 @@ Partial Public Class MainForm
         Dim i As Integer
         Dim myCount As Integer
         'Update Buzzer control
-        i = GetDupliDiskConfigurationMemberOffset(12)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BuzzerControl)
         myCount = 0
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBBuzzerModeControl.SelectedIndex
 
@@ -382,15 +382,15 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = 0
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i + 1) = (CBBuzzerOffTime.SelectedIndex + 1) * 4
 
-        i = GetDupliDiskConfigurationMemberOffset(13)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BuzzerOfTime)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBBuzzerOff.SelectedIndex
 
         ' Member 15 is the failure beep and member 14 the single beep, which is the reverse of
         ' their order on screen.
-        i = GetDupliDiskConfigurationMemberOffset(15)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BuzzerOnIffailure)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBBeepAtStartupIfFail.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(14)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BuzzerOnIfSingle)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBBeepAtStartupIfSingle.SelectedIndex
 
     End Sub
@@ -398,16 +398,16 @@ Partial Public Class MainForm
         Dim i As Integer
 
         'Update Raid control
-        i = GetDupliDiskConfigurationMemberOffset(16)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DriveSizeToCopy)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = NumericUpDownPercentToCopy.Value
 
-        i = GetDupliDiskConfigurationMemberOffset(17)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.CopyTolerance)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBCopyTolerance.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(18)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.RejectedLevel)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = NumericUpDownRejectCount.Value
 
-        i = GetDupliDiskConfigurationMemberOffset(19)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.ReleaseTime)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = NumericUpDownRebuildRealeaseTime.Value
 
     End Sub
@@ -415,16 +415,16 @@ Partial Public Class MainForm
         Dim i As Integer
 
         'Update Host control
-        i = GetDupliDiskConfigurationMemberOffset(20)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.SmartOpertion)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBHostSmartOperation.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(21)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.SmartAttribute)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBHostSmartAttribute.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(22)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.UdmaSetting)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = CBHostUdmaSupport.SelectedIndex
 
-        i = GetDupliDiskConfigurationMemberOffset(23)
+        i = GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.HostMaxRetry)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(i) = NumericUpDownHostMaxRetry.Value
 
     End Sub

@@ -99,7 +99,7 @@ Partial Public Class MainForm
         ' The type byte sits one past the start of member 0 of array 0. &H14 marks a duplicator
         ' with three channels and the "Duplicate" label; any other value gives two channels and
         ' "Rebuild".
-        ArrayInfoOffset = EzImage.GetDupliDiskRaidArrayMemberOffset(0, 0)
+        ArrayInfoOffset = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.ArrayType, 0)
         RaidArrayType = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(ArrayInfoOffset + 1)
 
         Select Case RaidArrayType
@@ -140,7 +140,7 @@ Partial Public Class MainForm
 
         ' The fields below are read back to back from member 2, so their order and widths must
         ' match the device layout; inserting or resizing one shifts every field after it.
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(2)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.Startup)
         ' New Byte(2) gives three slots; only the first two are filled from the buffer.
         mySysInfo.Devices(Device).DupliInfo.Configuration.Startup.SerialPortBaud = New Byte(2) {}
 
@@ -220,7 +220,7 @@ Partial Public Class MainForm
         ' previous field; any exception here is caught and DuplicatorType keeps its previous
         ' value.
         Try
-            ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(26)
+            ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DuplicatorType)
             mySysInfo.Devices(Device).DupliInfo.Configuration.Startup.DuplicatorType = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset)
         Catch ex As Exception
         End Try
@@ -239,7 +239,7 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.Configuration.ProductCode = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(2) _
         + (mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(3) * 256)
 
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(4)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.General)
         mySysInfo.Devices(Device).DupliInfo.Configuration.GeneralInfo.ArrayType = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) _
             + (mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256)
         ByteOffset = ByteOffset + 2
@@ -304,7 +304,7 @@ Partial Public Class MainForm
             + (mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256)
 
         ' Update DupliType String
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(5)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DupliDiskType)
         ' Cleared first so a reload does not append to the previous text.
         mySysInfo.Devices(Device).DupliInfo.DupliType = String.Empty
         ' Reads at most 14 bytes and stops at the first zero; a name that fills all 14 has no
@@ -315,7 +315,7 @@ Partial Public Class MainForm
         Next
 
         ' Update Serial Number String
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(6)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.DupliDiskSerailNumber)
         ' Cleared first so a reload does not append to the previous serial number.
         mySysInfo.Devices(Device).DupliInfo.Serial_Number = String.Empty
         ' Reads at most 16 bytes and stops at the first zero byte, one character per byte.
@@ -325,7 +325,7 @@ Partial Public Class MainForm
         Next
 
         ' Update Base Bios Revision Number
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(7)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BaseBiosVerion)
         ' Example: stored bytes &H03 &H12 give &H1203, Hex gives "1203", shown as "1.2.03". The
         ' slicing needs four hex digits, so the word must lie from &H1000 to &HFFFF.
         Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
@@ -338,7 +338,7 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & Buffer.Substring(2, 2)
 
         ' Get Upgrade Bios Version 
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(9)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.UpgrateBiosVerion)
         Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
         mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = "None"
 
@@ -354,7 +354,7 @@ Partial Public Class MainForm
         End If
 
         ' Update FPGA Code Revision Number
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(8)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BaseFPGAVerion)
         ' Same little-endian word and four-digit slicing as the base revision, e.g. &H2105 shows
         ' as "2.1.05".
         Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
@@ -367,7 +367,7 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & Buffer.Substring(2, 2)
 
         ' Update Upgrade FPGA Code Version
-        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(10)
+        ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.UpgradeFPGAVerion)
         Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
         mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = "None"
         ' A zero word keeps "None"; otherwise it is sliced like the other revisions.
@@ -389,7 +389,7 @@ Partial Public Class MainForm
 
         ' Four two-byte words follow member 0 back to back; Interrupt is found by its own lookup
         ' at member 10 rather than by advancing the offset.
-        ByteOffset = EzImage.GetChannelConfigurationMemberOffset(0, Channel)
+        ByteOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo._AutoScan, Channel)
         mySysInfo.Devices(Device).DupliInfo.Configuration.ChanelsInfo(Channel).AutoScan = _
             mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + _
             (mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256)
@@ -409,7 +409,7 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + _
             (mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256)
 
-        ByteOffset = EzImage.GetChannelConfigurationMemberOffset(10, Channel)
+        ByteOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo.Interrupt, Channel)
 
         mySysInfo.Devices(Device).DupliInfo.Configuration.ChanelsInfo(Channel).Interrupt = _
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + _

@@ -17,7 +17,7 @@ Partial Public Class MainForm
         ' This only fills the in-memory configuration buffer for the device. Nothing is sent to
         ' the controller here. The second argument selects the channel block, and the second
         ' channel below repeats the same layout.
-        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(0, 0)
+        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo._AutoScan, 0)
         ' SelectedIndex is stored as a single byte, so the combo must have a selection. A value of
         ' -1 cannot be converted to Byte.
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset) = Me.CBChannelAutoScan1.SelectedIndex
@@ -42,11 +42,11 @@ Partial Public Class MainForm
 
         ' The interrupt setting is not next to the three thresholds, so its offset is looked up
         ' separately rather than advanced by 2.
-        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(10, 0)
+        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo.Interrupt, 0)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset) = Me.CBChannelInterrupt1.SelectedIndex
 
 
-        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(0, 1)
+        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo._AutoScan, 1)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset) = Me.CBChannelAutoScan2.SelectedIndex
 
         ChannelOffset = ChannelOffset + 2
@@ -62,7 +62,7 @@ Partial Public Class MainForm
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset) = Convert.ToByte(Int(Me.NumericChannelResponseTimeThreshold2.Value Mod 256))
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset + 1) = Convert.ToByte(Int(Me.NumericChannelResponseTimeThreshold2.Value / 256))
 
-        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(10, 1)
+        ChannelOffset = EzImage.GetChannelConfigurationMemberOffset(ChannelConfigurationMemberInfo.Interrupt, 1)
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ChannelOffset) = Me.CBChannelInterrupt2.SelectedIndex
 
     End Sub
