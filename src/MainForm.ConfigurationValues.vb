@@ -321,7 +321,7 @@ Partial Public Class MainForm
             SaveConfigurationSetting.Visible = False
             ' The whole configuration buffer is sent from element 0, so every field goes to the
             ' device, not just the fields of the tab that changed.
-            result = SendDD4Command(Temp1, device, 5, 0, mySysInfo.Devices(device).DupliInfo.ConfigurationBuffer(0))
+            result = SendDD4Command(Temp1, device, DD4_Commands.DD4_WriteBuffers, DD4_WriteBuffers_Sub.Write_ConfigurationBuffer, mySysInfo.Devices(device).DupliInfo.ConfigurationBuffer(0))
             If result <> 0 Then
                 ' The status number is shown as returned, so a failed send can be told apart by
                 ' its code.

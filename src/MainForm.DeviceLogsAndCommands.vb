@@ -328,13 +328,13 @@ Partial Public Class MainForm
         ' The reset command goes to ActiveDupliDisk, but the re-read and form reload use Device,
         ' so callers set ActiveDupliDisk to the same unit first. The success message is shown
         ' before the second command runs.
-        Status = SendDD4Command(Chr(0), ActiveDupliDisk, 10, Setting, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
+        Status = SendDD4Command(Chr(0), ActiveDupliDisk, DD4_Commands.DD4_SetFactoryValues, Setting, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
         If Status = 0 Then
             EzbMsgBox("Factory Default setting restored successfully.", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Configuration Setting")
             ' The second command is given the same buffer. When it succeeds but
             ' IsConfigurationBufferValid rejects the buffer, the routine exits and the valid flags
             ' and form stay as they were. When it fails, the reload goes ahead anyway.
-            Status = SendDD4Command(Chr(0), Device, &H4, 0, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
+            Status = SendDD4Command(Chr(0), Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.Configuration, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
             If Status = 0 Then
                 If IsConfigurationBufferValid(Device) = False Then
                     Exit Sub

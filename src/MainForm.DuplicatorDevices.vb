@@ -305,7 +305,7 @@ Partial Public Class MainForm
         Dim TransMode As Char = ControlChars.NullChar
 
         CommandState = SendDD4Command(TransMode, Device, _
-                                        4, 2, _
+                                        DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, _
                                         mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
         ' Once a rebuild is known to be running, the buffer is not inspected again here.
         If mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress Then
@@ -369,7 +369,7 @@ Partial Public Class MainForm
         End If
 
         CmdState = SendDD4Command(TransMode, Device, _
-                                     4, &H2, _
+                                     DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, _
                                        mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
 
         ' On a nonzero result nothing is updated and the timer stays enabled, so the next poll
@@ -466,7 +466,7 @@ Partial Public Class MainForm
                         End Select
 
                         PBProgress.Visible = mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress
-                        ' Kept off while the result box is open and command 8 is sent. It is
+                        ' Kept off while the result box is open and DD4_BuzzerControl is sent. It is
                         ' re-enabled afterwards.
                         mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = False
 
@@ -475,7 +475,7 @@ Partial Public Class MainForm
                                                                     "Rebuild")
 
                         CmdState = SendDD4Command(TransMode, Device, _
-                                                    8, 0, _
+                                                    DD4_Commands.DD4_BuzzerControl, 0, _
                                                     mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
                         mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
 
@@ -498,7 +498,7 @@ Partial Public Class MainForm
                     ' stored when the device was loaded.
                     PBRebuildDirection.Visible = True
                     CmdState = SendDD4Command(TransMode, Device, _
-                                                11, 15, _
+                                                DD4_Commands.DD4_RebuildChannel, 15, _
                                                 mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
                     If CmdState = 0 Then
                         UpdateRebuildTaskPointers(Device)

@@ -17,7 +17,7 @@ Partial Public Class MainForm
         Device = ActiveDupliDisk
         ' RebuildBuffer is filled by this command. The rebuild pointers and status are read only
         ' when it returns 0.
-        resp = SendDD4Command(vbNullChar, CByte(Device), 11, 15, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        resp = SendDD4Command(vbNullChar, Device, DD4_Commands.DD4_RebuildChannel, 15, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
 
         If resp = 0 Then
 
@@ -115,7 +115,7 @@ Partial Public Class MainForm
 
         LabelTimeLeft.Visible = False
 
-        resp = SendDD4Command(vbNullChar, CByte(Device), 21, 0, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        resp = SendDD4Command(vbNullChar, Device, DD4_Commands.DD4_Duplicate, 0, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
 
         ' After the error message the home panel is shown and nothing below runs.
         If resp <> 0 Then
@@ -347,7 +347,7 @@ Partial Public Class MainForm
 
         LogDeviceLogs(Device, "Retriving logs from Device - " & Device, True)
 
-        Result = SendDD4Command(vbNullChar, Device, 4, 4, Buffer(0))
+        Result = SendDD4Command(vbNullChar, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.CopyCompareLogBuffer, Buffer(0))
 
         If Result <> 0 Then
             LogDeviceLogs(Device, GetDD4ErrorType(Result), False)
@@ -458,7 +458,7 @@ Partial Public Class MainForm
 
         LogSW.WriteLine("Logging data at " & Now)
 
-        Result = SendDD4Command(vbNullChar, Device, 4, 7, Buffer(0))
+        Result = SendDD4Command(vbNullChar, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ChannelsErrorsLogBuffers, Buffer(0))
 
         If Result <> 0 Then
             LogSW.WriteLine("Error Reading log Buffer - " & Result)

@@ -73,7 +73,7 @@ Partial Public Class MainForm
 
         Channel = vbNullChar
         Device = ActiveDupliDisk
-        Result = SendDD4Command(Channel, Device, 11, RebuildSubCommand.REBUILD_CONFORMATON, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        Result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CONFORMATON, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
         If (Result = 0) Then
             ' This must run before the Select below, because Status, Pecent and the partition
             ' counters are refreshed from the RebuildBuffer that the confirmation command just
@@ -199,7 +199,7 @@ Partial Public Class MainForm
         ' The label stays hidden with placeholder text until a time estimate is available.
         Me.LabelTimeLeft.Text = "Calculating..."
         Me.LabelTimeLeft.Visible = False
-        Result = SendDD4Command(Channel, Device, 11, RebuildSubCommand.REBUILD_EXECUTION, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        Result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_EXECUTION, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
 
         'Send a command to Dd4 to start the mirror drive
         If (Result <> 0) Then
@@ -283,7 +283,7 @@ Partial Public Class MainForm
         ' The device timer is paused while the cancel command and the refresh run, and re-enabled
         ' at the end.
         mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = False
-        result = SendDD4Command(Channel, Device, 11, RebuildSubCommand.REBUILD_CANCEL, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CANCEL, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
         If (result = 0) Then
             LogDeviceLogs(Device, "Rebuild canceled by user", True)
             mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = False
@@ -464,14 +464,14 @@ Partial Public Class MainForm
         Channel = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
-        ' "Primary" sends subcommand 0 and "Mirrored" sends subcommand 1 of command 20 to the
+        ' "Primary" sends subcommand 0 and "Mirrored" sends subcommand 1 of DD4_ScanChannel to the
         ' device named in the Tag "<device> <channel>".
         Dim Splits() As String = Item.Tag.ToString().Split(" "c)
         Select Case Splits(1)
             Case "Primary"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), 20, 0, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 0, Buffer(0))
             Case "Mirrored"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), 20, 1, Buffer(0))
+                Result = SendDD4Command(Channel, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 1, Buffer(0))
         End Select
         If (Result <> 0) Then
         End If
