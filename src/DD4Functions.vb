@@ -213,16 +213,16 @@ Module DD4Functions
 
     Public Sub UpdateFirmwareUpgradeProgress(ByVal progress As Integer, ByVal Phase As Byte)
         Select Case Phase
-            Case 0 'Erase Flash
+            Case FirmWareUpgradePhase.Erasing 'Erase Flash
                 mySysInfo.ProgressBarInfo.Footer = "Erasing Flash Memory ......"
                 mySysInfo.ProgressBarInfo.Percent = progress
-            Case 4 'Start time
+            Case FirmWareUpgradePhase.CountingRecords 'Start time
                 mySysInfo.ProgressBarInfo.Footer = "Total Records To Program ......" & progress
                 mySysInfo.ProgressBarInfo.Percent = progress Mod 100
-            Case 1
+            Case FirmWareUpgradePhase.Programing
                 mySysInfo.ProgressBarInfo.Footer = "Upgrading Firmware ......"
                 mySysInfo.ProgressBarInfo.Percent = progress
-            Case 2
+            Case FirmWareUpgradePhase.CompletedSuccessfully
                 mySysInfo.ProgressBarInfo.Percent = 100
         End Select
     End Sub
