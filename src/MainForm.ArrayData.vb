@@ -102,21 +102,21 @@ Partial Public Class MainForm
 
         mySysInfo.Devices(Device).DupliInfo.RaidArray.SubArrayType = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), String)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.NumberOfChannels = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.NumberOfChannels = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
 
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
 
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.PrimaryChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.PrimaryChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.MirroredChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.MirroredChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.SpareChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.SpareChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.BackupChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.BackupChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.Status = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.Status = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
 
         'Updated when RaidArray.Status = DupliDiskTechnologies.CriticalDegraded
@@ -128,7 +128,7 @@ Partial Public Class MainForm
         'DupliDiskTechnologies.ARSBMultipleDriveFailures = 5
         'DupliDiskTechnologies.ARSBSourceDriveFailed = 6
 
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.NotUsedSubStatus = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.NotUsedSubStatus = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
 
         i = i + 1
 
@@ -149,14 +149,14 @@ Partial Public Class MainForm
         'the percent of the drive that had been rebuilt at the time of receiving the status (right justified).
         ' the percentage ranges from 1 to 99; a status of 100% indicates that the rebuild has completed
 
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitStatus = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitStatus = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
 
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitSubStatus = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitSubStatus = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitSourceChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitSourceChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         i = i + 1
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitTargetChannel = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.RebuildUnitTargetChannel = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
         'The total ammong of disk space available to the host on the array
         ' this as convert to Gigabyte as shown bellow
 
@@ -237,7 +237,7 @@ Partial Public Class MainForm
             i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.LedStatus, CType(ch - 1, Byte))
 
 
-            mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Led = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+            mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(ch - 1).Led = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
             'The led status is controled by the firmware. Only to read the status and disply it.
 
             i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.DiskCapacity, CType(ch - 1, Byte))
@@ -293,7 +293,7 @@ Partial Public Class MainForm
 
         i = EzImage.GetDupliDiskRaidArrayMemberOffset(ArrayBufferMemberInfo.StatusLEDState, 0)
 
-        mySysInfo.Devices(Device).DupliInfo.RaidArray.StatusLed = CType(mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i), Byte)
+        mySysInfo.Devices(Device).DupliInfo.RaidArray.StatusLed = mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(i)
 
         ' NoneActiveChannel is the inverse flag: 1 only when ActiveChannel is 0, otherwise 0.
         If mySysInfo.Devices(Device).DupliInfo.RaidArray.ActiveChannel = 0 Then

@@ -312,7 +312,7 @@ Partial Public Class MainForm
             Return
         End If
         ' Channels are counted from 1 here, but the arrays are 0-based, hence Channel - 1.
-        For Channel As Integer = 1 To CInt(Globals.mySysInfo.Devices(Device).DupliInfo.MaxChennels)
+        For Channel As Integer = 1 To Globals.mySysInfo.Devices(Device).DupliInfo.MaxChennels
             ToolTip = SetDriveTipInfo(Device, CByte(Channel - 1))
             SetToolTip(Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(Channel - 1), ToolTip)
             Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Channels(Channel - 1).Text = GetChannelState(Device, CByte(Channel - 1))

@@ -487,7 +487,7 @@ Partial Public Class MainForm
 
         For i As Integer = 1 To 7
 
-            Result = CByte(Targets) And CByte(J)
+            Result = Targets And J
 
             If Result Then GetTargetChannels = GetTargetChannels & "Channel - " & i
 
