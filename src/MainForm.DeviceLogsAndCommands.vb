@@ -160,26 +160,22 @@ Partial Public Class MainForm
     End Sub
     Public Sub mnuFactoryDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim MySender As ToolStripMenuItem
-        Dim Index As Byte
         sender.GetType()
         MySender = CType(sender, ToolStripMenuItem)
 
         ' ActiveDupliDisk has to be set before RestoreFactorySetting, because the reset command is
         ' sent to ActiveDupliDisk.
         ActiveDupliDisk = CType(MySender.Tag, Integer)
-        Index = ActiveDupliDisk
-        RestoreFactorySetting(Index, 1)
+        RestoreFactorySetting(ActiveDupliDisk, DD4_SetFactoryValues_Sub.AllSetting)
 
     End Sub
     Public Sub mnuFactoryDefault_Click_Tools(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim MySender As MenuItem
-        Dim Index As Byte
         sender.GetType()
         MySender = CType(sender, MenuItem)
 
         ActiveDupliDisk = CType(MySender.Tag, Integer)
-        Index = ActiveDupliDisk
-        RestoreFactorySetting(Index, 1)
+        RestoreFactorySetting(ActiveDupliDisk, DD4_SetFactoryValues_Sub.AllSetting)
 
     End Sub
     Public Sub mnuViewDeviceLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -365,18 +361,14 @@ Partial Public Class MainForm
     ''' value that matches no member comes back as its number in text.
     ''' </summary>
     Public Function GetTransferProtocol(ByVal Value As Byte) As String
-        Dim TransferProtocol As DD4ProtocolTransfer
-        TransferProtocol = CType(Value, DD4ProtocolTransfer)
-        Return TransferProtocol.ToString.Replace("_", " ")
+        Return CType(Value, DD4ProtocolTransfer).ToString.Replace("_", " ")
     End Function
 #End Region
 
 #Region "Email utility"
 
     Public Sub IsThereIsANeedForEmail(ByVal Device As Byte)
-        Dim EM As Boolean
-        EM = EmailConfigurationState()
-        If EM = False Then Return
+        If EmailConfigurationState() = False Then Return
     End Sub
 
 #End Region

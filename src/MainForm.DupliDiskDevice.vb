@@ -232,10 +232,8 @@ Partial Public Class MainForm
     End Sub
 
     Public Function SetDriveTipInfo(ByVal Device As Byte, ByVal Drive As Byte) As String
-        Dim Tip As String
         ' Channel numbers are shown 1-based: Drive 0 shows "Channel - (1)".
-        Tip = "Channel - (" & CStr(Drive + 1) & ") " & Me.GetChannelStatus(Device, Drive) & vbCrLf & Globals.mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(Drive).Model_Number & GetDiskCapacity(Device, Drive)
-        Return Tip
+        Return "Channel - (" & CStr(Drive + 1) & ") " & Me.GetChannelStatus(Device, Drive) & vbCrLf & Globals.mySysInfo.Devices(Device).DupliInfo.RaidArray.Channels(Drive).Model_Number & GetDiskCapacity(Device, Drive)
 
     End Function
 
@@ -430,10 +428,8 @@ Partial Public Class MainForm
     End Function
 
     Public Function GetChannelStatus(ByVal Device As Byte, ByVal Channel As Byte) As String
-        Dim ReadWrite As String
-        ReadWrite = GetChannelState(Device, Channel)
         ' Determain if it is a Primary or a Mirrored
-        Select Case ReadWrite
+        Select Case GetChannelState(Device, Channel)
             Case "(R/W)"
                 Return "(Primary) - Active for Read/Write"
             Case "(W/O)"

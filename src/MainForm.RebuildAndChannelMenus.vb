@@ -492,11 +492,10 @@ Partial Public Class MainForm
         Channel = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
-        Dim str As String = Item.Tag.ToString()
 
         ' Tag must have the form "<device> <channel>". Splits(0) is converted to Byte, and an
         ' unrecognised channel name leaves ChannelType at 0, which selects the primary channel.
-        Splits = str.Split(New [Char]() {" "c})
+        Splits = Item.Tag.ToString().Split(New [Char]() {" "c})
         Device = Splits(0)
         Dim ChannelString As String = Splits(1)
         If (ChannelString = "Primary") Then
@@ -639,12 +638,8 @@ Partial Public Class MainForm
     End Function
     Public Function GetHostConnection(ByVal Connection As HostConnection) As String
 
-        Dim Conn As String
-
         ' An enum value with no named member comes out as its number.
-        Conn = Connection.ToString()
-
-        Return Conn
+        Return Connection.ToString()
 
     End Function
 
