@@ -241,9 +241,9 @@ Partial Public Class MainForm
         Dim result As Integer
         Dim device As Byte
         Dim Port As Short = 0, Channel As Short = 0
-        Dim Temp1 As Char
+        Dim Volume As Char
         Dim Category As String
-        Temp1 = Nothing
+        Volume = Nothing
         device = ActiveDupliDisk
 
         Try
@@ -321,7 +321,7 @@ Partial Public Class MainForm
             SaveConfigurationSetting.Visible = False
             ' The whole configuration buffer is sent from element 0, so every field goes to the
             ' device, not just the fields of the tab that changed.
-            result = SendDD4Command(Temp1, device, DD4_Commands.DD4_WriteBuffers, DD4_WriteBuffers_Sub.Write_ConfigurationBuffer, mySysInfo.Devices(device).DupliInfo.ConfigurationBuffer(0))
+            result = SendDD4Command(Volume, device, DD4_Commands.DD4_WriteBuffers, DD4_WriteBuffers_Sub.Write_ConfigurationBuffer, mySysInfo.Devices(device).DupliInfo.ConfigurationBuffer(0))
             If result <> 0 Then
                 ' The status number is shown as returned, so a failed send can be told apart by
                 ' its code.

@@ -423,7 +423,7 @@ Partial Public Class MainForm
         ' = Declare variables, objects, and settings
         ' ================================================
         ' = Variables
-        Dim DeviceNumberOfChannels As Byte = 0
+        Dim SubArrayType As Byte = 0
         Dim Device As Integer
 
         ' ================================================
@@ -439,8 +439,8 @@ Partial Public Class MainForm
         For Device = 1 To mySysInfo.TotalDevices
             If (mySysInfo.Devices(Device - 1).DD4Device = "YES") Then
                 ' Load Device image
-                DeviceNumberOfChannels = mySysInfo.Devices(Device - 1).DupliInfo.RaidArray.SubArrayType
-                Select Case DeviceNumberOfChannels
+                SubArrayType = mySysInfo.Devices(Device - 1).DupliInfo.RaidArray.SubArrayType
+                Select Case SubArrayType
                     Case &H14
                         ' Duplicator unit
                         mySysInfo.Devices(Device - 1).DupliInfo.MaxChennels = 3

@@ -49,12 +49,12 @@ Partial Public Class MainForm
             Globals.mySysInfo.Devices(Device).DupliInfo.DupliDisk.Dupli = myPictureBox
             MainPanel.Controls.Add(myPictureBox)
             ' Load Device Information Into Tools -> Device (DupliDisk)
-            Dim MainMenu As MenuItem
+            Dim DeviceMenu As MenuItem
             Dim MenuItemLogs As MenuItem
             ' A failure while building the menu only shows a message. The panel is still built.
             Try
-                MainMenu = MenuItemTools.MenuItems.Add(String.Format("DupliDisk ({0})", Device))
-                MenuItemLogs = MainMenu.MenuItems.Add("Logs")
+                DeviceMenu = MenuItemTools.MenuItems.Add(String.Format("DupliDisk ({0})", Device))
+                MenuItemLogs = DeviceMenu.MenuItems.Add("Logs")
                 ' The Tag carries the device number, so one shared handler serves every device's
                 ' menu.
                 MenuItemLogs.MenuItems.Add("View", AddressOf mnuViewDeviceLogs_Click_Tools).Tag = Device
@@ -62,12 +62,12 @@ Partial Public Class MainForm
                 MenuItemLogs.MenuItems.Add("Clear", AddressOf mnuClearDeviceLogs_Click_Tools).Tag = Device
                 MenuItemLogs.MenuItems.Add("-")
                 MenuItemLogs.MenuItems.Add("Retrive", AddressOf mnuRetriveDeviceLogs_Click_Tools).Tag = Device
-                MainMenu.MenuItems.Add("-")
-                MainMenu.MenuItems.Add("Rebuild Drive", AddressOf mnuRebuild_Click_Tools).Tag = Device
-                MainMenu.MenuItems.Add("-")
-                MainMenu.MenuItems.Add("Upgrade Firmware", AddressOf mmuDupliFirmwareUpgrade_Click_Tools).Tag = Device
-                MainMenu.MenuItems.Add("-")
-                MainMenu.MenuItems.Add("Restore Factory Settings", AddressOf mnuFactoryDefault_Click_Tools).Tag = Device
+                DeviceMenu.MenuItems.Add("-")
+                DeviceMenu.MenuItems.Add("Rebuild Drive", AddressOf mnuRebuild_Click_Tools).Tag = Device
+                DeviceMenu.MenuItems.Add("-")
+                DeviceMenu.MenuItems.Add("Upgrade Firmware", AddressOf mmuDupliFirmwareUpgrade_Click_Tools).Tag = Device
+                DeviceMenu.MenuItems.Add("-")
+                DeviceMenu.MenuItems.Add("Restore Factory Settings", AddressOf mnuFactoryDefault_Click_Tools).Tag = Device
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
