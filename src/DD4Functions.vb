@@ -345,27 +345,27 @@ Module DD4Functions
 
 
     Private Function GetFileFromLocalVolume() As String
-        Dim FileName = New OpenFileDialog, retValue As DialogResult
+        Dim UpgradeFileDialog = New OpenFileDialog, retValue As DialogResult
         Dim szOriginalName As String
 
         szOriginalName = mySysInfo.Devices(ActiveDupliDisk).DupliInfo.DownLoadFile
 
-        FileName.CheckFileExists = True
-        FileName.InitialDirectory = Application.StartupPath
-        FileName.RestoreDirectory = True
-        FileName.Title = "Select a flash upgrade file:"
-        FileName.Filter = "DD4 Upgrade Files (" & szOriginalName & "*_U.hex)|" & szOriginalName & "*_U.hex|All Upgrade Files (*.hex)|*.hex"
+        UpgradeFileDialog.CheckFileExists = True
+        UpgradeFileDialog.InitialDirectory = Application.StartupPath
+        UpgradeFileDialog.RestoreDirectory = True
+        UpgradeFileDialog.Title = "Select a flash upgrade file:"
+        UpgradeFileDialog.Filter = "DD4 Upgrade Files (" & szOriginalName & "*_U.hex)|" & szOriginalName & "*_U.hex|All Upgrade Files (*.hex)|*.hex"
 
-        If FileName.ShowDialog() = DialogResult.Cancel Then
-            FileName.FileName = "Cancel"
+        If UpgradeFileDialog.ShowDialog() = DialogResult.Cancel Then
+            UpgradeFileDialog.FileName = "Cancel"
         End If
 
-        If FileName.FileName = "" Then
+        If UpgradeFileDialog.FileName = "" Then
             retValue = EzbMsgBox("InValid File", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Firmware Upgrade")
             Return ""
         End If
 
-        Return FileName.FileName
+        Return UpgradeFileDialog.FileName
 
     End Function
 
@@ -569,13 +569,13 @@ Module DD4Functions
 
     Public Sub LoadPanelHardwareInfo_DD4()
 
-        Dim DeviceID As Byte, FirmwareDownLoadFile As String
+        Dim DeviceID As Byte, DriveLetterText As String
         Dim PropertyBuffer(1024) As Byte, DriveLetter As Char
 
         DeviceID = 0
         PropertyBuffer(0) = 0
-        FirmwareDownLoadFile = App.GetDriveInfo("TargetDrive", "Drive Letter").Substring(0, 1)
-        DriveLetter = Convert.ToChar(FirmwareDownLoadFile)
+        DriveLetterText = App.GetDriveInfo("TargetDrive", "Drive Letter").Substring(0, 1)
+        DriveLetter = Convert.ToChar(DriveLetterText)
 
         ' Disable All Panels
         DisabllAllPanels()
