@@ -69,11 +69,11 @@ Partial Public Class MainForm
     Public Sub RebuildMirrorDrive()
         Dim Device As Byte
         Dim Result As Integer
-        Dim Channel As Char
+        Dim Volume As Char
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Device = ActiveDupliDisk
-        Result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CONFORMATON, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        Result = SendDD4Command(Volume, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CONFORMATON, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
         If (Result = 0) Then
             ' This must run before the Select below, because Status, Pecent and the partition
             ' counters are refreshed from the RebuildBuffer that the confirmation command just
@@ -167,10 +167,10 @@ Partial Public Class MainForm
         Return True
     End Function
     Public Sub StartRebuildRequest(ByVal Device As Byte)
-        Dim Channel As Char
+        Dim Volume As Char
         Dim Result As Integer
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         mySysInfo.ProgressBarInfo.User = "Rebuilding"
         mySysInfo.ProgressBarInfo.Header = "Rebuilding Mirror drive progress...." & GetTypeOfCopy(Device)
         If (GetTypeOfCopy(Device) = "(Full)") Then
@@ -199,7 +199,7 @@ Partial Public Class MainForm
         ' The label stays hidden with placeholder text until a time estimate is available.
         Me.LabelTimeLeft.Text = "Calculating..."
         Me.LabelTimeLeft.Visible = False
-        Result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_EXECUTION, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        Result = SendDD4Command(Volume, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_EXECUTION, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
 
         'Send a command to Dd4 to start the mirror drive
         If (Result <> 0) Then
@@ -274,16 +274,16 @@ Partial Public Class MainForm
     End Sub
 
     Public Function CancelRebuild() As Integer
-        Dim Channel As Char
+        Dim Volume As Char
         Dim result As Integer
         Dim Device As Byte
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Device = ActiveDupliDisk
         ' The device timer is paused while the cancel command and the refresh run, and re-enabled
         ' at the end.
         mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = False
-        result = SendDD4Command(Channel, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CANCEL, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+        result = SendDD4Command(Volume, Device, DD4_Commands.DD4_RebuildChannel, RebuildSubCommand.REBUILD_CANCEL, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
         If (result = 0) Then
             LogDeviceLogs(Device, "Rebuild canceled by user", True)
             mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = False
@@ -459,9 +459,9 @@ Partial Public Class MainForm
         Dim Item As System.Windows.Forms.ToolStripMenuItem
         Dim Buffer(512) As Byte
         Dim Result As Integer
-        Dim Channel As Char
+        Dim Volume As Char
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
         ' "Primary" sends subcommand 0 and "Mirrored" sends subcommand 1 of DD4_ScanChannel to the
@@ -469,9 +469,9 @@ Partial Public Class MainForm
         Dim Splits() As String = Item.Tag.ToString().Split(" "c)
         Select Case Splits(1)
             Case "Primary"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 0, Buffer(0))
+                Result = SendDD4Command(Volume, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 0, Buffer(0))
             Case "Mirrored"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 1, Buffer(0))
+                Result = SendDD4Command(Volume, CByte(Splits(0)), DD4_Commands.DD4_ScanChannel, 1, Buffer(0))
         End Select
         If (Result <> 0) Then
         End If
@@ -483,13 +483,13 @@ Partial Public Class MainForm
 
         Dim Log(4096) As Byte
         Dim Index As Integer
-        Dim Channel As Char
+        Dim Volume As Char
         Dim Device As Byte
         Dim ChannelType As Byte
         Dim Errorcode As Integer
         Dim Splits() As String
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
 
@@ -514,18 +514,18 @@ Partial Public Class MainForm
         Dim Item As System.Windows.Forms.ToolStripMenuItem
         Dim Buffer(512) As Byte
         Dim Result As Integer
-        Dim Channel As Char
+        Dim Volume As Char
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
         ' The Tag reads "<device> <channel>", as for the view item.
         Dim Splits() As String = Item.Tag.ToString().Split(" "c)
         Select Case Splits(1)
             Case "Primary"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 0, Buffer(0))
+                Result = SendDD4Command(Volume, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 0, Buffer(0))
             Case "Mirrored"
-                Result = SendDD4Command(Channel, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 1, Buffer(0))
+                Result = SendDD4Command(Volume, CByte(Splits(0)), CommandSet.CLEAR_LOGS, 1, Buffer(0))
         End Select
         If (Result <> 0) Then
         End If
@@ -541,9 +541,9 @@ Partial Public Class MainForm
     Public Sub mmuRebuildChannel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim Item As System.Windows.Forms.ToolStripMenuItem
 
-        Dim Channel As Char
+        Dim Volume As Char
 
-        Channel = vbNullChar
+        Volume = vbNullChar
         Dim name As String = sender.GetType().Name
         Item = CType(sender, System.Windows.Forms.ToolStripMenuItem)
         Select Case Item.Tag
