@@ -230,8 +230,8 @@ Partial Public Class MainForm
     Public Sub UpdateGeneralInfo(ByVal Device As Byte)
 
         Dim ByteOffset As Integer
-        Dim Buffer As String
-        Dim Bit As Integer
+        Dim RevisionHex As String
+        Dim RevisionWord As Integer
         Dim Counter As Integer
 
         ' The product code is read at fixed bytes 2 and 3, right after the leading signature, not
@@ -328,56 +328,56 @@ Partial Public Class MainForm
         ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BaseBiosVerion)
         ' Example: stored bytes &H03 &H12 give &H1203, Hex gives "1203", shown as "1.2.03". The
         ' slicing needs four hex digits, so the word must lie from &H1000 to &HFFFF.
-        Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
-        Buffer = Hex(Bit)
-        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = Buffer.Substring(0, 1)
+        RevisionWord = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
+        RevisionHex = Hex(RevisionWord)
+        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = RevisionHex.Substring(0, 1)
 
         mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & "."
-        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & Buffer.Substring(1, 1)
+        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & RevisionHex.Substring(1, 1)
         mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & "."
-        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & Buffer.Substring(2, 2)
+        mySysInfo.Devices(Device).DupliInfo.BaseBiosRev = mySysInfo.Devices(Device).DupliInfo.BaseBiosRev & RevisionHex.Substring(2, 2)
 
         ' Get Upgrade Bios Version 
         ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.UpgrateBiosVerion)
-        Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
+        RevisionWord = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
         mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = "None"
 
         ' A zero word means no upgrade and keeps "None"; a nonzero word must meet the same
         ' four-digit rule as the base revision.
-        If Bit <> 0 Then
-            Buffer = Hex(Bit)
-            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = Buffer.Substring(0, 1)
+        If RevisionWord <> 0 Then
+            RevisionHex = Hex(RevisionWord)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = RevisionHex.Substring(0, 1)
             mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & "."
-            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & Buffer.Substring(1, 1)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & RevisionHex.Substring(1, 1)
             mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & "."
-            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & Buffer.Substring(2, 2)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev = mySysInfo.Devices(Device).DupliInfo.UpgradeBiosRev & RevisionHex.Substring(2, 2)
         End If
 
         ' Update FPGA Code Revision Number
         ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.BaseFPGAVerion)
         ' Same little-endian word and four-digit slicing as the base revision, e.g. &H2105 shows
         ' as "2.1.05".
-        Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
-        Buffer = Hex(Bit)
+        RevisionWord = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
+        RevisionHex = Hex(RevisionWord)
 
-        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = Buffer.Substring(0, 1)
+        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = RevisionHex.Substring(0, 1)
         mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & "."
-        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & Buffer.Substring(1, 1)
+        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & RevisionHex.Substring(1, 1)
         mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & "."
-        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & Buffer.Substring(2, 2)
+        mySysInfo.Devices(Device).DupliInfo.FPGACodeRev = mySysInfo.Devices(Device).DupliInfo.FPGACodeRev & RevisionHex.Substring(2, 2)
 
         ' Update Upgrade FPGA Code Version
         ByteOffset = EzImage.GetDupliDiskConfigurationMemberOffset(ConfigurationMemberInfo.UpgradeFPGAVerion)
-        Bit = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
+        RevisionWord = mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset) + mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(ByteOffset + 1) * 256
         mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = "None"
         ' A zero word keeps "None"; otherwise it is sliced like the other revisions.
-        If Bit <> 0 Then
-            Buffer = Hex(Bit)
-            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = Buffer.Substring(0, 1)
+        If RevisionWord <> 0 Then
+            RevisionHex = Hex(RevisionWord)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = RevisionHex.Substring(0, 1)
             mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & "."
-            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & Buffer.Substring(1, 1)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & RevisionHex.Substring(1, 1)
             mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & "."
-            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & Buffer.Substring(2, 2)
+            mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev = mySysInfo.Devices(Device).DupliInfo.UpgradeFPGARev & RevisionHex.Substring(2, 2)
         End If
 
 
