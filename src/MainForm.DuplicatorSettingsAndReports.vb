@@ -107,7 +107,7 @@ Partial Public Class MainForm
 
         ' Ticks are 100 ns units, so dividing by 10,000,000 gives seconds since 1 January 0001.
         ' For example, 5,000,000,000 ticks is 500 seconds.
-        mySysInfo.Devices(Device).DupliInfo.Rebuild.StartTime = Now.Ticks / 10000000
+        mySysInfo.Devices(Device).DupliInfo.Rebuild.StartTime = Now.Ticks / TimeSpan.TicksPerSecond
 
         RegisterRebuildStartTime(Device, mySysInfo.Devices(Device).DupliInfo.Rebuild.StartTime)
 
