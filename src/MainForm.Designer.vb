@@ -406,7 +406,7 @@ Partial Class MainForm
         Me.MainMenu = New System.Windows.Forms.MainMenu(Me.components)
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.DraggingTimer = New System.Windows.Forms.Timer(Me.components)
-        Me.MSComm1 = New System.IO.Ports.SerialPort(Me.components)
+        Me.UnitSerialPort = New System.IO.Ports.SerialPort(Me.components)
         Me.ToolTipManager = New Infragistics.Win.UltraWinToolTip.UltraToolTipManager(Me.components)
         Me.ContextMenuStripPercent = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ContextMenuChannelProperties = New System.Windows.Forms.ContextMenuStrip(Me.components)

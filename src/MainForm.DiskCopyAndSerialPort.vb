@@ -157,33 +157,33 @@ Partial Public Class MainForm
         ' Only the exact registry text "9600" selects 9600 baud. Any other value uses the
         ' SerialPort default.
         If GetDeviceRegistryValue("Prefernces", "Serial Port Baud Rate") = "9600" Then
-            MSComm1.BaudRate = 9600
+            UnitSerialPort.BaudRate = 9600
         Else
-            MSComm1.BaudRate = SerialPort.BaudRate
+            UnitSerialPort.BaudRate = SerialPort.BaudRate
         End If
 
-        MSComm1.StopBits = CType(SerialPort.StopBits, IO.Ports.StopBits)
-        MSComm1.Parity = IO.Ports.Parity.None
-        MSComm1.DataBits = SerialPort.DataBits
-        MSComm1.WriteTimeout = SerialPort.WriteTimeout
-        MSComm1.ReadTimeout = SerialPort.ReadTimeout
-        MSComm1.WriteBufferSize = SerialPort.CommandSize
-        MSComm1.ReadBufferSize = 2048
-        MSComm1.Handshake = IO.Ports.Handshake.None
+        UnitSerialPort.StopBits = CType(SerialPort.StopBits, IO.Ports.StopBits)
+        UnitSerialPort.Parity = IO.Ports.Parity.None
+        UnitSerialPort.DataBits = SerialPort.DataBits
+        UnitSerialPort.WriteTimeout = SerialPort.WriteTimeout
+        UnitSerialPort.ReadTimeout = SerialPort.ReadTimeout
+        UnitSerialPort.WriteBufferSize = SerialPort.CommandSize
+        UnitSerialPort.ReadBufferSize = 2048
+        UnitSerialPort.Handshake = IO.Ports.Handshake.None
 
         Try
             For portIndex As Integer = 1 To 4
 
-                MSComm1.PortName = ("COM" & CStr(portIndex))
-                If MSComm1.IsOpen = False Then
+                UnitSerialPort.PortName = ("COM" & CStr(portIndex))
+                If UnitSerialPort.IsOpen = False Then
                     Try
-                        MSComm1.Open()
+                        UnitSerialPort.Open()
                     Catch ex As Exception
                         GoTo LoopCleanUp
                     End Try
 
                     If IsDupliDiskConnected() Then
-                        SerialPort.Port = MSComm1.PortName
+                        SerialPort.Port = UnitSerialPort.PortName
                         ' The duplicator is recorded on the last entry in Devices, so at least one
                         ' device must already be registered.
                         mySysInfo.Devices(mySysInfo.TotalDevices - 1).DD4Device = "YES"
@@ -195,7 +195,7 @@ Partial Public Class MainForm
                         Exit Sub
 
                     Else
-                        MSComm1.Close()
+                        UnitSerialPort.Close()
                     End If
 
                 End If
@@ -227,7 +227,7 @@ LoopCleanUp:
 
         Try
 
-            WriteToLog("Scanning Port - " & MSComm1.PortName)
+            WriteToLog("Scanning Port - " & UnitSerialPort.PortName)
 
             SerialPort.CommandTimeOut = 20
             TestCount = GenerateDD4CommandBlock(HOST_COMMAND.UtilityGetStatus, 0, CommandBlock(0))
@@ -235,35 +235,35 @@ LoopCleanUp:
             ' mean 768 bytes.
             RiqDataSize = CommandBlock(9) + CommandBlock(10) * 256
 
-            MSComm1.Write(CommandBlock, 0, (16 + 256))
+            UnitSerialPort.Write(CommandBlock, 0, (16 + 256))
             'Wait for response from DupliDisk
-            While (MSComm1.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut)
+            While (UnitSerialPort.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut)
                 Thread.Sleep(100)
                 RetryCount = RetryCount + 1
             End While
 
-            ReDim StatusBuffer(MSComm1.BytesToRead)
-            MSComm1.Read(StatusBuffer, 0, MSComm1.BytesToRead)
-            MSComm1.DiscardInBuffer()
+            ReDim StatusBuffer(UnitSerialPort.BytesToRead)
+            UnitSerialPort.Read(StatusBuffer, 0, UnitSerialPort.BytesToRead)
+            UnitSerialPort.DiscardInBuffer()
 
             RetryCount = 0
 
             TestCount = GenerateDD4CommandBlock(HOST_COMMAND.UtilityGetConfiguration, 0, CommandBlock(0))
             RiqDataSize = CommandBlock(9) + CommandBlock(10) * 256
 
-            MSComm1.Write(CommandBlock, 0, (16 + 256))
+            UnitSerialPort.Write(CommandBlock, 0, (16 + 256))
             'Wait for response from DupliDisk
-            While (MSComm1.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut)
+            While (UnitSerialPort.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut)
                 Thread.Sleep(100)
                 RetryCount = RetryCount + 1
             End While
-            If (MSComm1.BytesToRead < RiqDataSize) Then
+            If (UnitSerialPort.BytesToRead < RiqDataSize) Then
 
-                WriteToLog("Serail Port ->Requested Data Size - " & RiqDataSize & " Recived Data Size - " & MSComm1.BytesToRead)
+                WriteToLog("Serail Port ->Requested Data Size - " & RiqDataSize & " Recived Data Size - " & UnitSerialPort.BytesToRead)
                 Return False
             End If
             ReDim StatusBuffer(RiqDataSize)
-            MSComm1.Read(StatusBuffer, 0, RiqDataSize)
+            UnitSerialPort.Read(StatusBuffer, 0, RiqDataSize)
             If Not (IsStatusBuferValid(HOST_COMMAND.UtilityGetConfiguration, 0, StatusBuffer)) Then
 
                 WriteToLog("Serial port -> Is Status Bufer Valid")
@@ -279,8 +279,8 @@ LoopCleanUp:
 
             'Pre Process DupliDisk configurations
 
-            MSComm1.DiscardInBuffer()
-            MSComm1.DiscardOutBuffer()
+            UnitSerialPort.DiscardInBuffer()
+            UnitSerialPort.DiscardOutBuffer()
 
             ' The flash image must begin with the two fixed bytes 90 and 165. Otherwise the port
             ' is not treated as a duplicator.
@@ -319,7 +319,7 @@ LoopCleanUp:
 
         SerialPort.CommandTimeOut = 10
 
-        WriteToLog("Scanning Port - " & MSComm1.PortName)
+        WriteToLog("Scanning Port - " & UnitSerialPort.PortName)
 
         SerialPort.CommandTimeOut = 1
         For i As Integer = 1 To CommandBlock.Length
@@ -330,9 +330,9 @@ LoopCleanUp:
         CommandBlock(0) = 27
 
         For i As Integer = 1 To 3
-            MSComm1.BaudRate = BaudRateArr(i - 1)
+            UnitSerialPort.BaudRate = BaudRateArr(i - 1)
 
-            MSComm1.Write(CommandBlock, 0, 1)
+            UnitSerialPort.Write(CommandBlock, 0, 1)
             'Wait for response from DupliDisk
 
             SerialPort.CommandTimeOut = 30
@@ -340,18 +340,18 @@ LoopCleanUp:
             RetryCount = 0
             ' Waits up to 30 polls of 100 ms, about 3 seconds per baud rate, for at least six
             ' bytes.
-            While (MSComm1.BytesToRead < 6) And (RetryCount < SerialPort.CommandTimeOut)
+            While (UnitSerialPort.BytesToRead < 6) And (RetryCount < SerialPort.CommandTimeOut)
                 Thread.Sleep(100)
                 RetryCount = RetryCount + 1
             End While
 
-            MSComm1.Read(responcebyte, 0, MSComm1.BytesToRead)
+            UnitSerialPort.Read(responcebyte, 0, UnitSerialPort.BytesToRead)
             str1 = ""
             str2 = ""
             For j As Integer = 3 To (loginstr.Length) + 2
                 str1 = str1 + Chr(responcebyte(j - 1))
             Next
-            MSComm1.DiscardInBuffer()
+            UnitSerialPort.DiscardInBuffer()
             If str1 = "login:" Then
                 Return True
             End If
@@ -401,13 +401,13 @@ LoopCleanUp:
                     ' plus the 16-byte header. The 512-byte user payload starts at 272, after 16
                     ' header bytes and 256 utility bytes.
                     BytesToBeSent = CommandBlock(7) + CommandBlock(8) * 256 + 16
-                    MSComm1.Write(CommandBlock, 0, BytesToBeSent)
+                    UnitSerialPort.Write(CommandBlock, 0, BytesToBeSent)
                 Case HOST_COMMAND.UtilityRaidConfig
                     SerialPort.CommandTimeOut = 100
                     RiqDataSize = CommandBlock(9) + CommandBlock(10) * 256
                     offset = GetUtiltyBufferMemberOffset(DD4_UTILTIY_BUFFER.UtltyBufferMemberFlags)
                     CommandBlock(offset + 2 + 16) = CType(mySysInfo.Devices(Device).DupliInfo.RaidArray.SubArrayType, Byte)
-                    MSComm1.Write(CommandBlock, 0, (272))
+                    UnitSerialPort.Write(CommandBlock, 0, (272))
                 Case HOST_COMMAND.UtilityFlashUpdate
                     Select Case SubCommand
                         Case 2 ', SDcard
@@ -437,16 +437,16 @@ LoopCleanUp:
                             CommandBlock(offset + 3 + 16) = Int((MyHexRecord.LiniarAddress / (256 * 256 * 256)))
 
                             BytesToBeSent = CommandBlock(7) + CommandBlock(8) * 256 + 16
-                            MSComm1.Write(CommandBlock, 0, BytesToBeSent)
+                            UnitSerialPort.Write(CommandBlock, 0, BytesToBeSent)
 
                     End Select
                 Case Else
                     RiqDataSize = CommandBlock(9) + CommandBlock(10) * 256
-                    MSComm1.Write(CommandBlock, 0, (16 + 256))
+                    UnitSerialPort.Write(CommandBlock, 0, (16 + 256))
 
             End Select
             'Wait for response from DupliDisk
-            Do While ((MSComm1.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut))
+            Do While ((UnitSerialPort.BytesToRead < RiqDataSize) And (RetryCount < SerialPort.CommandTimeOut))
                 Thread.Sleep(100)
                 ' The progress bar tracks the poll count only while the footer shows the flash
                 ' erase text.
@@ -458,7 +458,7 @@ LoopCleanUp:
 
             Loop
 
-            If (MSComm1.BytesToRead < RiqDataSize) Then
+            If (UnitSerialPort.BytesToRead < RiqDataSize) Then
                 EzbMsgBox("Serail port comunication failed", frmEzbMsgBox.EzbMsgBoxButtons.OK, "Serial Port")
 
                 ProcessDD4SerialCommand = DD4SerialPortErrorCodes.CommUnicationFailed
@@ -466,13 +466,13 @@ LoopCleanUp:
             End If
 
             ReDim StatusBuffer(RiqDataSize)
-            MSComm1.Read(StatusBuffer, 0, RiqDataSize)
+            UnitSerialPort.Read(StatusBuffer, 0, RiqDataSize)
 
             If Not (IsStatusBuferValid(Command, SubCommand, StatusBuffer)) Then
                 ProcessDD4SerialCommand = DD4SerialPortErrorCodes.InvalidStatusBufferReceived
                 Exit Function
             Else
-                MSComm1.DiscardInBuffer()
+                UnitSerialPort.DiscardInBuffer()
                 ' Reply fields are read at their offsets with no 16 added, unlike the command
                 ' block. A nonzero error byte is returned to the caller as the result code.
                 offset = GetUtiltyBufferMemberOffset(DD4_UTILTIY_BUFFER.UtlityBufferErrorCode)

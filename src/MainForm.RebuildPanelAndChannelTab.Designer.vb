@@ -39,7 +39,7 @@ Partial Class MainForm
     Friend WithEvents MenuItem11 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuViewDupliDiskLog As System.Windows.Forms.MenuItem
     Friend WithEvents MenuClearDupliDiskLogs As System.Windows.Forms.MenuItem
-    Friend WithEvents MSComm1 As System.IO.Ports.SerialPort
+    Friend WithEvents UnitSerialPort As System.IO.Ports.SerialPort
     Friend WithEvents SerialPortTimeOut As System.Windows.Forms.Timer
     Friend WithEvents LabelHostConnection As System.Windows.Forms.Label
     Friend WithEvents ContextMenuStripPercent As System.Windows.Forms.ContextMenuStrip

@@ -15,8 +15,8 @@ Public Class SerialUnitTests
     <Fact>
     Public Sub SearchFindsTheUnitOnASerialPortAndReadsItsConfiguration()
         WithSerialUnit(Sub(slot)
-                           Assert.Equal("COM1", TestApp.Main.MSComm1.PortName)
-                           Assert.True(TestApp.Main.MSComm1.IsOpen)
+                           Assert.Equal("COM1", TestApp.Main.UnitSerialPort.PortName)
+                           Assert.True(TestApp.Main.UnitSerialPort.IsOpen)
                            With mySysInfo.Devices(slot)
                                Assert.Equal("YES", .DD4Device)
                                Assert.Equal(DD4ProtocolTransfer.Serial_Port, .DD4TransferProtocol)
@@ -64,7 +64,7 @@ Public Class SerialUnitTests
         Finally
             preferences.DeleteValue("Serial Ports Search", False)
             preferences.Close()
-            TestApp.Main.MSComm1.Close()
+            TestApp.Main.UnitSerialPort.Close()
             Environment.CurrentDirectory = workingDirectory
             mySysInfo.Devices(slot) = before
             Process.GetProcessById(socat).Kill()
