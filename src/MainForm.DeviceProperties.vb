@@ -58,9 +58,9 @@ Partial Public Class MainForm
         ' ===========================================================================================================
         Dim RaidArrayType As Byte
         Dim ArrayInfoOffset As Integer
-        Dim DeviceType As Char
+        Dim Volume As Char
 
-        DeviceType = Chr(0)
+        Volume = Chr(0)
         ArrayInfoOffset = 0
 
         ' == GET THE DEVICE PROPERTIES  HERE ================================================
@@ -71,7 +71,7 @@ Partial Public Class MainForm
         ' to index 511.
         mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer = New Byte(512) {}
         mySysInfo.Devices(Device).DupliInfo.ArrayBuffer = New Byte(512) {}
-        Result = SendDD4Command(DeviceType, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.Configuration, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
+        Result = SendDD4Command(Volume, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.Configuration, mySysInfo.Devices(Device).DupliInfo.ConfigurationBuffer(0))
         ' The signature check only runs when the command returns 0; with any other result the
         ' buffer is not decoded either.
         If Result = 0 Then
@@ -87,7 +87,7 @@ Partial Public Class MainForm
         UpdateStartupOptions(Device)
         UpdateGeneralInfo(Device)
 
-        Result = SendDD4Command(DeviceType, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
+        Result = SendDD4Command(Volume, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
         If Result = 0 Then
             If Not IsArrayBufferValid(Device) Then
                 Exit Sub

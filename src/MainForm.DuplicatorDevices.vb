@@ -302,9 +302,9 @@ Partial Public Class MainForm
     End Sub
     Private Sub AreWeInDuplicationPhase(ByVal Device As Byte)
         Dim CommandState As Integer
-        Dim TransMode As Char = ControlChars.NullChar
+        Dim Volume As Char = ControlChars.NullChar
 
-        CommandState = SendDD4Command(TransMode, Device, _
+        CommandState = SendDD4Command(Volume, Device, _
                                         DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, _
                                         mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
         ' Once a rebuild is known to be running, the buffer is not inspected again here.
@@ -349,7 +349,7 @@ Partial Public Class MainForm
     End Sub
     Public Sub DuplicatorTimer_Tick(ByVal sender As Object, ByVal e As EventArgs)
         Dim MyTimer As Timer = sender
-        Dim TransMode As Char = ControlChars.NullChar
+        Dim Volume As Char = ControlChars.NullChar
         Dim CmdState As Integer
         Dim RebuildStatString As String = ""
         Dim MyPanel As Panel = MyTimer.Tag
@@ -368,7 +368,7 @@ Partial Public Class MainForm
             EnableDisableSensetiveConfigurationOptions(Device, Not mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress)
         End If
 
-        CmdState = SendDD4Command(TransMode, Device, _
+        CmdState = SendDD4Command(Volume, Device, _
                                      DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, _
                                        mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
 
@@ -474,7 +474,7 @@ Partial Public Class MainForm
                                                                     MessageBoxButtons.OK, _
                                                                     "Rebuild")
 
-                        CmdState = SendDD4Command(TransMode, Device, _
+                        CmdState = SendDD4Command(Volume, Device, _
                                                     DD4_Commands.DD4_BuzzerControl, 0, _
                                                     mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
                         mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
@@ -497,7 +497,7 @@ Partial Public Class MainForm
                     ' This is the form-level picture box, not the per-device Direction control
                     ' stored when the device was loaded.
                     PBRebuildDirection.Visible = True
-                    CmdState = SendDD4Command(TransMode, Device, _
+                    CmdState = SendDD4Command(Volume, Device, _
                                                 DD4_Commands.DD4_RebuildChannel, 15, _
                                                 mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
                     If CmdState = 0 Then
