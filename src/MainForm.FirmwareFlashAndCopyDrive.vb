@@ -622,9 +622,9 @@ Partial Public Class MainForm
 
     Private Sub AreWeInRebuildMode(ByVal Device As Byte)
         Dim Result As Integer
-        Dim DupliU As Char
+        Dim Volume As Char
 
-        Result = SendDD4Command(DupliU, Device, 4, 2, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
+        Result = SendDD4Command(Volume, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
         ' Once RebuildIsInProgress is set it is not queried again, and this method never clears
         ' it.
         If (mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress = True) Then

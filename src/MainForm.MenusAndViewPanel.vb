@@ -111,7 +111,7 @@ Partial Public Class MainForm
         Dim FwBytes() As Byte
         Dim ActiveDevice As Byte
         Dim iRetVal As Integer
-        Dim UnitNumber As Char
+        Dim Volume As Char
 
         Dim answer As System.Windows.Forms.DialogResult
 
@@ -120,7 +120,7 @@ Partial Public Class MainForm
         ' Option Strict Off lets the Object sender be assigned directly. A sender of another type
         ' throws InvalidCastException.
         ctlSender = sender
-        UnitNumber = ""
+        Volume = ""
 
         ' ReDim with an upper bound of 512 gives 513 bytes, from 0 to 512.
         ReDim FwBytes(512)
@@ -133,7 +133,7 @@ Partial Public Class MainForm
 
         EzbMsgBox("Downgrading may take few seconds.....", "This window closes automatically in {0} seconds...", 5, frmEzbMsgBox.EzbMsgBoxResult.Cancel, frmEzbMsgBox.EzbMsgBoxButtons.OK)
 
-        iRetVal = SendDD4Command(UnitNumber, ActiveDevice, 2, 1, FwBytes(0))
+        iRetVal = SendDD4Command(Volume, ActiveDevice, 2, 1, FwBytes(0))
 
         ' Any non-zero return is treated as a failure, and its code is shown to the user.
         If iRetVal <> 0 Then

@@ -326,7 +326,7 @@ Partial Public Class MainForm
     Private Sub DupliTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim DupliTimer As Timer = CType(sender, Timer)
-        Dim LastStatus As Char = ChrW(0)
+        Dim Volume As Char = ChrW(0)
         Dim strMsg As String = ""
         Dim Panel As Panel
         Dim Device As Byte
@@ -358,7 +358,7 @@ Partial Public Class MainForm
                 EnableDisableSensetiveConfigurationOptions(Device, Not mySysInfo.Devices(Device).DupliInfo.RebuildIsInProgress)
 
             End If
-            ret = SendDD4Command(LastStatus, Device, 4, 2, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
+            ret = SendDD4Command(Volume, Device, DD4_Commands.DD4_ReadBuffers, DD4_ReadBuffers_Sub.ArrayBuffer, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
 
             ' A failed command leaves the timer running, so the next tick retries; a reply that
             ' fails validation stops polling for this device.
@@ -469,7 +469,7 @@ Partial Public Class MainForm
 
 
                     dlgRes = EzbMsgBox(strMsg, MessageBoxButtons.OK, "Rebuild")
-                    ret = SendDD4Command(LastStatus, Device, 8, 0, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
+                    ret = SendDD4Command(Volume, Device, DD4_Commands.DD4_BuzzerControl, 0, mySysInfo.Devices(Device).DupliInfo.ArrayBuffer(0))
                     mySysInfo.Devices(Device).DupliInfo.DupliDisk.DupliTimer.Enabled = True
                     DupliTimer.Enabled = True
                     LoadHomePanel()
@@ -487,7 +487,7 @@ Partial Public Class MainForm
                     EnableDisableMainMenu(False)
                     Me.PBRebuildDirection.Visible = True
 
-                    ret = SendDD4Command(LastStatus, Device, 11, 15, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
+                    ret = SendDD4Command(Volume, Device, DD4_Commands.DD4_RebuildChannel, 15, mySysInfo.Devices(Device).DupliInfo.RebuildBuffer(0))
                     If ret = 0 Then
 
 
